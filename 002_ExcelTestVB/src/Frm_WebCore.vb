@@ -1,0 +1,58 @@
+Public Class Frm_WebCore
+    Private Sub Btn_save_Click(sender As Object, e As EventArgs) Handles Btn_save.Click
+        If Txt_hostname.Text.Trim.Length = 0 Then
+            MessageBox.Show("Host Name required.", "Web-e-TDS")
+            Exit Sub
+        ElseIf Txt_username.Text.Trim.Length = 0 Then
+            MessageBox.Show("User Name required.", "Web-e-TDS")
+            Exit Sub
+        ElseIf Txt_password.Text.Trim.Length = 0 Then
+            MessageBox.Show("Password required.", "Web-e-TDS")
+            Exit Sub
+        End If
+        DialogResult = DialogResult.OK
+        Try
+            Dim strIniFile As String = Application.StartupPath & "\webapp.ini"
+            If IO.File.Exists(strIniFile) Then
+                Dim fInfo As IO.FileInfo
+                fInfo = New IO.FileInfo(strIniFile)
+                If fInfo.Length >= 0 Then
+                    Using sWriter As New IO.StreamWriter(strIniFile, False)
+                        sWriter.WriteLine(Txt_hostname.Text.Trim)
+                        sWriter.WriteLine(Txt_username.Text.Trim)
+                        sWriter.WriteLine(Txt_password.Text.Trim)
+                    End Using
+                End If
+            End If
+            Me.Close()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            CreateLog(ex, Me.Name, "Btn_save_Click")
+        End Try
+    End Sub
+
+    Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs) Handles Btn_Cancel.Click
+        Me.Close()
+    End Sub
+
+    Private Sub Frm_WebCore_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        If WebLogin_core Then
+            If IO.File.Exists(Application.StartupPath & "\webapp.ini") Then
+                Dim strwString() As String = IO.File.ReadAllLines(Application.StartupPath & "\webapp.ini")
+                If strwString.Length > 2 Then
+                    Txt_hostname.Text = If(strwString.Length > 0, strwString(0), "")
+                    Txt_username.Text = If(strwString.Length > 0, strwString(1), "")
+                    Txt_password.Text = If(strwString.Length > 0, strwString(2), "")
+                End If
+            End If
+        End If
+    End Sub
+
+    Private Sub Chk_Password_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_Password.CheckedChanged
+        If Chk_Password.Checked = True Then
+            Txt_password.PasswordChar = ChrW(0)
+        Else
+            Txt_password.PasswordChar = "*"
+        End If
+    End Sub
+End Class
