@@ -16,7 +16,7 @@ Public Class LiveupdateTests
         End Using
         Dim listener = StandInServer.StandInServer.Start(Path.Combine(work, "site"), 0)
         Try
-            Dim port As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+            Dim port As Integer = CType(listener.LocalEndpoint, System.Net.IPEndPoint).Port
             Dim downloaded As String = Path.Combine(work, "RegularExcel.zip")
             Dim updater As New Liveupdate.liveupdate()
             Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic

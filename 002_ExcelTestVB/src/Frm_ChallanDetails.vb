@@ -826,7 +826,7 @@ Public Class Frm_ChallanDetails
             Glb_TDSType = MultiuserRegCheck(ospath)
             ' The root of the system drive, for example "C:\". TdsPath.txt is preferred over
             ' TdsPath.ini, and only the first line is used.
-            Dspath = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 3)
+            Dspath = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3)
 
             If IO.File.Exists(Dspath & "TdsPath.txt") Then
                 SR = New StreamReader(Dspath & "TdsPath.txt")

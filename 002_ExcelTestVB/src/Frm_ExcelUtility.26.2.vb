@@ -18,7 +18,6 @@ Imports UserTypeCls
 Imports Newtonsoft.Json
 Imports unvell.ReoGrid.CellTypes
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Frm_ExcelUtility
     Inherits System.Windows.Forms.Form
 

@@ -16,7 +16,7 @@ Partial Public Class Frm_ExcelUtility
     ''' Returns True as soon as a ping succeeds within 3000 ms. A failed ping or a non-success reply
     ''' falls through to the download check below. True then means a non-empty file arrived.
     ''' </summary>
-    Public Function IsInternetAvailable() As Boolean
+    Public Shared Function IsInternetAvailable() As Boolean
         Dim remoteServer As String = "google.co.in"
         Dim ping = New System.Net.NetworkInformation.Ping()
 
@@ -97,7 +97,7 @@ Partial Public Class Frm_ExcelUtility
                     Return False
                 End If
             Catch ex As Exception
-                Call CreateLog("Exception = " & ex.Message, Me.Name, "IsInternetAvailable")
+                Call CreateLog("Exception = " & ex.Message, "Frm_ExcelUtility", "IsInternetAvailable")
                 Return False
             End Try
 

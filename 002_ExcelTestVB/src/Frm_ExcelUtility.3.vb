@@ -253,7 +253,7 @@ Partial Public Class Frm_ExcelUtility
 
         CreateLog("start -2 -C", "Main_load", "")
 
-        Label6.Text = ""
+        Label6.Text = FormName
         BtnImportDeductor.Visible = True
         BtnImportChallanfromITPortal.Visible = True
         Me.Text = ""

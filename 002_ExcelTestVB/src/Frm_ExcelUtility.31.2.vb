@@ -381,7 +381,7 @@ Partial Public Class Frm_ExcelUtility
                             ' Without MySqlPathDrive.xml, the drive comes from the system
                             ' directory. A root of "C:\" is cut to "C:", giving "C:\Program
                             ' Files\MySQL\MySQL Server 5.0\Settings".
-                            SearchCombo = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+                            SearchCombo = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
                         End If
                         ' The first file that exists wins. The 2223BS file is checked first and
                         ' 1819BS third, after ENBS.

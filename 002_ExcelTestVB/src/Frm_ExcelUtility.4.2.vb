@@ -38,7 +38,7 @@ Partial Public Class Frm_ExcelUtility
         ospath = SearchOSDrivePath()
         Glb_TDSType = MultiuserRegCheck(ospath)
         ' Keeps the drive root of the system folder, for example "C:\".
-        T_ospath = Microsoft.VisualBasic.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 3)
+        T_ospath = Microsoft.VisualBasic.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3)
         ' TdsPath.txt wins over TdsPath.ini, and only the first line is read. If neither exists,
         ' TdsFilePath keeps its earlier value.
         If System.IO.File.Exists(T_ospath & "TdsPath.txt") Then

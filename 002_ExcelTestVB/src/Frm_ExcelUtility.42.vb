@@ -267,7 +267,7 @@ Partial Public Class Frm_ExcelUtility
                 Exit Sub
             End If
 
-            Dim Isactivate As Boolean = IsActivated()
+            Dim Isactivate As Boolean = IsActivated
         End If
     End Sub
 

@@ -23,7 +23,6 @@ Imports System.Math
 Imports System.Data.Common
 Imports System.Web
 Imports System.Net.WebClient
-Imports System.Web.Services.WebService
 Imports RegistrationCommn.WEBCLSEXTFUNTION
 Imports Newtonsoft.Json
 Imports System.Net.Http

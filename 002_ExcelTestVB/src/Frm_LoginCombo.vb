@@ -83,7 +83,7 @@ Public Class Frm_LoginCombo
             DatabaseComp_Main = "TDSMain.mdb"
         End If
         ' Root of the system drive, for example "C:\". The path file must sit there.
-        Dim DefaultDrive As String = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 3)
+        Dim DefaultDrive As String = Strings.Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3)
         ' TdsPath.txt wins over TdsPath.ini and only its first line is read. If neither file
         ' exists, TdsFilePath stays Nothing.
         If File.Exists(DefaultDrive + "TdsPath.txt") Then

@@ -42,7 +42,7 @@ Module MdlMain
 
 
     Public obj_frmAbout As FormAbout
-    Public obj_FrmMain As FrmMain
+    Public obj_FrmMain As Frm_ExcelUtility
 
     Public frmReceiptclose As Boolean
 
@@ -91,6 +91,10 @@ Module MdlMain
     Public savewhere As String
     Public obj_Frm_Wait As frm_wait
     Public TraceLogin As Boolean = False
+    Public SkipToProceed As Boolean
+    Public WebLogin_core As Boolean
+    Public DS_statecode As DataSet
+    Public Global_FYearTo As Integer
     Public isTanApplied As Boolean
     Public nQuarter As String
 
@@ -280,19 +284,19 @@ Module MdlMain
         Dim varPath As String
         Dim ConfigFile As String
         Dim objFile1 As New FileSystemObject
-        If objFile1.FileExists(Left(Path.GetPathRoot(Environment.SystemDirectory), 3) & "TdsPath.txt") Then
-            ConfigFile = Left(Path.GetPathRoot(Environment.SystemDirectory), 3) & "TdsPath.txt"
+        If objFile1.FileExists(Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3) & "TdsPath.txt") Then
+            ConfigFile = Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3) & "TdsPath.txt"
         Else
-            ConfigFile = Left(Path.GetPathRoot(Environment.SystemDirectory), 3) & "TdsPath.ini"
+            ConfigFile = Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3) & "TdsPath.ini"
         End If
         Dim objFile As New FileSystemObject
-        If objFile.FileExists(ConfigFile.Trim.ToUpper) Then
+        If objFile.FileExists(ConfigFile.Trim) Then
             Dim FS As StreamReader = New StreamReader(ConfigFile)
             varPath = FS.ReadLine
             FS.Close()
             FS.Dispose()
         Else
-            varPath = Left(Path.GetPathRoot(Environment.SystemDirectory), 3) & "Program Files\Brasatia Galretec Pvt. Ltd\web E-TDS GoldQuarterly\Settings"
+            varPath = Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3) & "Program Files\Brasatia Galretec Pvt. Ltd\web E-TDS GoldQuarterly\Settings"
         End If
         Return varPath
     End Function
@@ -759,7 +763,7 @@ err:
         Dim fs As New Scripting.FileSystemObject
 
         Try
-            strLogFilePath = Left(Path.GetPathRoot(Environment.SystemDirectory), 3)
+            strLogFilePath = Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3)
             If fs.FileExists(strLogFilePath & "TdsPath.txt") Then
                 ConfigFile = strLogFilePath & "TdsPath.txt"
                 Dim T As IO.StreamReader
@@ -802,7 +806,7 @@ err:
         varPath = ""
 
         Try
-            strLogFilePath = Left(Path.GetPathRoot(Environment.SystemDirectory), 3)
+            strLogFilePath = Strings.Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 3)
             If fs.FileExists(strLogFilePath & "TdsPath.txt") Then
                 ConfigFile = strLogFilePath & "TdsPath.txt"
                 Dim T As IO.StreamReader
@@ -859,7 +863,7 @@ err:
         End Try
         tempPath = Application.StartupPath & "\temp\WebeTDSExcel.xml"
         Dim Uri As New Uri(filePath)
-        Dim obj1 As New Net.WebClient
+        Dim obj1 As New System.Net.WebClient
         Try
             obj1.DownloadFile(Uri, tempPath)
 

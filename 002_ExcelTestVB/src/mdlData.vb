@@ -30,6 +30,7 @@ Module mdlData
     Public objPostActivity As BrasatiaPostActivity.PostActivity
     Public DatabaseComp_Main As String
     Public DatabaseComp As String
+    Public Glb_ConStr As String
     Public obj_frmcsidate As frmcsidate
 
     Public iLineCount As Double

@@ -466,10 +466,10 @@ errHandler:
             d_Month = Month(Date_To_Number)
         End If
 
-        If Val(Day(Date_To_Number)) < 10 Then
-            d_Day = "0" & Day(Date_To_Number)
+        If Val(DateAndTime.Day(Date_To_Number)) < 10 Then
+            d_Day = "0" & DateAndTime.Day(Date_To_Number)
         Else
-            d_Day = Day(Date_To_Number)
+            d_Day = DateAndTime.Day(Date_To_Number)
         End If
 
         Num_Day = Val(d_Year & d_Month & d_Day)

@@ -254,7 +254,7 @@ ErrHandler:
 
         ' When there is no connection, the key counts as blocked only if a marker file left by an
         ' earlier blocked answer still exists; with neither marker it is treated as not blocked.
-        If IsInternetAvailable() = False Then
+        If Frm_ExcelUtility.IsInternetAvailable() = False Then
             Try
                 If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WinTD.enc") Then
                     Return True

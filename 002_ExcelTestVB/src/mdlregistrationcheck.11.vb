@@ -15,6 +15,7 @@ Partial Module mdlregistrationcheck
     Public boolPermit20082009 As Boolean
     Public boolPermit20092010 As Boolean
     Public boolPermit20102011 As Boolean
+    Public boolPermit20112012 As Boolean
     Public boolPermit20122013 As Boolean
     Public boolPermit20132014 As Boolean
     Public boolPermit20142015 As Boolean
@@ -24,6 +25,7 @@ Partial Module mdlregistrationcheck
     Public boolPermit20182019 As Boolean
     Public boolPermit20192020 As Boolean
     Public Glb_TDSType As String
+    Private client As HttpClient
     Public Glb_SQLType As String
     Public intAsk As Integer
 
@@ -66,10 +68,10 @@ Partial Module mdlregistrationcheck
                         ' Left(GetPathRoot(SystemDirectory), 2) gives the system drive, e.g. "C:".
                         ' The stored path file is removed when the server is not activated, so the
                         ' next run does not pick up this install again.
-                        If oFSO.FileExists((Left(Path.GetPathRoot(Environment.SystemDirectory), 2) + "TDSPath.txt")) = True Then
-                            File.Delete((Left(Path.GetPathRoot(Environment.SystemDirectory), 2) + "TDSPath.txt"))
-                        ElseIf oFSO.FileExists(Left(Path.GetPathRoot(Environment.SystemDirectory), 2) + "TDSPath.ini") = True Then
-                            File.Delete((Left(Path.GetPathRoot(Environment.SystemDirectory), 2) + "TDSPath.ini"))
+                        If oFSO.FileExists((Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) + "TDSPath.txt")) = True Then
+                            File.Delete((Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) + "TDSPath.txt"))
+                        ElseIf oFSO.FileExists(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) + "TDSPath.ini") = True Then
+                            File.Delete((Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) + "TDSPath.ini"))
                         End If
                         Return False
                     End If
@@ -219,15 +221,15 @@ Partial Module mdlregistrationcheck
             ' Both install types keep a path file on the system drive. An existing one has its
             ' path checked against ospath, otherwise it is created.
             If Glb_TDSType.Trim.ToUpper = "MULTIUSER" Or Glb_TDSType.Trim.ToUpper = "SINGLEUSER" Then
-                CreateLog("Step 5", "Before CheckTDSPath :" & Left(Path.GetPathRoot(Environment.SystemDirectory), 2), "Generatefile")
-                If CheckTDSPath(Left(Path.GetPathRoot(Environment.SystemDirectory), 2)) = True Then
+                CreateLog("Step 5", "Before CheckTDSPath :" & Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2), "Generatefile")
+                If CheckTDSPath(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2)) = True Then
                     CreateLog("Step 6 A", "after CheckTDSPath", "Generatefile")
-                    CheckPathInTdsFile(Left(Path.GetPathRoot(Environment.SystemDirectory), 2), ospath)
+                    CheckPathInTdsFile(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2), ospath)
                     RegistrationCheckWithDiffDrive = True
                     CreateLog("Step 6 B", "after CheckTDSPath", "Generatefile")
                 Else
                     CreateLog("Step 7", "Before CreateTdsFilePath", "Generatefile")
-                    CreateTdsFilePath(Left(Path.GetPathRoot(Environment.SystemDirectory), 2), ospath)
+                    CreateTdsFilePath(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2), ospath)
                     RegistrationCheckWithDiffDrive = True
                     CreateLog("Step 8", "after CreateTdsFilePath", "Generatefile")
                 End If
@@ -246,12 +248,12 @@ Partial Module mdlregistrationcheck
         If Glb_TDSType.Trim.ToUpper = "SINGLEUSER" Then
             CreateLog("Step 10", "before SetLoginYearPrecedence", "Generatefile")
             If SetLoginYearPrecedence(ospath) = True Then
-                If CheckTDSPath(Left(Path.GetPathRoot(Environment.SystemDirectory), 2)) = True Then
-                    CheckPathInTdsFile(Left(Path.GetPathRoot(Environment.SystemDirectory), 2), ospath)
+                If CheckTDSPath(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2)) = True Then
+                    CheckPathInTdsFile(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2), ospath)
                     RegistrationCheckWithDiffDrive = True
                     CreateLog("Step 9", "before SetLoginYearPrecedence", "Generatefile")
                 Else
-                    CreateTdsFilePath(Left(Path.GetPathRoot(Environment.SystemDirectory), 2), ospath)
+                    CreateTdsFilePath(Left(Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2), ospath)
                     RegistrationCheckWithDiffDrive = True
                 End If
                 bol_Permit = True

@@ -290,7 +290,7 @@ Err_Change:
             RegistPath = Getcombodrivename(TDSPath) & ":\Program Files\MySQL\MySQL Server 5.0\Settings"
         Else
             ' The drive comes from the system directory root, e.g. "C:\" gives "C:".
-            RegistPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+            RegistPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
         End If
 
         ' The path is logged before the folder is created or the file name is added.
@@ -402,7 +402,7 @@ Err_Change:
         If fso.FileExists(Replace(TDSPath, "Settings", "") & "\Config\MySqlPathDrive.xml") Then
             RegistPath = Getcombodrivename(TDSPath) & ":\Program Files\MySQL\MySQL Server 5.0\Settings"
         Else
-            RegistPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+            RegistPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
         End If
 
         CreateLog("Act.File path :" & RegistPath, "Excel 24Q", "RegistrySettingsMU2019Combo")

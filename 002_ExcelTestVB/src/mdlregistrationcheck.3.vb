@@ -18,7 +18,7 @@ Partial Module mdlregistrationcheck
         If fso.FileExists(Replace(TDSPath, "Settings", "") & "\Config\MySqlPathDrive.xml") = True Then
             SystemPath = Getcombodrivename(TDSPath) & ":" & "\Program Files\MySQL\MySQL Server 5.0\Settings"
         Else
-            SystemPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+            SystemPath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
         End If
 
         ' The settings folder is created even when no licence file exists, so it remains after a

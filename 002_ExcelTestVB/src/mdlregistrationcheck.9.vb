@@ -138,7 +138,7 @@ Err_Renamed:
             Else
                 ' GetPathRoot of "C:\Windows\system32" is "C:\", and Left(..., 2) trims it to
                 ' "C:".
-                strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+                strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
             End If
 
             If fso.FolderExists(strFilePath) = False Then
@@ -232,7 +232,7 @@ L:
             If fso.FileExists(Replace(TDSPath, "Settings", "") & "\Config\MySqlPathDrive.xml") Then
                 strFilePath = Getcombodrivename(TDSPath) & ":\Program Files\MySQL\MySQL Server 5.0\Settings"
             Else
-                strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+                strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
             End If
 
             If fso.FolderExists(strFilePath) = False Then
@@ -324,7 +324,7 @@ L:
         If fso.FileExists(Replace(TDSPath, "Settings", "") & "\Config\MySqlPathDrive.xml") Then
             strFilePath = Getcombodrivename(TDSPath) & ":\Program Files\MySQL\MySQL Server 5.0\Settings"
         Else
-            strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
+            strFilePath = Left(System.IO.Path.GetPathRoot(Environment.SystemDirectory & IO.Path.DirectorySeparatorChar), 2) & "\Program Files\MySQL\MySQL Server 5.0\Settings"
         End If
         If fso.FolderExists(strFilePath) = False Then
             fso.CreateFolder(strFilePath)

@@ -1,0 +1,37 @@
+''' <summary>
+''' The wait window that waitThreadSubPart shows on its own thread. Other threads only set
+''' fields here; the timer, running on the window's thread, shows the message and closes it.
+''' </summary>
+Public Class frmProcess
+    Public id As Integer = 0
+    Public TIMERON As Boolean = True
+    Private message As String = ""
+    Private closeRequested As Boolean = False
+
+    Public Sub SetSimpleWait()
+        ProgressBar1.Style = ProgressBarStyle.Marquee
+    End Sub
+
+    Public Overloads Sub ShowDialog(ByVal message As String)
+        Me.message = message
+        lblMessage.Text = message
+        If Not closeRequested Then MyBase.ShowDialog()
+    End Sub
+
+    Public Sub UpdateValues(ByVal message As String)
+        Me.message = message
+    End Sub
+
+    Public Sub closeForm()
+        closeRequested = True
+    End Sub
+
+    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
+        If closeRequested Then
+            Timer1.Enabled = False
+            Me.Close()
+        ElseIf lblMessage.Text <> message Then
+            lblMessage.Text = message
+        End If
+    End Sub
+End Class
