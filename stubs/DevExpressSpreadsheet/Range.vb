@@ -57,15 +57,14 @@ Namespace DevExpress.Spreadsheet
         End Property
 
         ''' <summary>
-        ''' The formula ("=...") of the top-left cell, or its value as text. Setting a formula on
+        ''' The formula ("=...") of the top-left cell, empty for a constant. Setting a formula on
         ''' several cells moves its relative references along, as filling down does.
         ''' </summary>
         Public Property Formula As String
             Get
                 Dim d As CellData = Sheet.GetData(TopRowIndex, LeftColumnIndex)
                 If d Is Nothing Then Return ""
-                If d.Formula <> "" Then Return d.Formula
-                Return CellText.Plain(d.Value)
+                Return d.Formula
             End Get
             Set(value As String)
                 If value Is Nothing OrElse Not value.StartsWith("=") Then

@@ -1,0 +1,52 @@
+Imports System.Reflection
+Imports ExcelTestVB
+
+' Verify data: every check the program holds for the form type runs over the sheets; failing
+' cells turn red and are listed; VerifySuccessfully is set only when nothing failed.
+Public Class VerifyTests
+    Private Shared Function Verify(file As String, form As String) As Frm_ExcelUtility
+        Dim main As New Frm_ExcelUtility()
+        main.SendOption(MainProgramTests.Sample(file), form)
+        main.VerifyData_Brasatia_ETDS()
+        Return main
+    End Function
+
+    Private Shared Function Errors(main As Frm_ExcelUtility) As List(Of String)
+        Return main.LVErrorList.Items.Cast(Of ListViewItem).Select(Function(i) String.Join(" | ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))).ToList()
+    End Function
+
+    Private Shared Function Verified(main As Frm_ExcelUtility) As Boolean
+        Return CBool(GetType(Frm_ExcelUtility).GetField("VerifySuccessfully", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main))
+    End Function
+
+    <Theory>
+    <InlineData("24Q")>
+    <InlineData("26Q")>
+    <InlineData("27Q")>
+    <InlineData("27EQ")>
+    Public Sub ACleanReturnVerifies(form As String)
+        Dim main = Verify("Regular" & form & ".xlsm", form)
+        Assert.True(Errors(main).Count = 0, String.Join(vbLf, Errors(main)))
+        Assert.True(Verified(main))
+    End Sub
+
+    ' The samples carry a bad TAN and a bad PAN; the 26Q one also a deduction date before the
+    ' quarter and an empty deductee name.
+    <Theory>
+    <InlineData("24Q", 3)>
+    <InlineData("26Q", 2)>
+    <InlineData("27Q", 2)>
+    <InlineData("27EQ", 2)>
+    Public Sub MistakesAreListedAndPaintedRed(form As String, panColumn As Integer)
+        Dim main = Verify("Errors" & form & ".xlsm", form)
+        Dim found = Errors(main)
+        Assert.True(found.Any(Function(e) e.Contains("Invalid TAN")), String.Join(vbLf, found))
+        Assert.True(found.Any(Function(e) e.Contains("Invalid PAN")), String.Join(vbLf, found))
+        Assert.Equal(Drawing.Color.Red.ToArgb(), MdlMain.sheet.Cells(2, panColumn).FillColor.ToArgb())
+        If form = "26Q" Then
+            Assert.Contains("4 | Invalid Date On which tax deducted", String.Join(vbLf, found.Select(Function(e) e.Split("|"c)(2).Trim & " | " & e.Split("|"c)(4).Trim)))
+            Assert.Contains(found, Function(e) e.Contains("Invalid Deductee Name"))
+        End If
+        Assert.False(Verified(main))
+    End Sub
+End Class
