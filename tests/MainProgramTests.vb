@@ -1,6 +1,9 @@
 Imports System.Diagnostics
 Imports ExcelTestVB
 
+' The program keeps its state in module globals, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The start of the main program: on a workbook with a form type, and without arguments.
 Public Class MainProgramTests
     Friend Shared Function Sample(name As String) As String

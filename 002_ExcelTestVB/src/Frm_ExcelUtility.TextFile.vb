@@ -89,15 +89,21 @@ Partial Public Class Frm_ExcelUtility
             CreateLog("Step D", "GetTextdata - Challan details", "GetTextdata")
 
             If FormName = "24Q" And nQuarter = "Q4" Then
+                ' The salary writers return Nothing when they stopped on an error (already shown).
+                Dim strSalary As String = ""
                 If DT_SalaryDetails.Rows.Count > 0 Then
                     If Val(AccYear) >= 2018 Then
-                        setSalaryDetailNew(iLineCount, "1", savewhere, Val(AccYear))
+                        strSalary = setSalaryDetailNew(iLineCount, "1", savewhere, Val(AccYear))
                         ' setSalaryDetailNew leaves the next free line number here.
                         iLineCount = salaryiLineCount
                     Else
-                        setSalaryDetail(iLineCount, "1", savewhere, Val(AccYear))
+                        strSalary = setSalaryDetail(iLineCount, "1", savewhere, Val(AccYear))
                         ' Here it holds the last line written.
                         iLineCount = salaryiLineCount + 1
+                    End If
+                    If strSalary Is Nothing Then
+                        CreateLog("Step E", "GetTextdata - Salary details stopped", "GetTextdata")
+                        Return ""
                     End If
                 End If
                 If Val(AccYear) >= 2021 Then
