@@ -224,10 +224,138 @@ Partial Public Class Frm_ExcelUtility
         Try
             SpreadsheetControl1.CloseCellEditor(DevExpress.XtraSpreadsheet.CellEditorEnterValueMode.Default)
             SpreadsheetControl1.SaveDocument(FileName, DocumentFormat.Xlsm)
+            SpreadsheetControl1.Modified = False
             If sender IsNot Nothing Then MsgBox("Saved Successfully.", MsgBoxStyle.Information)
         Catch ex As Exception
             CreateLog(ex.Message, Me.Name, "btn_Save_Click")
             MsgBox("The workbook could not be saved : " & ex.Message)
         End Try
+    End Sub
+
+    Private Sub btn_close_Click(sender As Object, e As EventArgs) Handles btn_close.Click, ExitToolStripMenuItem.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Offers to save a changed workbook; Cancel keeps the form open. The timers stop with it.
+    ''' </summary>
+    Private Sub Frm_ExcelUtility_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If FileName <> "" AndAlso SpreadsheetControl1.Modified Then
+            Select Case MessageBox.Show("Do you want to save the changes to " & Path.GetFileName(FileName) & " ?", "Web-e-TDS", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+                Case DialogResult.Yes
+                    btn_Save_Click(Nothing, Nothing)
+                Case DialogResult.Cancel
+                    e.Cancel = True
+                    Exit Sub
+            End Select
+        End If
+        Timer1.Enabled = False
+        Timer2.Enabled = False
+        Timer3.Enabled = False
+        Timer_OfflineMode.Enabled = False
+    End Sub
+
+    Private Sub LblClose_Click(sender As Object, e As EventArgs) Handles LblClose.Click
+        pnlErrorList.Visible = False
+        groupBox2.Height = 55
+    End Sub
+
+    Private Sub BtnImportDeductor_Click(sender As Object, e As EventArgs) Handles BtnImportDeductor.Click
+        Obj_LoginCombo = New Frm_LoginCombo
+        Obj_LoginCombo.SendOption()
+        Obj_LoginCombo.SetOption(sheetDeductor.Cells(0, 1).DisplayText.Trim)
+        Obj_LoginCombo.ShowDialog()
+    End Sub
+
+    Private Sub BtnCertificateDetail_Click(sender As Object, e As EventArgs) Handles BtnCertificateDetail.Click
+        Downloadcertificate = True
+        objfrm_DepartmentLogin = New frm_DepartmentLogin
+        objfrm_DepartmentLogin.ShowDialog()
+    End Sub
+
+    Private Sub ADPToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ADPToolStripMenuItem.Click, btnADP.Click
+        TDSADPFile()
+    End Sub
+
+    ''' <summary>
+    ''' Validates a text file already generated (or one the user picks) with the FVU utility of
+    ''' the year; Timer2 then offers the upload.
+    ''' </summary>
+    Private Sub ValidateTextFileToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ValidateTextFileToolStripMenuItem.Click, btnReValidate.Click
+        If Not File.Exists(savewhere) Then
+            savedailog2.Filter = "Text File (*.txt)|*.txt"
+            If savedailog2.ShowDialog() <> DialogResult.OK Then Exit Sub
+            savewhere = savedailog2.FileName
+        End If
+        Dim fvuversionjarpath As String
+        If Val(AccYear) >= 2026 Then
+            fvuversionjarpath = Application.StartupPath & "\TDS_FVU_STANDALONENEW_2026.jar"
+        ElseIf Val(AccYear) > 2009 Then
+            fvuversionjarpath = Application.StartupPath & "\TDS_FVU_STANDALONENEW.jar"
+        Else
+            fvuversionjarpath = Application.StartupPath & "\TDS_FVU_STANDALONE.jar"
+        End If
+        If ValidateFVU(savewhere, fvuversionjarpath, If(File.Exists(TDSCSIFile), TDSCSIFile, "")) Then Timer2.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' After the FVU run: a .fvu next to the text file goes on to the upload, an .err is reported.
+    ''' </summary>
+    Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
+        Timer2.Enabled = False
+        If File.Exists(Replace(savewhere, ".txt", ".fvu")) Then
+            FVU_Upload.UploadFinal(savewhere)
+        ElseIf File.Exists(Replace(savewhere, ".txt", ".err")) Then
+            MessageBox.Show("The file validation utility found errors; see " & Replace(savewhere, ".txt", ".err"), "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The FVU utility runs in its own window (autovalidation); once that window is gone the
+    ''' result is handled as after a plain run.
+    ''' </summary>
+    Private Sub Timer3_Tick(sender As Object, e As EventArgs) Handles Timer3.Tick
+        If GetWindowHandleByTitle("TDS/TCS File Validation Utility - Version " & GetFVUVersion()) = IntPtr.Zero Then
+            Timer3.Enabled = False
+            Timer2_Tick(sender, e)
+        End If
+    End Sub
+
+    ' The online check and the CD-key block check both download Temp\CheckNet.xml, so one
+    ' starts only while the other is idle.
+    Private Sub Timer_OfflineMode_Tick(sender As Object, e As EventArgs) Handles Timer_OfflineMode.Tick
+        If BkgdWrkrOfflineMode.IsBusy OrElse BkgdworkerBlockCd.IsBusy Then Exit Sub
+        Timer_OfflineMode.Stop()
+        BkgdWrkrOfflineMode.RunWorkerAsync()
+    End Sub
+
+    Private Sub BkgdWrkrOfflineMode_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BkgdWrkrOfflineMode.DoWork
+        IsOfflineModeEnable = Not IsInternetAvailable()
+    End Sub
+
+    ''' <summary>
+    ''' Timer1 runs from Load until the FVU step of the generation; its first tick starts the
+    ''' CD-key block check once.
+    ''' </summary>
+    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
+        If BkgdWrkrOfflineMode.IsBusy OrElse BkgdworkerBlockCd.IsBusy Then Exit Sub
+        Timer1.Enabled = False
+        BkgdworkerBlockCd.RunWorkerAsync()
+    End Sub
+
+    Private Sub BkgdworkerBlockCd_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BkgdworkerBlockCd.DoWork
+        e.Result = BlockPiracyByService(GetCDKey)
+    End Sub
+
+    Private Sub BkgdworkerBlockCd_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BkgdworkerBlockCd.RunWorkerCompleted
+        IsCDBlock = e.Error Is Nothing AndAlso CBool(e.Result)
+        If IsCDBlock Then
+            MessageBox.Show("This copy of the software is blocked. Please contact your vendor.", "Web-e-TDS Closing", MessageBoxButtons.OK, MessageBoxIcon.Hand)
+            End
+        End If
+    End Sub
+
+    Private Sub bwLiveUpdate_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bwLiveUpdate.DoWork
+        DownloadUpdatedXML()
     End Sub
 End Class

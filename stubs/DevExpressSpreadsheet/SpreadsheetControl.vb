@@ -89,6 +89,16 @@ Namespace DevExpress.XtraSpreadsheet
             End Get
         End Property
 
+        ''' <summary>Whether the workbook changed since it was loaded; saving does not clear it.</summary>
+        Public Property Modified As Boolean
+            Get
+                Return m_Book.Modified
+            End Get
+            Set(value As Boolean)
+                m_Book.Modified = value
+            End Set
+        End Property
+
         Public ReadOnly Property Options As New SpreadsheetControlOptions()
 
         Public Sub BeginUpdate()

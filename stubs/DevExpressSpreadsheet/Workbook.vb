@@ -29,6 +29,8 @@ Namespace DevExpress.Spreadsheet
         Friend UpdateLevel As Integer
         Friend Version As Integer
         Friend Layout As Integer
+        ''' <summary>Set by every change since the file was loaded; SpreadsheetControl.Modified.</summary>
+        Friend Modified As Boolean
 
         ''' <summary>Raised when code or the user picks another sheet, or a file was loaded.</summary>
         Friend Event ActiveSheetChanged()
@@ -65,6 +67,7 @@ Namespace DevExpress.Spreadsheet
             UpdateLevel = 0
             Layout += 1
             Changed()
+            Modified = False
             RaiseEvent ActiveSheetChanged()
             Return True
         End Function
@@ -79,6 +82,7 @@ Namespace DevExpress.Spreadsheet
 
         Friend Sub Changed()
             Version += 1
+            Modified = True
         End Sub
 
         Friend Sub SetActive(sheet As Worksheet)

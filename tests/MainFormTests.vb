@@ -1,0 +1,68 @@
+Imports System.Reflection
+Imports ExcelTestVB
+
+' The main form's jobs on the workbook: the error list, search and filter, save.
+Public Class MainFormTests
+    ' Raises a handler as a click would; a Nothing sender is how the program calls save without
+    ' its confirmation message.
+    Private Shared Sub Click(main As Frm_ExcelUtility, handler As String, Optional sender As Object = "")
+        GetType(Frm_ExcelUtility).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(main, {sender, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickingAnErrorGoesToItsCellAndTheListCloses()
+        Dim main As New Frm_ExcelUtility()
+        main.SendOption(MainProgramTests.Sample("Errors26Q.xlsm"), "26Q")
+        main.VerifyData_Brasatia_ETDS()
+        Dim panError = main.LVErrorList.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(4).Text = "Invalid PAN")
+        main.Show()
+        main.LVErrorList.FocusedItem = panError
+        Click(main, "LVErrorList_DoubleClick")
+        Assert.Equal("Deductee Details", main.SpreadsheetControl1.ActiveWorksheet.Name)
+        Assert.Equal("C3", main.SpreadsheetControl1.ActiveWorksheet.SelectedCell.GetReferenceA1())
+        Click(main, "LblClose_Click")
+        Dim errorBox = CType(GetType(Frm_ExcelUtility).GetProperty("groupBox2", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main), GroupBox)
+        Assert.Equal(55, errorBox.Height)
+        Assert.False(main.pnlErrorList.Visible)
+        main.Dispose()
+    End Sub
+
+    Private Shared Function HiddenRows(sheet As DevExpress.Spreadsheet.Worksheet) As IEnumerable(Of Integer)
+        Return CType(sheet.GetType().GetField("HiddenRows", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(sheet), IEnumerable(Of Integer))
+    End Function
+
+    ' The name combo fills from the sheet behind its placeholder; a search leaves only the
+    ' matching deductee row in view, and Clear Search shows every row again.
+    <Fact>
+    Public Sub SearchingADeducteeFiltersTheSheetAndClearingShowsAll()
+        Dim main As New Frm_ExcelUtility()
+        main.SendOption(MainProgramTests.Sample("Regular26Q.xlsm"), "26Q")
+        Click(main, "cboDeductee_Click")
+        Assert.Equal({"MEERA MEHTA", "SURESH SHARMA", "Select Deductee"}, main.cboDeductee.Items.Cast(Of String).OrderBy(Function(x) x, StringComparer.Ordinal))
+        main.rdoNameofParty.Checked = True
+        main.cboDeductee.SelectedItem = "MEERA MEHTA"
+        Click(main, "BtnSearch_Click")
+        Assert.Equal({2}, HiddenRows(MdlMain.sheet))
+        Click(main, "BtnClearSearch_Click")
+        Assert.Empty(HiddenRows(MdlMain.sheet))
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheWorkbookBackToItsFile()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "save-" & Guid.NewGuid().ToString("N") & ".xlsm")
+        IO.File.Copy(MainProgramTests.Sample("Regular26Q.xlsm"), file)
+        Try
+            Dim main As New Frm_ExcelUtility()
+            main.SendOption(file, "26Q")
+            MdlMain.sheet.Cells(2, 4).SetValue("SURESH KUMAR SHARMA")
+            Assert.True(main.SpreadsheetControl1.Modified)
+            Click(main, "btn_Save_Click", Nothing)
+            Assert.False(main.SpreadsheetControl1.Modified)
+            Dim reopened As New Frm_ExcelUtility()
+            reopened.SendOption(file, "26Q")
+            Assert.Equal("SURESH KUMAR SHARMA", MdlMain.sheet.Cells(2, 4).DisplayText)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+End Class
