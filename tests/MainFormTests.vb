@@ -11,8 +11,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub DoubleClickingAnErrorGoesToItsCellAndTheListCloses()
-        Dim main As New Frm_ExcelUtility()
-        main.SendOption(MainProgramTests.Sample("Errors26Q.xlsm"), "26Q")
+        Dim main = MainProgramTests.Open("Errors26Q.xlsm", "26Q")
         main.VerifyData_Brasatia_ETDS()
         Dim panError = main.LVErrorList.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(4).Text = "Invalid PAN")
         main.Show()
@@ -35,8 +34,7 @@ Public Class MainFormTests
     ' matching deductee row in view, and Clear Search shows every row again.
     <Fact>
     Public Sub SearchingADeducteeFiltersTheSheetAndClearingShowsAll()
-        Dim main As New Frm_ExcelUtility()
-        main.SendOption(MainProgramTests.Sample("Regular26Q.xlsm"), "26Q")
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
         Click(main, "cboDeductee_Click")
         Assert.Equal({"MEERA MEHTA", "SURESH SHARMA", "Select Deductee"}, main.cboDeductee.Items.Cast(Of String).OrderBy(Function(x) x, StringComparer.Ordinal))
         main.rdoNameofParty.Checked = True

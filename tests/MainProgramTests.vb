@@ -10,6 +10,15 @@ Public Class MainProgramTests
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
     End Function
 
+    ' Opens a sample as the start does, in a process that has not yet generated a file (the
+    ' deductor type is only set by a generation).
+    Friend Shared Function Open(file As String, form As String) As Frm_ExcelUtility
+        mdlData.DeductorType = ""
+        Dim main As New Frm_ExcelUtility()
+        main.SendOption(Sample(file), form)
+        Return main
+    End Function
+
     <Theory>
     <InlineData("Regular26Q.xlsm", "26Q", "Deductor Details", "Deductee Details")>
     <InlineData("Regular27EQ.xlsm", "27EQ", "Collector Details", "Collectee Details")>

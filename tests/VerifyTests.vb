@@ -5,8 +5,7 @@ Imports ExcelTestVB
 ' cells turn red and are listed; VerifySuccessfully is set only when nothing failed.
 Public Class VerifyTests
     Private Shared Function Verify(file As String, form As String) As Frm_ExcelUtility
-        Dim main As New Frm_ExcelUtility()
-        main.SendOption(MainProgramTests.Sample(file), form)
+        Dim main = MainProgramTests.Open(file, form)
         main.VerifyData_Brasatia_ETDS()
         Return main
     End Function

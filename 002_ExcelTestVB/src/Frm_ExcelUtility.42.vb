@@ -268,6 +268,7 @@ Partial Public Class Frm_ExcelUtility
             End If
 
             Dim Isactivate As Boolean = IsActivated
+            Generatefile(sender, e)
         End If
     End Sub
 

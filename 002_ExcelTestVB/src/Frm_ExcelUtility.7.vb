@@ -47,7 +47,7 @@ Partial Public Class Frm_ExcelUtility
 
             strOSDrive = SearchOSDrivePath()
             Dim strTemp111 As String = System.Environment.SystemDirectory
-            Dim root As String = System.IO.Path.GetPathRoot(strTemp111)
+            Dim root As String = System.IO.Path.GetPathRoot(strTemp111 & IO.Path.DirectorySeparatorChar)
             Dim StrOS = Strings.Left(root, 3)
             CreateLog("Step 1", "before RegistrationCheckWithDiffDrive -IsActivated :" & IsActivated, "Generatefile")
 

@@ -1,0 +1,45 @@
+Imports System.Reflection
+Imports ExcelTestVB
+
+' The return text file, written behind the licence check as a try would: the workbook is
+' verified, then GetTextdata writes the file that Generatefile would have saved.
+Public Class GenerateTests
+    Private Shared Function Generate(form As String) As String()
+        Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
+        main.VerifyData_Brasatia_ETDS()
+        Assert.True(main.LVErrorList.Items.Count = 0, String.Join(vbLf, main.LVErrorList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text & " " & i.SubItems(5).Text)))
+        GetType(Frm_ExcelUtility).GetMethod("getDeductorType", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(main, Nothing)
+        MdlMain.strRecYesNo = "No"
+        MdlMain.savewhere = Path.Combine(Path.GetTempPath(), "eTDS" & form & "-" & Guid.NewGuid().ToString("N") & ".txt")
+        Try
+            main.GetTextdata()
+            Return File.ReadAllLines(MdlMain.savewhere)
+        Finally
+            File.Delete(MdlMain.savewhere)
+        End Try
+    End Function
+
+    ' Header, batch, challan and deductee records: their counts and totals match the sheets.
+    <Theory>
+    <InlineData("24Q", 2, 7)>
+    <InlineData("26Q", 2, 10)>
+    <InlineData("27Q", 1, 10)>
+    <InlineData("27EQ", 1, 11)>
+    Public Sub TheFileHoldsTheSheetsChallansAndDeductees(form As String, deductees As Integer, taxColumn As Integer)
+        Dim records = Generate(form).Select(Function(l) l.Split("^"c)).ToList()
+        Dim challanTotal As Double = Val(MdlMain.sheetChallan.Cells(3, 8).DisplayText)
+        Dim deducteeTax As Double = Enumerable.Range(2, deductees).Sum(Function(r) Val(MdlMain.sheet.Cells(r, taxColumn).DisplayText))
+        Assert.Equal({"FH", "BH", "CD"}, records.Take(3).Select(Function(f) f(1)))
+        Assert.Equal(records.Count, CInt(records.Last()(0)))
+        Dim batch = records(1)
+        Assert.Equal(form, batch(4))
+        Assert.Equal("1", batch(3))
+        Assert.Equal(challanTotal, Val(batch(Array.IndexOf(batch, "N", 40) + 1)))
+        Dim challan = records(2)
+        Assert.True(deductees = CInt(challan(4)), String.Join(vbLf, records.Select(Function(f) String.Join("^", f))))
+        Assert.Equal(challanTotal, Val(challan(21)))
+        Dim deducteeRecords = records.Where(Function(f) f(1) = "DD").ToList()
+        Assert.Equal(deductees, deducteeRecords.Count)
+        Assert.Equal(deducteeTax, deducteeRecords.Sum(Function(f) Val(f(13))))
+    End Sub
+End Class
