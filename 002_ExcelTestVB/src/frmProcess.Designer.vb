@@ -35,7 +35,6 @@ Partial Class frmProcess
         '
         'Timer1
         '
-        Me.Timer1.Enabled = True
         Me.Timer1.Interval = 100
         '
         'frmProcess

@@ -200,8 +200,10 @@ Partial Module Mdl_ReportViewer
                                                                rw("BSRCodeChallan") = NullCheckString(rw("BSRCodeChallan"))
                                                            End Sub)
 
+                    ' The deductee takes its challan's deposit date: the blank text NullCheckString gives for
+                    ' a deductee that has none can't go into this Date column.
                     Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("DateoftaxdepositedChallan") = NullCheckString(rw("DateoftaxdepositedChallan"))
+                                                               rw("DateoftaxdepositedChallan") = chrow("DateoftaxdepositedChallan")
                                                            End Sub)
 
 
@@ -366,7 +368,8 @@ Partial Module Mdl_ReportViewer
                             SetbkmkValue(a(1), "")
                         End If
                     ElseIf a(0).ToString().ToLower() = "cstm_mobilenum".ToLower() Then
-                        SetbkmkValue(a(1), dsCompanyExt.Tables("mstCompanyext").Rows(0).Item("other2"))
+                        ' dsCompanyExt is never filled; the mobile number is the one the normal report prints.
+                        SetbkmkValue(a(1), MobileNo)
                     ElseIf a(0).ToString().ToLower() = "cstm_Panno".ToLower() Then
                         SetbkmkValue(a(1), mdl_ReportViewer.DS.Tables(2).Rows(0).Item("respan"))
                     End If
