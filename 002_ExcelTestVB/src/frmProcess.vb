@@ -22,8 +22,6 @@ Public Class frmProcess
         lblMessage.Text = message
         Try
             SyncLock oneAtATime
-                ' Started here, so that it ticks on the window's thread.
-                Timer1.Start()
                 If Not closeRequested Then MyBase.ShowDialog()
             End SyncLock
         Finally
@@ -38,6 +36,11 @@ Public Class frmProcess
     Public Sub closeForm()
         closeRequested = True
         gone.WaitOne(5000)
+    End Sub
+
+    ' Started once the window exists, so that it ticks on the window's thread.
+    Private Sub frmProcess_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Timer1.Start()
     End Sub
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
