@@ -4,7 +4,7 @@ Imports ExcelTestVB
 ' The return text file, written behind the licence check as a try would: the workbook is
 ' verified, then GetTextdata writes the file that Generatefile would have saved.
 Public Class GenerateTests
-    Private Shared Function Generate(form As String) As String()
+    Private Shared Function Generate(form As String, Optional keep As Boolean = False) As String()
         Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
         main.VerifyData_Brasatia_ETDS()
         Assert.True(main.LVErrorList.Items.Count = 0, String.Join(vbLf, main.LVErrorList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text & " " & i.SubItems(5).Text)))
@@ -15,7 +15,7 @@ Public Class GenerateTests
             main.GetTextdata()
             Return File.ReadAllLines(MdlMain.savewhere)
         Finally
-            File.Delete(MdlMain.savewhere)
+            If Not keep Then File.Delete(MdlMain.savewhere)
         End Try
     End Function
 
@@ -41,5 +41,25 @@ Public Class GenerateTests
         Dim deducteeRecords = records.Where(Function(f) f(1) = "DD").ToList()
         Assert.Equal(deductees, deducteeRecords.Count)
         Assert.Equal(deducteeTax, deducteeRecords.Sum(Function(f) Val(f(13))))
+    End Sub
+
+    ' Validate text file: the FVU utility (java and its jar, found through cmd's "where java" on
+    ' PATH) turns a readable return file into the .fvu, and Timer2 is set to offer the upload.
+    <Fact>
+    Public Sub ValidatingTheGeneratedFileWritesTheFvu()
+        Dim hostPrograms As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin", "host"))
+        Environment.SetEnvironmentVariable("PATH", hostPrograms & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Generate("26Q", keep:=True)
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        Try
+            GetType(Frm_ExcelUtility).GetMethod("ValidateTextFileToolStripMenuItem_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(main, {Nothing, EventArgs.Empty})
+            Assert.True(File.Exists(Path.ChangeExtension(MdlMain.savewhere, ".fvu")))
+            Assert.False(File.Exists(Path.ChangeExtension(MdlMain.savewhere, ".err")))
+            Assert.True(main.Timer2.Enabled)
+        Finally
+            For Each ext In {".txt", ".fvu", ".err"}
+                File.Delete(Path.ChangeExtension(MdlMain.savewhere, ext))
+            Next
+        End Try
     End Sub
 End Class

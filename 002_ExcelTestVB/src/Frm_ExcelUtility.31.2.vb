@@ -73,7 +73,7 @@ Partial Public Class Frm_ExcelUtility
         fname = Replace(TdsFilePath, "Settings", "Web-TDSADP.exe")
         ' This checks the utility derived from the settings folder. The process started later is
         ' always taken from Application.StartupPath, so both locations matter.
-        If System.IO.File.Exists(fname.Trim.ToUpper) = False Then
+        If System.IO.File.Exists(fname.Trim) = False Then
             MsgBox("Web-TDSADP file not found")
             Exit Sub
         End If

@@ -222,8 +222,8 @@ Module MdlMain
         Try
             StartWaiting("Validating...")
             Directory.SetCurrentDirectory(Application.StartupPath)
-            Dim errFilePath As String = TextFilepath.ToLower.Replace(".txt", ".err")
-            Dim FVUFilePath As String = TextFilepath.ToLower.Replace(".txt", ".fvu")
+            Dim errFilePath As String = Path.ChangeExtension(TextFilepath, ".err")
+            Dim FVUFilePath As String = Path.ChangeExtension(TextFilepath, ".fvu")
             Dim JavaPath As String = GetCommandOutputNew("cmd", "/c where java")
             CreateLog("JavaPath =" & JavaPath.ToString, "mdl_GlobalFunction", "ValidateFVU")
             If Not File.Exists(JavaPath) Then
