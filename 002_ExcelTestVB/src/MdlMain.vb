@@ -998,7 +998,7 @@ err:
                     If Not IO.File.Exists(Application.StartupPath & "\Direct.txt") Then
                         IO.File.Create(Application.StartupPath & "\Direct.txt")
                     End If
-                    Process.Start(Application.StartupPath & "\ExcelLiveupdate.exe")
+                    Process.Start(Path.Combine(Application.StartupPath, "ExcelLiveupdate.exe"))
                     IsStartLiveUpdate = True
                     Application.Exit()
                 End If
