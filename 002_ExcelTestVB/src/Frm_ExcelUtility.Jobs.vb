@@ -102,7 +102,7 @@ Partial Public Class Frm_ExcelUtility
             sheetChallan.Cells(r, 8 - shift).SetValue(challan.GetValue(1))
             sheetChallan.Cells(r, 10 - shift).SetValue(challan.GetValue(2))
             Dim paymentDate As String = Convert.ToString(challan.GetValue(3))
-            sheetChallan.Cells(r, 11 - shift).SetValue(If(IsDate(paymentDate), CDate(paymentDate).ToString("dd/MM/yyyy"), paymentDate))
+            sheetChallan.Cells(r, 11 - shift).SetValue(If(IsDate(paymentDate), CDate(paymentDate).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture), paymentDate))
             sheetChallan.Cells(r, 13 - shift).SetValue(challan.GetValue(4))
             r += 1
         Next

@@ -1,0 +1,74 @@
+Imports ExcelTestVB
+
+' The portal jobs against the PostActivity stand-in, which plays the portal from tests/data/portal
+' (TAN MUMS12345A, IT password Itd@2025: one company, two challans, one certificate).
+Public Class PortalTests
+    Private Const Tan As String = "MUMS12345A"
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("PORTAL_DATA", MainProgramTests.Sample("portal"))
+    End Sub
+
+    ' Frm_LoginCombo's import: GetUserDetails with the login the dialog gives, then FillDeductor.
+    <Fact>
+    Public Sub ImportsTheDeductorFromTheItPortal()
+        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
+        Dim obj As Object() = {Tan, "Itd@2025", New DataTable, ""}
+        Assert.True(portal.CallMethod("GetUserDetails", obj))
+        Using answers As New Dialogs()
+            main.FillDeductor(obj(2), "Itd@2025")
+            Assert.Equal({"File Imported Successfully."}, answers.Messages)
+        End Using
+        Assert.Equal(Tan, MdlMain.sheetDeductor.Cells(0, 1).DisplayText)
+        Assert.Equal("SUNRISE TEXTILES PRIVATE LIMITED", MdlMain.sheetDeductor.Cells(2, 1).DisplayText)
+        Assert.Equal("RAVI MEHTA", MdlMain.sheetDeductor.Cells(16, 1).DisplayText)
+        Assert.Equal("ABCPM1234K", MdlMain.sheetDeductor.Cells(16, 2).DisplayText)
+    End Sub
+
+    ' The challans ticked in Frm_ChallanDetails go by SendChallan below the last challan of the sheet.
+    <Fact>
+    Public Sub SendsTheSelectedChallansToTheChallanSheet()
+        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        Dim last As Integer = 3
+        While MdlMain.sheetChallan.Cells(last, 0).DisplayText.Trim <> ""
+            last += 1
+        End While
+        Dim list As New Frm_ChallanDetails()
+        Dim grid As DataGridView = list.dgvChallanList
+        grid.Rows.Add(True, 1, Tan, "2026-27", "", "", "07/05/2025", "STATE BANK OF INDIA", "194C", "0510308", "00123", 15000, 2500, "")
+        grid.Rows.Add(False, 2, Tan, "2026-27", "", "", "06/06/2025", "HDFC BANK", "194J", "6390009", "00456", 27500, 0, "")
+        list.Show()
+        list.btnSelectChallan.PerformClick()
+        main.SendChallan()
+        Assert.Equal("194C", MdlMain.sheetChallan.Cells(last, 1).DisplayText)
+        Assert.Equal("15000", MdlMain.sheetChallan.Cells(last, 2).DisplayText)
+        Assert.Equal("0510308", MdlMain.sheetChallan.Cells(last, 10).DisplayText)
+        Assert.Equal("07/05/2025", MdlMain.sheetChallan.Cells(last, 11).DisplayText)
+        Assert.Equal("00123", MdlMain.sheetChallan.Cells(last, 13).DisplayText)
+        Assert.Equal("", MdlMain.sheetChallan.Cells(last + 1, 0).DisplayText)
+    End Sub
+
+    ' FrmReceiptno's "Get ReceiptNo.": SignIn, getITR_ViewDataset, then the receipt of the quarter before.
+    <Fact>
+    Public Sub GetsTheEarlierReceiptNumberFromTheItPortal()
+        MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        mdlregistrationcheck.Global_FYear = 2025
+        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
+        Assert.True(portal.CallMethod("SignIn", New Object() {Tan, "Itd@2025", "", "", ""}))
+        Dim params As Object() = {Tan, "26", New DataSet, ""}
+        Assert.True(portal.CallMethod("getITR_ViewDataset", params))
+        Assert.Equal("123456789012345", New FrmReceiptno().GetReciptNo("Q1", params(2)))
+    End Sub
+
+    ' frm_RegisterDSC asks the plug-in for the token list as it loads; without a token it says so.
+    <Fact>
+    Public Sub DscRegistrationSaysThereIsNoToken()
+        mdlData.objPostActivity_IncomTax = New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
+        Using answers As New Dialogs(), dsc As New frm_RegisterDSC()
+            dsc.Show()
+            Application.DoEvents()
+            Assert.Equal({"No DSC token found. Insert the DSC token and try again."}, answers.Messages)
+        End Using
+    End Sub
+End Class
