@@ -71,4 +71,32 @@ Public Class PortalTests
             Assert.Equal({"No DSC token found. Insert the DSC token and try again."}, answers.Messages)
         End Using
     End Sub
+    ' frm_DepartmentLogin's Proceed with the captcha shown: TRACES SignIn, GetCertificateList, then
+    ' GetCertificateDetails for each PAN of the entries at the lower rate (reason A); FrmCertification shows them.
+    <Fact>
+    Public Sub DownloadsTheCertificatesFromTraces()
+        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        main.VerifyData_Brasatia_ETDS()
+        ' The first entry (PAN ABCPS1234K) as one deducted at the lower rate of a certificate.
+        MdlMain.DT_DeducteeDetails.Rows(0)("ReasonForNonDeduction") = "A"
+        MdlMain.Downloadcertificate = True
+        Dim login As New frm_DepartmentLogin()
+        login.BindCaptcha(True)
+        login.txtUID.Text = Tan
+        login.txtTAN.Text = Tan
+        login.txtPwd.Text = "Traces@2025"
+        login.txtCaptcha.Text = "K7QX2M"
+        Dim shown As DataTable = Nothing
+        Using answers As New Dialogs()
+            answers.Answer("FrmCertification", Sub(f)
+                                                   shown = CType(CType(f, FrmCertification).dgvCertificate.DataSource, DataView).ToTable()
+                                                   f.Close()
+                                               End Sub)
+            GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(login.btnProceed, {EventArgs.Empty})
+            Assert.Empty(answers.Messages)
+        End Using
+        Assert.True(login.IsLoggedIn)
+        Assert.Equal(1, shown.Rows.Count)
+        Assert.Equal("CERT0001", shown.Rows(0)("Certino"))
+    End Sub
 End Class

@@ -240,11 +240,11 @@ Public Class frm_DepartmentLogin
                     CertificateRow.ItemArray = CType(dtCertificate(0).ItemArray.Clone, Object())
                     ' The result table takes its columns from the first non-empty response. Later
                     ' rows are added by position, so every response must share that column order.
-                    If DTCertificate.Columns.Count = 0 Then
-                        DTCertificate = CType(dtCertificate.Copy, DataTable)
-                        DTCertificate.Rows.Clear()
+                    If MdlMain.DTCertificate.Columns.Count = 0 Then
+                        MdlMain.DTCertificate = CType(dtCertificate.Copy, DataTable)
+                        MdlMain.DTCertificate.Rows.Clear()
                     End If
-                    DTCertificate.Rows.Add(CertificateRow.ItemArray)
+                    MdlMain.DTCertificate.Rows.Add(CertificateRow.ItemArray)
                 End If
             End If
         Next
@@ -328,11 +328,11 @@ Public Class frm_DepartmentLogin
                         CertificateRow.ItemArray = CType(dtCertificate(0).ItemArray.Clone, Object())
                         ' The result table takes its columns from the first non-empty response.
                         ' Rows are added by position, so responses must share that column order.
-                        If DTCertificate.Columns.Count = 0 Then
-                            DTCertificate = CType(dtCertificate.Copy, DataTable)
-                            DTCertificate.Rows.Clear()
+                        If MdlMain.DTCertificate.Columns.Count = 0 Then
+                            MdlMain.DTCertificate = CType(dtCertificate.Copy, DataTable)
+                            MdlMain.DTCertificate.Rows.Clear()
                         End If
-                        DTCertificate.Rows.Add(CertificateRow.ItemArray)
+                        MdlMain.DTCertificate.Rows.Add(CertificateRow.ItemArray)
                     End If
                 End If
 
