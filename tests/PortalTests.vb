@@ -75,28 +75,51 @@ Public Class PortalTests
     ' GetCertificateDetails for each PAN of the entries at the lower rate (reason A); FrmCertification shows them.
     <Fact>
     Public Sub DownloadsTheCertificatesFromTraces()
+        Dim shown As DataTable = Nothing
+        Dim messages As List(Of String) = ProceedWithCertificates(True, "FrmCertification",
+            Sub(f) shown = CType(CType(f, FrmCertification).dgvCertificate.DataSource, DataView).ToTable())
+        Assert.Empty(messages)
+        Assert.Equal(1, shown.Rows.Count)
+        Assert.Equal("CERT0001", shown.Rows(0)("Certino"))
+    End Sub
+
+    ' Generation's certificate check (Downloadcertificate False): the entry at the lower rate carries no
+    ' certificate number, so Frm_CertifiacteErrorList lists it as an invalid certificate.
+    <Fact>
+    Public Sub CertificateCheckListsAnEntryTheCertificatesDoNotCover()
+        Dim listed As New List(Of String)
+        Dim messages As List(Of String) = ProceedWithCertificates(False, "Frm_CertifiacteErrorList",
+            Sub(f)
+                For Each item As ListViewItem In CType(f, Frm_CertifiacteErrorList).lvError.Items
+                    listed.Add(item.SubItems(1).Text & " " & item.SubItems(7).Text)
+                Next
+            End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"ABCPS1234K Invalid Certificate"}, listed)
+    End Sub
+
+    ' Verifies Regular26Q with its first entry (PAN ABCPS1234K) at the lower rate of a certificate, then
+    ' signs in to TRACES on frm_DepartmentLogin as a user would after typing the captcha shown; the form
+    ' the job shows is read and closed.
+    Private Function ProceedWithCertificates(download As Boolean, formName As String, read As Action(Of Form)) As List(Of String)
         Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
         main.VerifyData_Brasatia_ETDS()
-        ' The first entry (PAN ABCPS1234K) as one deducted at the lower rate of a certificate.
         MdlMain.DT_DeducteeDetails.Rows(0)("ReasonForNonDeduction") = "A"
-        MdlMain.Downloadcertificate = True
+        MdlMain.Downloadcertificate = download
         Dim login As New frm_DepartmentLogin()
         login.BindCaptcha(True)
         login.txtUID.Text = Tan
         login.txtTAN.Text = Tan
         login.txtPwd.Text = "Traces@2025"
         login.txtCaptcha.Text = "K7QX2M"
-        Dim shown As DataTable = Nothing
         Using answers As New Dialogs()
-            answers.Answer("FrmCertification", Sub(f)
-                                                   shown = CType(CType(f, FrmCertification).dgvCertificate.DataSource, DataView).ToTable()
-                                                   f.Close()
-                                               End Sub)
+            answers.Answer(formName, Sub(f)
+                                         read(f)
+                                         f.Close()
+                                     End Sub)
             GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(login.btnProceed, {EventArgs.Empty})
-            Assert.Empty(answers.Messages)
+            Assert.True(login.IsLoggedIn)
+            Return answers.Messages
         End Using
-        Assert.True(login.IsLoggedIn)
-        Assert.Equal(1, shown.Rows.Count)
-        Assert.Equal("CERT0001", shown.Rows(0)("Certino"))
-    End Sub
+    End Function
 End Class
