@@ -1,37 +1,59 @@
 Imports System.Reflection
+Imports ExcelTestVB
 
 ' Answers the windows a job opens while its modal loop runs, as a user would: a form named in
-' Answer gets its answer once it shows on top; a message box is recorded and closed with OK. Answers are
-' posted to the form, so a dialog they open runs in the job's own loop.
+' Answer gets its answer once it shows on top; a message box is recorded and closed with OK. A
+' timer of its own looks for them; each answer is posted to the window's thread, so a dialog it
+' opens runs in the job's own loop. The windows answered are disposed at the end: Mono would
+' otherwise dispose them on its finalizer thread, which crashes.
 Friend Class Dialogs
     Implements IDisposable
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly answers As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly answered As New HashSet(Of Form)
-    Private WithEvents ticker As New Timer With {.Interval = 200}
+    Private ReadOnly ticker As Threading.Timer
 
     Public Sub New()
-        ticker.Start()
+        ticker = New Threading.Timer(AddressOf Look, Nothing, 200, 200)
     End Sub
 
     Public Sub Answer(formName As String, act As Action(Of Form))
         answers(formName) = act
     End Sub
 
-    ' Only the window on top (the last one shown) is answered: the one a modal loop waits on.
-    Private Sub ticker_Tick(sender As Object, e As EventArgs) Handles ticker.Tick
-        Dim form As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
-        If form Is Nothing OrElse Not answered.Add(form) Then Exit Sub
-        If form.GetType().Name = "MessageBoxForm" Then
-            Messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)))
-            form.DialogResult = DialogResult.OK
-        ElseIf answers.ContainsKey(form.Name) Then
-            Dim act As Action(Of Form) = answers(form.Name)
-            form.BeginInvoke(Sub() act(form))
-        End If
+    ' Only the window on top (the last one shown, wait windows aside) is answered: the one a modal
+    ' loop waits on.
+    Private Sub Look(state As Object)
+        SyncLock answered
+            Dim form As Form
+            Try
+                form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso TypeOf f IsNot frmProcess)
+            Catch ex As InvalidOperationException
+                Exit Sub ' the list changed while read; next time
+            End Try
+            If form Is Nothing OrElse Not form.IsHandleCreated Then Exit Sub
+            Dim shownNow As Boolean = answered.Add(form)
+            Try
+                If form.GetType().Name = "MessageBoxForm" Then
+                    ' Closed again while it stays open: an OK given before its loop ran is lost.
+                    If shownNow Then Messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)))
+                    form.BeginInvoke(Sub() form.DialogResult = DialogResult.OK)
+                ElseIf shownNow AndAlso answers.ContainsKey(form.Name) Then
+                    Dim act As Action(Of Form) = answers(form.Name)
+                    form.BeginInvoke(Sub() act(form))
+                End If
+            Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
+                ' closed meanwhile
+            End Try
+        End SyncLock
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ticker.Dispose()
+        SyncLock answered
+            For Each form As Form In answered
+                form.Dispose()
+            Next
+        End SyncLock
     End Sub
 End Class

@@ -269,6 +269,10 @@ Partial Public Class Frm_ExcelUtility
 
     Private Sub BtnCertificateDetail_Click(sender As Object, e As EventArgs) Handles BtnCertificateDetail.Click
         Downloadcertificate = True
+        ' The TRACES login and its details form look the credentials up by these, as after the
+        ' challan import.
+        Global_TAN = sheetDeductor.Cells(0, 1).DisplayText
+        Global_TANNo = sheetDeductor.Cells(0, 1).DisplayText
         objfrm_DepartmentLogin = New frm_DepartmentLogin
         objfrm_DepartmentLogin.ShowDialog()
     End Sub

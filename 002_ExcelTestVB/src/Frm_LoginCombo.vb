@@ -337,6 +337,7 @@ L0:
                     End Try
                 End If
             End If
+            FinishWaiting()
         Catch ex As Exception
 
         End Try

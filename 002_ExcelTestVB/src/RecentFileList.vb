@@ -8,6 +8,7 @@ Public Class RecentFileList
         ' Cleared first so a reload never duplicates rows; an empty table leaves the list blank.
         LvwRecentFile.Items.Clear()
         Dim gstemppath As String = SearchOSDrivePath()
+        Glb_TDSType = MultiuserRegCheck(gstemppath)
         If Glb_TDSType = "MULTIUSER" Then
             dsget = GetDataSet("SELECT * FROM TDSRegularExcelDetail ", "TDSRegularExcelMain", gstemppath)
             If dsget.Tables(0).Rows.Count > 0 Then

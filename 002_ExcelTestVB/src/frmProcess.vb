@@ -1,16 +1,15 @@
 ''' <summary>
-''' The wait window that waitThreadSubPart shows on its own thread. Other threads only set
-''' fields here; the timer, running on the window's thread, shows the message and closes it.
-''' Mono draws every window through one X connection that is not safe for two threads drawing
-''' at once, so a wait window shows only after the one before it has gone, and closeForm
-''' returns once its window has gone.
+''' The wait window that waitThreadSubPart shows from a thread of its own. Other threads only set
+''' fields here; the timer shows the message and closes it. Mono's windowing is not safe with
+''' windows on two threads, so the window lives on the thread that made it (the caller's): the
+''' waiting thread hands it over there and waits, in the background, until it is gone.
 ''' </summary>
 Public Class frmProcess
     Public id As Integer = 0
     Public TIMERON As Boolean = True
     Private message As String = ""
     Private closeRequested As Boolean = False
-    Private Shared ReadOnly oneAtATime As New Object
+    Private ReadOnly home As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
     Private ReadOnly gone As New Threading.ManualResetEvent(False)
 
     Public Sub SetSimpleWait()
@@ -19,14 +18,23 @@ Public Class frmProcess
 
     Public Overloads Sub ShowDialog(ByVal message As String)
         Me.message = message
+        Threading.Thread.CurrentThread.IsBackground = True
+        home.Post(AddressOf Open, Nothing)
+        gone.WaitOne()
+    End Sub
+
+    Private Sub Open(state As Object)
         lblMessage.Text = message
-        Try
-            SyncLock oneAtATime
-                If Not closeRequested Then MyBase.ShowDialog()
-            End SyncLock
-        Finally
-            gone.Set()
-        End Try
+        If closeRequested Then
+            Finish()
+        Else
+            Show()
+        End If
+    End Sub
+
+    Private Sub Finish()
+        Dispose()
+        gone.Set()
     End Sub
 
     Public Sub UpdateValues(ByVal message As String)
@@ -35,7 +43,6 @@ Public Class frmProcess
 
     Public Sub closeForm()
         closeRequested = True
-        gone.WaitOne(5000)
     End Sub
 
     ' Started once the window exists, so that it ticks on the window's thread.
@@ -46,7 +53,7 @@ Public Class frmProcess
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         If closeRequested Then
             Timer1.Enabled = False
-            Me.Close()
+            Finish()
         ElseIf lblMessage.Text <> message Then
             lblMessage.Text = message
         End If

@@ -213,7 +213,7 @@ ErrHandler:
             fil.Dispose()
         End If
 
-        Return ""
+        Return Trim(str)
 ErrHandler:
         Return ""
     End Function
