@@ -3,6 +3,7 @@ Imports ExcelTestVB
 
 ' The main form's background checks through the program's own functions, against the stand-in
 ' server named as the proxy in Settings\proxySetting.xml. None reaches End or starts the updater.
+<Settled>
 Public Class BackgroundTests
     Private Shared ReadOnly ProxyFile As String = Path.Combine(Application.StartupPath, "Settings", "proxySetting.xml")
     Private Shared ReadOnly RegTD As String = Path.Combine(Path.GetDirectoryName(GetType(MdlMain).Assembly.Location), "Settings", "RegTD.enc")

@@ -4,6 +4,7 @@ Imports MySql.Data.MySqlClient
 
 ' The jobs on the host program's database (MULTIUSER, MariaDB with Database\schema.sql loaded):
 ' import a deductor from the software, TRACES credentials, recent files; and the web account file.
+<Settled>
 Public Class DatabaseTests
     Implements IDisposable
     Private ReadOnly install As New HostInstall()
@@ -199,7 +200,6 @@ Friend Class HostInstall
     Private ReadOnly keptDatabase As String = mdlData.DatabaseComp_Main
 
     Public Sub New()
-        Settle()
         File.WriteAllText(PathFile, settings & vbLf)
         For Each table As String In {"mstCompany", "MstCompanyExt", "DowloadedChallan", "TANRegistration", "TDSRegularExcelMain.TDSRegularExcelDetail"}
             Execute("DELETE FROM " & table)
@@ -238,15 +238,7 @@ Friend Class HostInstall
         Return result
     End Function
 
-    ' Lets Mono's finalizer free the fonts and windows earlier jobs left while nothing else draws:
-    ' run beside drawing, libgdiplus can free a font twice and crash.
-    Private Shared Sub Settle()
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Settle()
         If keptPathFile Is Nothing Then File.Delete(PathFile) Else File.WriteAllText(PathFile, keptPathFile)
         mdlregistrationcheck.Glb_TDSType = keptType
         mdlData.DatabaseComp_Main = keptDatabase

@@ -57,3 +57,30 @@ Friend Class Dialogs
         End SyncLock
     End Sub
 End Class
+
+' Each test of a class so marked runs as a job of the program does: on a thread whose posts go
+' to its own window loop (the WinForms context that the main form's loop installs; xunit's own
+' would run them on another thread). Before and after it, Mono's finalizer frees the fonts and
+' windows that earlier jobs left while nothing else draws: run beside drawing, libgdiplus can
+' free a font twice and crash the test host.
+<AttributeUsage(AttributeTargets.Class)>
+Friend Class SettledAttribute
+    Inherits Sdk.BeforeAfterTestAttribute
+    Private runnerContext As Threading.SynchronizationContext
+
+    Private Shared Sub Settle()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+    End Sub
+
+    Public Overrides Sub Before(methodUnderTest As MethodInfo)
+        Settle()
+        runnerContext = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+    End Sub
+
+    Public Overrides Sub After(methodUnderTest As MethodInfo)
+        Threading.SynchronizationContext.SetSynchronizationContext(runnerContext)
+        Settle()
+    End Sub
+End Class

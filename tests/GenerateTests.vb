@@ -3,6 +3,7 @@ Imports ExcelTestVB
 
 ' The return text file, written behind the licence check as a try would: the workbook is
 ' verified, then GetTextdata writes the file that Generatefile would have saved.
+<Settled>
 Public Class GenerateTests
     Private Shared Function Generate(form As String, Optional keep As Boolean = False) As String()
         Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)

@@ -2,6 +2,7 @@ Imports System.Reflection
 
 ' The updater's job without its kill loops: download a zip from the stand-in update site,
 ' check the archive and unpack it, through the updater's own Download, IsZipCorrepted and unpack.
+<Settled>
 Public Class LiveupdateTests
     <Fact>
     Public Sub DownloadsChecksAndUnpacksAnUpdateZip()

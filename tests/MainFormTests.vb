@@ -2,6 +2,7 @@ Imports System.Reflection
 Imports ExcelTestVB
 
 ' The main form's jobs on the workbook: the error list, search and filter, save.
+<Settled>
 Public Class MainFormTests
     ' Raises a handler as a click would; a Nothing sender is how the program calls save without
     ' its confirmation message.

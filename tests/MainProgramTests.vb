@@ -5,6 +5,7 @@ Imports ExcelTestVB
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' The start of the main program: on a workbook with a form type, and without arguments.
+<Settled>
 Public Class MainProgramTests
     Friend Shared Function Sample(name As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)

@@ -2,6 +2,7 @@ Imports ExcelTestVB
 
 ' The portal jobs against the PostActivity stand-in, which plays the portal from tests/data/portal
 ' (TAN MUMS12345A, IT password Itd@2025: one company, two challans, one certificate).
+<Settled>
 Public Class PortalTests
     Private Const Tan As String = "MUMS12345A"
 

@@ -3,6 +3,7 @@ Imports ExcelTestVB
 
 ' Verify data: every check the program holds for the form type runs over the sheets; failing
 ' cells turn red and are listed; VerifySuccessfully is set only when nothing failed.
+<Settled>
 Public Class VerifyTests
     Private Shared Function Verify(file As String, form As String) As Frm_ExcelUtility
         Dim main = MainProgramTests.Open(file, form)

@@ -3,6 +3,7 @@ Imports ExcelTestVB
 
 ' View Return: the workbook is verified, and its deductor, challans and deductees are written into
 ' the return report, an RTF under TDS_Report that is then handed to the system's program for .rtf.
+<Settled>
 Public Class ViewReturnTests
     ' Clicks View Return as the menu does and returns the report's text. Mono opens no document
     ' with the system's program, so the program then says it could not open the report: that
