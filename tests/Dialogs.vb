@@ -2,13 +2,15 @@ Imports System.Reflection
 Imports ExcelTestVB
 
 ' Answers the windows a job opens while its modal loop runs, as a user would: a form named in
-' Answer gets its answer once it shows on top; a message box is recorded and closed with OK. A
+' Answer gets its answer once it shows on top; a message box is recorded and closed with OK (or
+' MessageAnswer). A
 ' timer of its own looks for them; each answer is posted to the window's thread, so a dialog it
 ' opens runs in the job's own loop. The windows answered are disposed at the end: Mono would
 ' otherwise dispose them on its finalizer thread, which crashes.
 Friend Class Dialogs
     Implements IDisposable
     Public ReadOnly Messages As New List(Of String)
+    Public MessageAnswer As DialogResult = DialogResult.OK
     Private ReadOnly answers As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly answered As New HashSet(Of Form)
     Private ReadOnly ticker As Threading.Timer
@@ -37,7 +39,7 @@ Friend Class Dialogs
                 If form.GetType().Name = "MessageBoxForm" Then
                     ' Closed again while it stays open: an OK given before its loop ran is lost.
                     If shownNow Then Messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)))
-                    form.BeginInvoke(Sub() form.DialogResult = DialogResult.OK)
+                    form.BeginInvoke(Sub() form.DialogResult = MessageAnswer)
                 ElseIf shownNow AndAlso answers.ContainsKey(form.Name) Then
                     Dim act As Action(Of Form) = answers(form.Name)
                     form.BeginInvoke(Sub() act(form))

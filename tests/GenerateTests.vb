@@ -4,7 +4,7 @@ Imports ExcelTestVB
 ' The return text file, written behind the licence check as a try would: the workbook is
 ' verified, then GetTextdata writes the file that Generatefile would have saved.
 Public Class GenerateTests
-    Private Shared Function Generate(form As String, Optional keep As Boolean = False) As String()
+    Friend Shared Function Generate(form As String, Optional keep As Boolean = False) As String()
         Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
         main.VerifyData_Brasatia_ETDS()
         Assert.True(main.LVErrorList.Items.Count = 0, String.Join(vbLf, main.LVErrorList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text & " " & i.SubItems(5).Text)))

@@ -122,7 +122,7 @@ Module FVU_Upload
     ''' <remarks></remarks>
     Public Sub FillCompany(ByVal Itdpwd As String, ByVal TdsFilePath As String)
         Try
-            Global.ExcelTestVB.MdlMain.workbook = Frm_ExcelUtility.SpreadsheetControl1.Document
+            Global.ExcelTestVB.MdlMain.workbook = obj_FrmMain.SpreadsheetControl1.Document
             workbook.BeginUpdate()
             Dim query As String = ""
             Dim Ds As New DataSet

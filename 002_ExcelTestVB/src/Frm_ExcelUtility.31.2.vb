@@ -537,9 +537,8 @@ Partial Public Class Frm_ExcelUtility
 
                 End If
                 ' From here TdsFilePath is the utility's folder, not the settings folder:
-                ' "C:\App\Web-TDSADP.exe" becomes "C:\App". fname was built with this exact
-                ' spelling, so the case-sensitive Replace matches.
-                TdsFilePath = Replace(fname, "\Web-TDSADP.exe", "")
+                ' "C:\App\Web-TDSADP.exe" becomes "C:\App", whichever separator the path uses.
+                TdsFilePath = IO.Path.GetDirectoryName(fname)
                 CreateLog("Step 5", "TDSADPFile", "Glb_TDSType :" & Glb_TDSType)
                 CreateLog("Step 6", "TDSADPFile", "Activation file path :" & activationFilePath)
                 ' The key is masked in the log. The argument list logged here has extra leading
@@ -552,12 +551,12 @@ Partial Public Class Frm_ExcelUtility
                 ' With webapp.ini present, the utility starts with no arguments, so the key,
                 ' return file and folder found above are not passed.
                 If System.IO.File.Exists(Application.StartupPath & "\" & "webapp.ini") = True Then
-                    pr.FileName = Application.StartupPath & "\Web-TDSADP.exe"
+                    pr.FileName = IO.Path.Combine(Application.StartupPath, "Web-TDSADP.exe")
                     pr.WindowStyle = ProcessWindowStyle.Normal
                     Process.Start(pr)
                 Else
                     CreateLog("Step 11", "TDSADPFile", "SaveFileName:" & scdFilePath.ToString)
-                    pr.FileName = Application.StartupPath & "\Web-TDSADP.exe"
+                    pr.FileName = IO.Path.Combine(Application.StartupPath, "Web-TDSADP.exe")
                     ' Each value is quoted so a path with spaces stays one argument. Key ABC, file
                     ' C:\My Data\R1.txt and folder C:\App give "ABC" "C:\My Data\R1.txt" "C:\App".
                     ' A value containing a double quote would split the arguments differently.

@@ -304,10 +304,13 @@ Partial Public Class Frm_ExcelUtility
 
     ''' <summary>
     ''' After the FVU run: a .fvu next to the text file goes on to the upload, an .err is reported.
+    ''' The upload signs in with the return's TAN and files it for the return's year.
     ''' </summary>
     Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
         Timer2.Enabled = False
         If File.Exists(Replace(savewhere, ".txt", ".fvu")) Then
+            Global_TANNo = sheetDeductor.Cells(0, 1).DisplayText
+            Global_FYear = Val(AccYear)
             FVU_Upload.UploadFinal(savewhere)
         ElseIf File.Exists(Replace(savewhere, ".txt", ".err")) Then
             MessageBox.Show("The file validation utility found errors; see " & Replace(savewhere, ".txt", ".err"), "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information)

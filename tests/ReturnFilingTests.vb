@@ -1,0 +1,112 @@
+Imports System.Reflection
+Imports ExcelTestVB
+
+' The steps around the generated text file on the host install (HostInstall): the CSI file and the
+' upload with e-verification through the portal stand-in (tests/data/portal, TAN MUMS12345A), and
+' Web-TDSADP. Generation's licence check refuses here; these start behind it, as a try would, with
+' the mode it reads from the install (MULTIUSER).
+Public Class ReturnFilingTests
+    Implements IDisposable
+    Private Const Tan As String = "MUMS12345A"
+    Private ReadOnly install As New HostInstall()
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "filing-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("PORTAL_DATA", MainProgramTests.Sample("portal"))
+        Directory.CreateDirectory(folder)
+        mdlregistrationcheck.Glb_TDSType = mdlregistrationcheck.MultiuserRegCheck(MdlMain.SearchOSDrivePath())
+        mdlData.DatabaseComp_Main = "TDSMain"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        install.Dispose()
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Shared Sub Click(target As Object, handler As String)
+        target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {target, EventArgs.Empty})
+    End Sub
+
+    Private Shared Sub Press(form As Form, button As String)
+        CType(form.Controls.Find(button, True)(0), Button).PerformClick()
+    End Sub
+
+    ' Generation's CSI step without csiconfig.txt: frmcsidate, "From Income Tax Portal", signs in
+    ' with the ITD password stored for the TAN and downloads TDSCSI.csi into the text file's folder.
+    <Fact>
+    Public Sub TheCsiFileComesFromTheItPortal()
+        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
+        MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+        mdlData.TANNoForCSI = MdlMain.sheetDeductor.Cells(0, 1).DisplayText
+        mdlData.TDSCSIFile = folder
+        Using dialogs As New Dialogs(), csi As New frmcsidate()
+            dialogs.Answer("frmcsidate", Sub(f) Press(f, "OKButton"))
+            csi.ShowDialog()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.True(mdlData.IsCSINeeded)
+        Assert.Equal(File.ReadAllText(MainProgramTests.Sample(Path.Combine("portal", "DownloadCSI_" & Tan & ".csi"))), File.ReadAllText(Path.Combine(folder, "TDSCSI.csi")))
+    End Sub
+
+    ' After validation Timer2 offers the upload: the .fvu is zipped, FrmFVU_Uplaod shows the
+    ' return's form and quarter, the portal takes the zip and gives its acknowledgement, and the
+    ' e-verification by DSC stops at the token the stand-in does not have.
+    <Fact>
+    Public Sub TheValidatedReturnIsUploadedAndStopsAtTheDscToken()
+        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+        MdlMain.savewhere = Path.Combine(folder, "eTDS26.txt")
+        File.WriteAllText(MdlMain.savewhere, "1^FH^NS1^R^...")
+        File.WriteAllText(Path.Combine(folder, "eTDS26.fvu"), "validated")
+        Dim options As String = "", ackId As String = ""
+        Using dialogs As New Dialogs()
+            dialogs.MessageAnswer = DialogResult.Yes
+            dialogs.Answer("FrmFVU_Uplaod", Sub(f)
+                                                Dim upload = CType(f, FrmFVU_Uplaod)
+                                                options = upload.cmbForm.Text & " " & upload.cmbQtr.Text & " " & upload.cmbFiling.Text & " " & upload.txtZipFile.Text
+                                                upload.Button1.PerformClick()
+                                            End Sub)
+            dialogs.Answer("frm_EVerifyOption", Sub(f) Press(f, "button1"))
+            dialogs.Answer("frm_RegisterDSC", Sub(f)
+                                                  ackId = CType(f, frm_RegisterDSC).DSCId
+                                                  f.Close()
+                                              End Sub)
+            Click(main, "Timer2_Tick")
+            Assert.Equal({"Do you want to upload FVU file to portal? ", "No DSC token found. Insert the DSC token and try again."}, dialogs.Messages)
+        End Using
+        Assert.Equal("26Q Q1 Regular " & folder & "\eTDS26.zip", options)
+        Assert.Equal("ACK260000012345", ackId)
+        Assert.True(File.Exists(Path.Combine(folder, "eTDS26.zip")))
+        main.Dispose()
+    End Sub
+
+    ' ADP on the generated text file: the install's Web-TDSADP.exe is checked, and the copy beside
+    ' the program is started with the key, the text file and the install folder. No licence file
+    ' exists and this machine is a client of the server 127.0.0.1, so the key is the empty CDKey
+    ' of userdata.
+    <Fact>
+    Public Sub AdpStartsWebTdsAdpOnTheTextFile()
+        Dim host As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin", "host", "Web-TDSADP.exe"))
+        Dim installFolder As String = Path.GetDirectoryName(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings"))
+        Dim copies As String() = {Path.Combine(installFolder, "Web-TDSADP.exe"), Path.Combine(Application.StartupPath, "Web-TDSADP.exe")}
+        Dim log As String = Path.Combine(Application.StartupPath, "HostPrograms.log")
+        GenerateTests.Generate("26Q", keep:=True)
+        Try
+            For Each copy As String In copies
+                File.Copy(host, copy, True)
+            Next
+            Click(MdlMain.obj_FrmMain, "ADPToolStripMenuItem_Click")
+            For attempt As Integer = 1 To 60
+                If File.Exists(log) Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.Equal("web-tdsadp  " & MdlMain.savewhere & " " & installFolder, File.ReadAllLines(log).Single().Substring(20))
+        Finally
+            For Each created As String In copies.Concat({log, MdlMain.savewhere})
+                File.Delete(created)
+            Next
+        End Try
+    End Sub
+End Class
