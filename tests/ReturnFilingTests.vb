@@ -49,20 +49,29 @@ Public Class ReturnFilingTests
         Assert.Equal(File.ReadAllText(MainProgramTests.Sample(Path.Combine("portal", "DownloadCSI_" & Tan & ".csi"))), File.ReadAllText(Path.Combine(folder, "TDSCSI.csi")))
     End Sub
 
+    ' Opens the form's sample as the portal's deductor, puts the validated return (text file and
+    ' .fvu) in the folder and lets Timer2 hand it on; the upload is agreed to and FrmFVU_Uplaod's
+    ' Upload pressed.
+    Private Function ValidatedReturn(form As String, dialogs As Dialogs) As Frm_ExcelUtility
+        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
+        Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
+        MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+        MdlMain.savewhere = Path.Combine(folder, "eTDS.txt")
+        File.WriteAllText(MdlMain.savewhere, "1^FH^NS1^R^...")
+        File.WriteAllText(Path.Combine(folder, "eTDS.fvu"), "validated")
+        dialogs.MessageAnswer = DialogResult.Yes
+        dialogs.Answer("FrmFVU_Uplaod", Sub(f) CType(f, FrmFVU_Uplaod).Button1.PerformClick())
+        Return main
+    End Function
+
     ' After validation Timer2 offers the upload: the .fvu is zipped, FrmFVU_Uplaod shows the
     ' return's form and quarter, the portal takes the zip and gives its acknowledgement, and the
     ' e-verification by DSC stops at the token the stand-in does not have.
     <Fact>
     Public Sub TheValidatedReturnIsUploadedAndStopsAtTheDscToken()
-        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
-        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
-        MdlMain.savewhere = Path.Combine(folder, "eTDS26.txt")
-        File.WriteAllText(MdlMain.savewhere, "1^FH^NS1^R^...")
-        File.WriteAllText(Path.Combine(folder, "eTDS26.fvu"), "validated")
         Dim options As String = "", ackId As String = ""
         Using dialogs As New Dialogs()
-            dialogs.MessageAnswer = DialogResult.Yes
+            Dim main = ValidatedReturn("26Q", dialogs)
             dialogs.Answer("FrmFVU_Uplaod", Sub(f)
                                                 Dim upload = CType(f, FrmFVU_Uplaod)
                                                 options = upload.cmbForm.Text & " " & upload.cmbQtr.Text & " " & upload.cmbFiling.Text & " " & upload.txtZipFile.Text
@@ -75,11 +84,23 @@ Public Class ReturnFilingTests
                                               End Sub)
             Click(main, "Timer2_Tick")
             Assert.Equal({"Do you want to upload FVU file to portal? ", "No DSC token found. Insert the DSC token and try again."}, dialogs.Messages)
+            main.Dispose()
         End Using
-        Assert.Equal("26Q Q1 Regular " & folder & "\eTDS26.zip", options)
+        Assert.Equal("26Q Q1 Regular " & folder & "\eTDS.zip", options)
         Assert.Equal("ACK260000012345", ackId)
-        Assert.True(File.Exists(Path.Combine(folder, "eTDS26.zip")))
-        main.Dispose()
+        Assert.True(File.Exists(Path.Combine(folder, "eTDS.zip")))
+    End Sub
+
+    ' The portal's filing list decides: a return it already holds as accepted for the TAN, form,
+    ' year and quarter is not uploaded again.
+    <Fact>
+    Public Sub AReturnThePortalAlreadyHoldsIsNotUploadedAgain()
+        Using dialogs As New Dialogs()
+            Dim main = ValidatedReturn("27Q", dialogs)
+            Click(main, "Timer2_Tick")
+            Assert.Equal({"Do you want to upload FVU file to portal? ", "Already Uploaded. Ack No : ACK260000067890 On 2025-07-20."}, dialogs.Messages)
+            main.Dispose()
+        End Using
     End Sub
 
     ' ADP on the generated text file: the install's Web-TDSADP.exe is checked, and the copy beside
