@@ -3,10 +3,9 @@ Imports ExcelTestVB
 
 ' Answers the windows a job opens while its modal loop runs, as a user would: a form named in
 ' Answer gets its answer once it shows on top; a message box is recorded and closed with OK (or
-' MessageAnswer). A
-' timer of its own looks for them; each answer is posted to the window's thread, so a dialog it
-' opens runs in the job's own loop. The windows answered are disposed at the end: Mono would
-' otherwise dispose them on its finalizer thread, which crashes.
+' MessageAnswer). A timer of its own looks for them; each answer is posted to the window's
+' thread, so a dialog it opens runs in the job's own loop. The windows answered are disposed at
+' the end: Mono would otherwise dispose them on its finalizer thread, which crashes.
 Friend Class Dialogs
     Implements IDisposable
     Public ReadOnly Messages As New List(Of String)

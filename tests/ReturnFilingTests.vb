@@ -5,6 +5,7 @@ Imports ExcelTestVB
 ' upload with e-verification through the portal stand-in (tests/data/portal, TAN MUMS12345A), and
 ' Web-TDSADP. Generation's licence check refuses here; these start behind it, as a try would, with
 ' the mode it reads from the install (MULTIUSER).
+<Settled>
 Public Class ReturnFilingTests
     Implements IDisposable
     Private Const Tan As String = "MUMS12345A"
