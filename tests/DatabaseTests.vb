@@ -12,11 +12,11 @@ Public Class DatabaseTests
         install.Dispose()
     End Sub
 
-    Private Shared Sub Click(target As Object, handler As String)
+    Friend Shared Sub Click(target As Object, handler As String)
         target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, {target, EventArgs.Empty})
     End Sub
 
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
+    Friend Shared Function Find(Of T As Control)(form As Form, name As String) As T
         Return CType(form.Controls.Find(name, True)(0), T)
     End Function
 
@@ -189,11 +189,14 @@ End Class
 
 ' The host program's MULTIUSER install as the database jobs find it: the path file at the root of
 ' the system drive (kept aside and put back afterwards) names the Settings folder shipped beside
-' the program, whose Config\config.xml names the server; the jobs' tables start empty.
+' the program, whose Config\config.xml names the server; the calls that name no folder read the
+' server from Config\config.xml beside the running program, put there meanwhile; the jobs' tables
+' start empty.
 Friend Class HostInstall
     Implements IDisposable
     Private Shared ReadOnly PathFile As String = Path.Combine(Path.GetPathRoot(Environment.SystemDirectory & Path.DirectorySeparatorChar), "TdsPath.txt")
     Private ReadOnly settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings")
+    Private ReadOnly programConfig As String = Path.Combine(Application.StartupPath, "Config", "config.xml")
     Private ReadOnly keptPathFile As String = If(File.Exists(PathFile), File.ReadAllText(PathFile), Nothing)
     Private ReadOnly keptType As String = mdlregistrationcheck.Glb_TDSType
     Private ReadOnly keptDatabase As String = mdlData.DatabaseComp_Main
@@ -201,6 +204,8 @@ Friend Class HostInstall
     Public Sub New()
         Settle()
         File.WriteAllText(PathFile, settings & vbLf)
+        Directory.CreateDirectory(Path.GetDirectoryName(programConfig))
+        File.Copy(Path.Combine(settings, "..", "Config", "config.xml"), programConfig, True)
         For Each table As String In {"mstCompany", "MstCompanyExt", "DowloadedChallan", "TANRegistration", "TDSRegularExcelMain.TDSRegularExcelDetail"}
             Execute("DELETE FROM " & table)
         Next
@@ -248,6 +253,7 @@ Friend Class HostInstall
     Public Sub Dispose() Implements IDisposable.Dispose
         Settle()
         If keptPathFile Is Nothing Then File.Delete(PathFile) Else File.WriteAllText(PathFile, keptPathFile)
+        File.Delete(programConfig)
         mdlregistrationcheck.Glb_TDSType = keptType
         mdlData.DatabaseComp_Main = keptDatabase
     End Sub

@@ -9,21 +9,29 @@ Public Class PortalTests
         Environment.SetEnvironmentVariable("PORTAL_DATA", MainProgramTests.Sample("portal"))
     End Sub
 
-    ' Frm_LoginCombo's import: GetUserDetails with the login the dialog gives, then FillDeductor.
+    ' Frm_LoginCombo's "Import from IT Dept Portal": the login the user gives goes to GetUserDetails, and
+    ' FillDeductor fills the Deductor sheet of the open workbook and stores the company in mstCompany.
     <Fact>
     Public Sub ImportsTheDeductorFromTheItPortal()
-        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
-        Dim obj As Object() = {Tan, "Itd@2025", New DataTable, ""}
-        Assert.True(portal.CallMethod("GetUserDetails", obj))
-        Using answers As New Dialogs()
-            main.FillDeductor(obj(2), "Itd@2025")
-            Assert.Equal({"File Imported Successfully."}, answers.Messages)
+        Using install As New HostInstall()
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            Using answers As New Dialogs()
+                answers.Answer("Frm_LoginCombo", Sub(f) DatabaseTests.Find(Of Button)(f, "BtnImportfromITPortal").PerformClick())
+                answers.Answer("frm_ITLoginDetail", Sub(f)
+                                                        DatabaseTests.Find(Of TextBox)(f, "txtUserid").Text = Tan
+                                                        DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
+                                                        DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
+                                                    End Sub)
+                DatabaseTests.Click(main, "BtnImportDeductor_Click")
+                Assert.Equal({"File Imported Successfully."}, answers.Messages)
+            End Using
+            Assert.Equal({Tan, "SUNRISE TEXTILES PRIVATE LIMITED", "RAVI MEHTA", "ABCPM1234K"},
+                         {MdlMain.sheetDeductor.Cells(0, 1), MdlMain.sheetDeductor.Cells(2, 1), MdlMain.sheetDeductor.Cells(16, 1), MdlMain.sheetDeductor.Cells(16, 2)}.Select(Function(c) c.DisplayText))
+            Assert.Equal({"SUNRISE TEXTILES PRIVATE LIMITED MUMS12345A AAACS1234F RAVI MEHTA ABCPM1234K Itd@2025"},
+                         install.Rows("SELECT OrgName, TANNo, PANNo, RespName, ResPan, ITDPassword FROM mstCompany"))
+            MdlMain.Obj_Frm_ExcelUtility.Dispose()
+            main.Dispose()
         End Using
-        Assert.Equal(Tan, MdlMain.sheetDeductor.Cells(0, 1).DisplayText)
-        Assert.Equal("SUNRISE TEXTILES PRIVATE LIMITED", MdlMain.sheetDeductor.Cells(2, 1).DisplayText)
-        Assert.Equal("RAVI MEHTA", MdlMain.sheetDeductor.Cells(16, 1).DisplayText)
-        Assert.Equal("ABCPM1234K", MdlMain.sheetDeductor.Cells(16, 2).DisplayText)
     End Sub
 
     ' The challans ticked in Frm_ChallanDetails go by SendChallan below the last challan of the sheet.
