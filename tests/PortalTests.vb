@@ -34,27 +34,38 @@ Public Class PortalTests
         End Using
     End Sub
 
-    ' The challans ticked in Frm_ChallanDetails go by SendChallan below the last challan of the sheet.
+    ' Import Challan from ITD on a fresh start (no year yet): with the ITD password stored for the
+    ' sheet's TAN, the portal's challans of the year are stored in DowloadedChallan and listed; the
+    ' one ticked goes by SendChallan below the last challan of the Challan Details sheet.
     <Fact>
-    Public Sub SendsTheSelectedChallansToTheChallanSheet()
-        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        Dim last As Integer = 3
-        While MdlMain.sheetChallan.Cells(last, 0).DisplayText.Trim <> ""
-            last += 1
-        End While
-        Dim list As New Frm_ChallanDetails()
-        Dim grid As DataGridView = list.dgvChallanList
-        grid.Rows.Add(True, 1, Tan, "2026-27", "", "", "07/05/2025", "STATE BANK OF INDIA", "194C", "0510308", "00123", 15000, 2500, "")
-        grid.Rows.Add(False, 2, Tan, "2026-27", "", "", "06/06/2025", "HDFC BANK", "194J", "6390009", "00456", 27500, 0, "")
-        list.Show()
-        list.btnSelectChallan.PerformClick()
-        main.SendChallan()
-        Assert.Equal("194C", MdlMain.sheetChallan.Cells(last, 1).DisplayText)
-        Assert.Equal("15000", MdlMain.sheetChallan.Cells(last, 2).DisplayText)
-        Assert.Equal("0510308", MdlMain.sheetChallan.Cells(last, 10).DisplayText)
-        Assert.Equal("07/05/2025", MdlMain.sheetChallan.Cells(last, 11).DisplayText)
-        Assert.Equal("00123", MdlMain.sheetChallan.Cells(last, 13).DisplayText)
-        Assert.Equal("", MdlMain.sheetChallan.Cells(last + 1, 0).DisplayText)
+    Public Sub ImportsTheChallansFromTheItPortal()
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            mdlregistrationcheck.Global_FYear = 0
+            Dim last As Integer = 3
+            While MdlMain.sheetChallan.Cells(last, 0).DisplayText.Trim <> ""
+                last += 1
+            End While
+            Dim listed As New List(Of String)
+            Using answers As New Dialogs()
+                answers.Answer("Frm_ChallanDetails", Sub(f)
+                                                         Dim grid = DatabaseTests.Find(Of DataGridView)(f, "dgvChallanList")
+                                                         listed.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", {6, 8, 9, 10, 11}.Select(Function(c) r.Cells(c).Value))))
+                                                         grid.Rows(0).Cells(0).Value = True
+                                                         DatabaseTests.Find(Of Button)(f, "btnSelectChallan").PerformClick()
+                                                     End Sub)
+                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"07-May-2025 194C 0510308 00123 15000", "06-Jun-2025 194J 6390009 00456 27500"}, listed)
+            Assert.Equal({"MUMS12345A 2025-26 05103080705202500123 20250507 510308 123 15000", "MUMS12345A 2025-26 63900090606202500456 20250606 6390009 456 27500"},
+                         install.Rows("SELECT Tanno, FinancialYear, cin, DateofPayment, BSRcode, ChallanNumber, Amount FROM DowloadedChallan ORDER BY DateofPayment"))
+            Assert.Equal({"194C", "15000", "0510308", "07/05/2025", "00123", ""},
+                         {1, 2, 10, 11, 13}.Select(Function(c) MdlMain.sheetChallan.Cells(last, c).DisplayText).Append(MdlMain.sheetChallan.Cells(last + 1, 0).DisplayText))
+            main.Dispose()
+        End Using
     End Sub
 
     ' FrmReceiptno's "Get ReceiptNo.": SignIn, getITR_ViewDataset, then the receipt of the quarter before.

@@ -15,15 +15,6 @@ Partial Public Class Frm_ExcelUtility
 
     Private Sub BtnImportChallanfromITPortal_Click(sender As Object, e As EventArgs) Handles BtnImportChallanfromITPortal.Click
         Obj_ChallanDetails = New Frm_ChallanDetails
-        ' Example: Global_FYear 2024 gives 1 Apr 2024 to 30 Apr 2025, the full year plus the
-        ' following April.
-        Dim FirstDate As New Date(Global_FYear, 4, 1)
-        Dim LastDate As New Date(Global_FYear + 1, 4, 30)
-
-        Obj_ChallanDetails.SendOption((FirstDate), (LastDate))
-
-        ' The range passed to SendOption was built from Global_FYear as it stood before this
-        ' block, so the year read from the sheet here drives only the listing and the message.
         If FormName = "24Q" Then
             ' The year cell is row 30 for 24Q, row 29 for 26Q and row 28 otherwise. Val of the
             ' first four characters turns "2024-25" into 2024, and non-numeric text into 0.
@@ -33,6 +24,12 @@ Partial Public Class Frm_ExcelUtility
         Else
             Global_FYear = Val(Microsoft.VisualBasic.Left(sheetDeductor.Cells.Item(28, 1).DisplayText.ToString(), 4))
         End If
+        ' Example: Global_FYear 2024 gives 1 Apr 2024 to 30 Apr 2025, the full year plus the
+        ' following April.
+        Dim FirstDate As New Date(Global_FYear, 4, 1)
+        Dim LastDate As New Date(Global_FYear + 1, 4, 30)
+
+        Obj_ChallanDetails.SendOption((FirstDate), (LastDate))
         Global_TAN = sheetDeductor.Cells.Item(0, 1).DisplayText
         Global_TANNo = sheetDeductor.Cells.Item(0, 1).DisplayText
         ospath = SearchOSDrivePath()
