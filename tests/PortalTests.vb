@@ -68,6 +68,39 @@ Public Class PortalTests
         End Using
     End Sub
 
+    ' Frm_ChallanDetails's "Update Unconsumed Challan" (btn_update) while not signed in to TRACES:
+    ' frm_DepartmentLogin signs in with the TRACES login stored for the TAN and the captcha typed,
+    ' and Get_UnconsumedChallanDetail's balances are written to DowloadedChallan.UnconsumedAmt. The
+    ' sign-in checks no certificates, though the verified workbook has an entry at the lower rate.
+    <Fact>
+    Public Sub UpdatesTheUnconsumedBalancesFromTraces()
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO TANRegistration (strUserName, strPassword, tanregno) VALUES (@p0, 'Traces@2025', @p0)", Tan)
+            install.Execute("INSERT INTO DowloadedChallan (SerialNo, Tanno, FinancialYear, cin, DateofPayment, BSRcode, ChallanNumber, Amount, UnconsumedAmt) VALUES " &
+                            "(1, @p0, '2025-26', '05103080705202500123', 20250507, 510308, 123, 15000, 15000), (2, @p0, '2025-26', '63900090606202500456', 20250606, 6390009, 456, 27500, 27500)", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            main.VerifyData_Brasatia_ETDS()
+            MdlMain.DT_DeducteeDetails.Rows(0)("ReasonForNonDeduction") = "A"
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            Dim signOut As New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "testRequest.TracesNewSite", "TDS")
+            signOut.CallMethod("SignIn", {Tan, "", "", ""})
+            Using answers As New Dialogs()
+                answers.Answer("Frm_ChallanDetails", Sub(f)
+                                                         DatabaseTests.Click(f, "btn_update_Click")
+                                                         f.Close()
+                                                     End Sub)
+                answers.Answer("frm_DepartmentLogin", Sub(f)
+                                                          DatabaseTests.Find(Of TextBox)(f, "txtCaptcha").Text = "K7QX2M"
+                                                          DatabaseTests.Find(Of Button)(f, "btnProceed").PerformClick()
+                                                      End Sub)
+                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"123 2500", "456 0"}, install.Rows("SELECT ChallanNumber, UnconsumedAmt FROM DowloadedChallan ORDER BY ChallanNumber"))
+            main.Dispose()
+        End Using
+    End Sub
+
     ' FrmReceiptno's "Get ReceiptNo.": SignIn, getITR_ViewDataset, then the receipt of the quarter before.
     <Fact>
     Public Sub GetsTheEarlierReceiptNumberFromTheItPortal()

@@ -389,10 +389,13 @@ Public Class Frm_ChallanDetails
                 If gotoTDS = False Then
                     objfrm_DepartmentLogin = New frm_DepartmentLogin()
                     ' The login dialog is shown only when stored credentials exist. IsLoggedIn is
-                    ' read either way.
+                    ' read either way. As for generation's overbooked-challan check, the sign-in
+                    ' loads no certificates.
+                    OverbookedChallan = True
                     If objfrm_DepartmentLogin.IsCredential Then
                         objfrm_DepartmentLogin.ShowDialog()
                     End If
+                    OverbookedChallan = False
                     gotoTDS = objfrm_DepartmentLogin.IsLoggedIn
                 End If
 
