@@ -101,16 +101,31 @@ Public Class PortalTests
         End Using
     End Sub
 
-    ' FrmReceiptno's "Get ReceiptNo.": SignIn, getITR_ViewDataset, then the receipt of the quarter before.
+    ' FrmReceiptno's "Get ReceiptNo." as generation shows it after verifying the return (behind the
+    ' licence check, so with the year and database mode it leaves): the ITD password stored for the TAN
+    ' signs in, getITR_ViewDataset lists the statements filed, and Proceed writes the receipt of the
+    ' quarter before into the Deductor rows.
     <Fact>
     Public Sub GetsTheEarlierReceiptNumberFromTheItPortal()
-        MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        mdlregistrationcheck.Global_FYear = 2025
-        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
-        Assert.True(portal.CallMethod("SignIn", New Object() {Tan, "Itd@2025", "", "", ""}))
-        Dim params As Object() = {Tan, "26", New DataSet, ""}
-        Assert.True(portal.CallMethod("getITR_ViewDataset", params))
-        Assert.Equal("123456789012345", New FrmReceiptno().GetReciptNo("Q1", params(2)))
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            main.VerifyData_Brasatia_ETDS()
+            mdlregistrationcheck.Global_FYear = 2025
+            mdlregistrationcheck.Glb_TDSType = mdlregistrationcheck.MultiuserRegCheck(MdlMain.SearchOSDrivePath())
+            mdlData.DatabaseComp_Main = "TDSMain"
+            Using answers As New Dialogs(), receipt As New FrmReceiptno()
+                answers.Answer("FrmReceiptno", Sub(f)
+                                                   DatabaseTests.Find(Of Button)(f, "btnReceiptNo").PerformClick()
+                                                   DatabaseTests.Find(Of Button)(f, "BtnProceed").PerformClick()
+                                               End Sub)
+                receipt.ShowDialog()
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"Yes", "123456789012345"}, {47, 48}.Select(Function(r) MdlMain.sheetDeductor.Cells(r, 1).DisplayText))
+            main.Dispose()
+        End Using
     End Sub
 
     ' frm_RegisterDSC asks the plug-in for the token list as it loads; without a token it says so.

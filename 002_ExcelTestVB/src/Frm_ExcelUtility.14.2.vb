@@ -47,8 +47,10 @@ Partial Public Class Frm_ExcelUtility
                         End If
                         ' The TAN is upper-cased and written back even when it failed the
                         ' check. It is not trimmed. Global_TAN keeps it for use outside this
-                        ' method.
+                        ' method, and Global_TANNo too (generation's receipt and challan checks
+                        ' read that one).
                         Global_TAN = CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString().ToUpper
+                        Global_TANNo = Global_TAN
                         CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).SetValue(Global_TAN)
 
                     Case 1 'PAN 

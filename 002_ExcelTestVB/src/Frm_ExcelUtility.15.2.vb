@@ -71,6 +71,7 @@ Partial Public Class Frm_ExcelUtility
 
 
                         Global_TAN = sheetDeductor.Cells(r, c).DisplayText.ToString.ToUpper()
+                        Global_TANNo = Global_TAN
                         sheetDeductor.Cells(r, c).SetValue(Global_TAN)
 
                     Case 1
