@@ -72,6 +72,7 @@ Public Class PortalTests
     ' frm_DepartmentLogin signs in with the TRACES login stored for the TAN and the captcha typed,
     ' and Get_UnconsumedChallanDetail's balances are written to DowloadedChallan.UnconsumedAmt. The
     ' sign-in checks no certificates, though the verified workbook has an entry at the lower rate.
+    ' The button shows only with the premium setting, which is not to be had: its handler is called.
     <Fact>
     Public Sub UpdatesTheUnconsumedBalancesFromTraces()
         Using install As New HostInstall()
@@ -82,6 +83,7 @@ Public Class PortalTests
             main.VerifyData_Brasatia_ETDS()
             MdlMain.DT_DeducteeDetails.Rows(0)("ReasonForNonDeduction") = "A"
             MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            ' A refused sign-in leaves the process signed out of TRACES.
             Dim signOut As New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "testRequest.TracesNewSite", "TDS")
             signOut.CallMethod("SignIn", {Tan, "", "", ""})
             Using answers As New Dialogs()
