@@ -10,56 +10,125 @@ Public Class PortalTests
         Environment.SetEnvironmentVariable("PORTAL_DATA", MainProgramTests.Sample("portal"))
     End Sub
 
-    ' Frm_LoginCombo's import: GetUserDetails with the login the dialog gives, then FillDeductor.
+    ' Frm_LoginCombo's "Import from IT Dept Portal": the login the user gives goes to GetUserDetails, and
+    ' FillDeductor fills the Deductor sheet of the open workbook and stores the company in mstCompany.
     <Fact>
     Public Sub ImportsTheDeductorFromTheItPortal()
-        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
-        Dim obj As Object() = {Tan, "Itd@2025", New DataTable, ""}
-        Assert.True(portal.CallMethod("GetUserDetails", obj))
-        Using answers As New Dialogs()
-            main.FillDeductor(obj(2), "Itd@2025")
-            Assert.Equal({"File Imported Successfully."}, answers.Messages)
+        Using install As New HostInstall()
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            Using answers As New Dialogs()
+                answers.Answer("Frm_LoginCombo", Sub(f) DatabaseTests.Find(Of Button)(f, "BtnImportfromITPortal").PerformClick())
+                answers.Answer("frm_ITLoginDetail", Sub(f)
+                                                        DatabaseTests.Find(Of TextBox)(f, "txtUserid").Text = Tan
+                                                        DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
+                                                        DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
+                                                    End Sub)
+                DatabaseTests.Click(main, "BtnImportDeductor_Click")
+                Assert.Equal({"File Imported Successfully."}, answers.Messages)
+            End Using
+            Assert.Equal({Tan, "SUNRISE TEXTILES PRIVATE LIMITED", "RAVI MEHTA", "ABCPM1234K"},
+                         {MdlMain.sheetDeductor.Cells(0, 1), MdlMain.sheetDeductor.Cells(2, 1), MdlMain.sheetDeductor.Cells(16, 1), MdlMain.sheetDeductor.Cells(16, 2)}.Select(Function(c) c.DisplayText))
+            Assert.Equal({"SUNRISE TEXTILES PRIVATE LIMITED MUMS12345A AAACS1234F RAVI MEHTA ABCPM1234K Itd@2025"},
+                         install.Rows("SELECT OrgName, TANNo, PANNo, RespName, ResPan, ITDPassword FROM mstCompany"))
+            MdlMain.Obj_Frm_ExcelUtility.Dispose()
+            main.Dispose()
         End Using
-        Assert.Equal(Tan, MdlMain.sheetDeductor.Cells(0, 1).DisplayText)
-        Assert.Equal("SUNRISE TEXTILES PRIVATE LIMITED", MdlMain.sheetDeductor.Cells(2, 1).DisplayText)
-        Assert.Equal("RAVI MEHTA", MdlMain.sheetDeductor.Cells(16, 1).DisplayText)
-        Assert.Equal("ABCPM1234K", MdlMain.sheetDeductor.Cells(16, 2).DisplayText)
     End Sub
 
-    ' The challans ticked in Frm_ChallanDetails go by SendChallan below the last challan of the sheet.
+    ' Import Challan from ITD on a fresh start (no year yet): with the ITD password stored for the
+    ' sheet's TAN, the portal's challans of the year are stored in DowloadedChallan and listed; the
+    ' one ticked goes by SendChallan below the last challan of the Challan Details sheet.
     <Fact>
-    Public Sub SendsTheSelectedChallansToTheChallanSheet()
-        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        Dim last As Integer = 3
-        While MdlMain.sheetChallan.Cells(last, 0).DisplayText.Trim <> ""
-            last += 1
-        End While
-        Dim list As New Frm_ChallanDetails()
-        Dim grid As DataGridView = list.dgvChallanList
-        grid.Rows.Add(True, 1, Tan, "2026-27", "", "", "07/05/2025", "STATE BANK OF INDIA", "194C", "0510308", "00123", 15000, 2500, "")
-        grid.Rows.Add(False, 2, Tan, "2026-27", "", "", "06/06/2025", "HDFC BANK", "194J", "6390009", "00456", 27500, 0, "")
-        list.Show()
-        list.btnSelectChallan.PerformClick()
-        main.SendChallan()
-        Assert.Equal("194C", MdlMain.sheetChallan.Cells(last, 1).DisplayText)
-        Assert.Equal("15000", MdlMain.sheetChallan.Cells(last, 2).DisplayText)
-        Assert.Equal("0510308", MdlMain.sheetChallan.Cells(last, 10).DisplayText)
-        Assert.Equal("07/05/2025", MdlMain.sheetChallan.Cells(last, 11).DisplayText)
-        Assert.Equal("00123", MdlMain.sheetChallan.Cells(last, 13).DisplayText)
-        Assert.Equal("", MdlMain.sheetChallan.Cells(last + 1, 0).DisplayText)
+    Public Sub ImportsTheChallansFromTheItPortal()
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            mdlregistrationcheck.Global_FYear = 0
+            Dim last As Integer = 3
+            While MdlMain.sheetChallan.Cells(last, 0).DisplayText.Trim <> ""
+                last += 1
+            End While
+            Dim listed As New List(Of String)
+            Using answers As New Dialogs()
+                answers.Answer("Frm_ChallanDetails", Sub(f)
+                                                         Dim grid = DatabaseTests.Find(Of DataGridView)(f, "dgvChallanList")
+                                                         listed.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", {6, 8, 9, 10, 11}.Select(Function(c) r.Cells(c).Value))))
+                                                         grid.Rows(0).Cells(0).Value = True
+                                                         DatabaseTests.Find(Of Button)(f, "btnSelectChallan").PerformClick()
+                                                     End Sub)
+                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"07-May-2025 194C 0510308 00123 15000", "06-Jun-2025 194J 6390009 00456 27500"}, listed)
+            Assert.Equal({"MUMS12345A 2025-26 05103080705202500123 20250507 510308 123 15000", "MUMS12345A 2025-26 63900090606202500456 20250606 6390009 456 27500"},
+                         install.Rows("SELECT Tanno, FinancialYear, cin, DateofPayment, BSRcode, ChallanNumber, Amount FROM DowloadedChallan ORDER BY DateofPayment"))
+            Assert.Equal({"194C", "15000", "0510308", "07/05/2025", "00123", ""},
+                         {1, 2, 10, 11, 13}.Select(Function(c) MdlMain.sheetChallan.Cells(last, c).DisplayText).Append(MdlMain.sheetChallan.Cells(last + 1, 0).DisplayText))
+            main.Dispose()
+        End Using
     End Sub
 
-    ' FrmReceiptno's "Get ReceiptNo.": SignIn, getITR_ViewDataset, then the receipt of the quarter before.
+    ' Frm_ChallanDetails's "Update Unconsumed Challan" (btn_update) while not signed in to TRACES:
+    ' frm_DepartmentLogin signs in with the TRACES login stored for the TAN and the captcha typed,
+    ' and Get_UnconsumedChallanDetail's balances are written to DowloadedChallan.UnconsumedAmt. The
+    ' sign-in checks no certificates, though the verified workbook has an entry at the lower rate.
+    ' The button shows only with the premium setting, which is not to be had: its handler is called.
+    <Fact>
+    Public Sub UpdatesTheUnconsumedBalancesFromTraces()
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO TANRegistration (strUserName, strPassword, tanregno) VALUES (@p0, 'Traces@2025', @p0)", Tan)
+            install.Execute("INSERT INTO DowloadedChallan (SerialNo, Tanno, FinancialYear, cin, DateofPayment, BSRcode, ChallanNumber, Amount, UnconsumedAmt) VALUES " &
+                            "(1, @p0, '2025-26', '05103080705202500123', 20250507, 510308, 123, 15000, 15000), (2, @p0, '2025-26', '63900090606202500456', 20250606, 6390009, 456, 27500, 27500)", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            main.VerifyData_Brasatia_ETDS()
+            MdlMain.DT_DeducteeDetails.Rows(0)("ReasonForNonDeduction") = "A"
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            ' A refused sign-in leaves the process signed out of TRACES.
+            Dim signOut As New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "testRequest.TracesNewSite", "TDS")
+            signOut.CallMethod("SignIn", {Tan, "", "", ""})
+            Using answers As New Dialogs()
+                answers.Answer("Frm_ChallanDetails", Sub(f)
+                                                         DatabaseTests.Click(f, "btn_update_Click")
+                                                         f.Close()
+                                                     End Sub)
+                answers.Answer("frm_DepartmentLogin", Sub(f)
+                                                          DatabaseTests.Find(Of TextBox)(f, "txtCaptcha").Text = "K7QX2M"
+                                                          DatabaseTests.Find(Of Button)(f, "btnProceed").PerformClick()
+                                                      End Sub)
+                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"123 2500", "456 0"}, install.Rows("SELECT ChallanNumber, UnconsumedAmt FROM DowloadedChallan ORDER BY ChallanNumber"))
+            main.Dispose()
+        End Using
+    End Sub
+
+    ' FrmReceiptno's "Get ReceiptNo." as generation shows it after verifying the return (behind the
+    ' licence check, so with the year and database mode it leaves): the ITD password stored for the TAN
+    ' signs in, getITR_ViewDataset lists the statements filed, and Proceed writes the receipt of the
+    ' quarter before into the Deductor rows.
     <Fact>
     Public Sub GetsTheEarlierReceiptNumberFromTheItPortal()
-        MainProgramTests.Open("Regular26Q.xlsm", "26Q")
-        mdlregistrationcheck.Global_FYear = 2025
-        Dim portal As New WebtelPostActivity.PostActivity("WebTelUserControl", "IncomeTax.IncomeTaxNewSite", "TDS")
-        Assert.True(portal.CallMethod("SignIn", New Object() {Tan, "Itd@2025", "", "", ""}))
-        Dim params As Object() = {Tan, "26", New DataSet, ""}
-        Assert.True(portal.CallMethod("getITR_ViewDataset", params))
-        Assert.Equal("123456789012345", New FrmReceiptno().GetReciptNo("Q1", params(2)))
+        Using install As New HostInstall()
+            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
+            main.VerifyData_Brasatia_ETDS()
+            mdlregistrationcheck.Global_FYear = 2025
+            mdlregistrationcheck.Glb_TDSType = mdlregistrationcheck.MultiuserRegCheck(MdlMain.SearchOSDrivePath())
+            mdlData.DatabaseComp_Main = "TDSMain"
+            Using answers As New Dialogs(), receipt As New FrmReceiptno()
+                answers.Answer("FrmReceiptno", Sub(f)
+                                                   DatabaseTests.Find(Of Button)(f, "btnReceiptNo").PerformClick()
+                                                   DatabaseTests.Find(Of Button)(f, "BtnProceed").PerformClick()
+                                               End Sub)
+                receipt.ShowDialog()
+                Assert.Empty(answers.Messages)
+            End Using
+            Assert.Equal({"Yes", "123456789012345"}, {47, 48}.Select(Function(r) MdlMain.sheetDeductor.Cells(r, 1).DisplayText))
+            main.Dispose()
+        End Using
     End Sub
 
     ' frm_RegisterDSC asks the plug-in for the token list as it loads; without a token it says so.
