@@ -61,6 +61,7 @@ Public Class GenerateTests
             For Each ext In {".txt", ".fvu", ".err"}
                 File.Delete(Path.ChangeExtension(MdlMain.savewhere, ext))
             Next
+            main.Dispose() ' with its armed Timer2, which would offer the upload in a later test
         End Try
     End Sub
 End Class
