@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports ExcelTestVB
 
 ' The steps around the generated text file on the host install (HostInstall): the CSI file and the
@@ -24,14 +23,6 @@ Public Class ReturnFilingTests
         Directory.Delete(folder, True)
     End Sub
 
-    Private Shared Sub Click(target As Object, handler As String)
-        target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {target, EventArgs.Empty})
-    End Sub
-
-    Private Shared Sub Press(form As Form, button As String)
-        CType(form.Controls.Find(button, True)(0), Button).PerformClick()
-    End Sub
-
     ' Generation's CSI step without csiconfig.txt: frmcsidate, "From Income Tax Portal", signs in
     ' with the ITD password stored for the TAN and downloads TDSCSI.csi into the text file's folder.
     <Fact>
@@ -42,7 +33,7 @@ Public Class ReturnFilingTests
         mdlData.TANNoForCSI = MdlMain.sheetDeductor.Cells(0, 1).DisplayText
         mdlData.TDSCSIFile = folder
         Using dialogs As New Dialogs(), csi As New frmcsidate()
-            dialogs.Answer("frmcsidate", Sub(f) Press(f, "OKButton"))
+            dialogs.Answer("frmcsidate", Sub(f) DatabaseTests.Find(Of Button)(f, "OKButton").PerformClick())
             csi.ShowDialog()
             Assert.Empty(dialogs.Messages)
         End Using
@@ -78,12 +69,12 @@ Public Class ReturnFilingTests
                                                 options = upload.cmbForm.Text & " " & upload.cmbQtr.Text & " " & upload.cmbFiling.Text & " " & upload.txtZipFile.Text
                                                 upload.Button1.PerformClick()
                                             End Sub)
-            dialogs.Answer("frm_EVerifyOption", Sub(f) Press(f, "button1"))
+            dialogs.Answer("frm_EVerifyOption", Sub(f) DatabaseTests.Find(Of Button)(f, "button1").PerformClick())
             dialogs.Answer("frm_RegisterDSC", Sub(f)
                                                   ackId = CType(f, frm_RegisterDSC).DSCId
                                                   f.Close()
                                               End Sub)
-            Click(main, "Timer2_Tick")
+            DatabaseTests.Click(main, "Timer2_Tick")
             Assert.Equal({"Do you want to upload FVU file to portal? ", "No DSC token found. Insert the DSC token and try again."}, dialogs.Messages)
             main.Dispose()
         End Using
@@ -98,7 +89,7 @@ Public Class ReturnFilingTests
     Public Sub AReturnThePortalAlreadyHoldsIsNotUploadedAgain()
         Using dialogs As New Dialogs()
             Dim main = ValidatedReturn("27Q", dialogs)
-            Click(main, "Timer2_Tick")
+            DatabaseTests.Click(main, "Timer2_Tick")
             Assert.Equal({"Do you want to upload FVU file to portal? ", "Already Uploaded. Ack No : ACK260000067890 On 2025-07-20."}, dialogs.Messages)
             main.Dispose()
         End Using
@@ -119,7 +110,7 @@ Public Class ReturnFilingTests
             For Each copy As String In copies
                 File.Copy(host, copy, True)
             Next
-            Click(MdlMain.obj_FrmMain, "ADPToolStripMenuItem_Click")
+            DatabaseTests.Click(MdlMain.obj_FrmMain, "ADPToolStripMenuItem_Click")
             For attempt As Integer = 1 To 60
                 If File.Exists(log) Then Exit For
                 Threading.Thread.Sleep(500)
