@@ -30,8 +30,8 @@ Public Class VerifyTests
         Assert.True(Verified(main))
     End Sub
 
-    ' The samples carry a bad TAN and a bad PAN; the 26Q one also a deduction date before the
-    ' quarter and an empty deductee name.
+    ' The samples carry a bad TAN (MUMA1234, listed as written in the deductor sheet) and a bad
+    ' PAN; the 26Q one also a deduction date before the quarter and an empty deductee name.
     <Theory>
     <InlineData("24Q", 3)>
     <InlineData("26Q", 2)>
@@ -40,7 +40,7 @@ Public Class VerifyTests
     Public Sub MistakesAreListedAndPaintedRed(form As String, panColumn As Integer)
         Dim main = Verify("Errors" & form & ".xlsm", form)
         Dim found = Errors(main)
-        Assert.True(found.Any(Function(e) e.Contains("Invalid TAN")), String.Join(vbLf, found))
+        Assert.True(found.Any(Function(e) e.Contains("| 1 | MUMA1234 | Invalid TAN")), String.Join(vbLf, found))
         Assert.True(found.Any(Function(e) e.Contains("Invalid PAN")), String.Join(vbLf, found))
         Assert.Equal(Drawing.Color.Red.ToArgb(), MdlMain.sheet.Cells(2, panColumn).FillColor.ToArgb())
         If form = "26Q" Then

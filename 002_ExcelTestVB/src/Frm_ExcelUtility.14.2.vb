@@ -43,7 +43,7 @@ Partial Public Class Frm_ExcelUtility
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
                             ' Rows are reported as rowCount + 1, so the listed number matches
                             ' the 1-based row shown in the sheet.
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid TAN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid TAN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
                         ' The TAN is upper-cased and written back even when it failed the
                         ' check. It is not trimmed. Global_TAN keeps it for use outside this
@@ -59,7 +59,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If IsValidPAN(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = False Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
                         ' Written back trimmed and upper-cased in every case. Row 18 later
@@ -107,7 +107,7 @@ Partial Public Class Frm_ExcelUtility
                     Case 7 'Area / Locality
                         If Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString())) > 25 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Area / Locality", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Area / Locality", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 9 'STATE
@@ -132,7 +132,7 @@ Partial Public Class Frm_ExcelUtility
                     Case 10 'PIN
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PIN", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PIN", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 11 'STD
@@ -140,7 +140,7 @@ Partial Public Class Frm_ExcelUtility
                         ' whenever a telephone number is present in row 12.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()).Length > 5 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                         ' Same year rule as row 9. A blank column C defaults to "INDIA".
@@ -155,7 +155,7 @@ Partial Public Class Frm_ExcelUtility
                         ' 26 case.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()).Length > 10 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Telephone Number", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Telephone Number", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
                     Case 14 'CHANGE OF THE ADDRESS OF THE DEDUCTOR SINCE LAST RETURN
 
@@ -163,7 +163,7 @@ Partial Public Class Frm_ExcelUtility
                         ' is accepted.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Or Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString().ToUpper) = "NA" Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Change of Address of Deductor ", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Change of Address of Deductor ", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
                     Case 15
                         ' Only a fill whose known colour name is Red is cleared; any other
@@ -176,7 +176,7 @@ Partial Public Class Frm_ExcelUtility
                         ' through GetCompTypeCode.
                         If Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString())) <= 0 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Status of Deductor.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Status of Deductor.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 16 'Name of the Person Responsible for Deduction
@@ -191,19 +191,19 @@ Partial Public Class Frm_ExcelUtility
                         End If
                         If Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString())) <= 0 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Name of the Person Responsible for Deduction.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Name of the Person Responsible for Deduction.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                         ' Both the length test and IsValidPAN run. A text longer than 10
                         ' characters can therefore add two errors for the same cell.
                         If Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, 2).DisplayText.ToString())) > 10 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, 2).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, 2).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, 2).GetReferenceA1.ToString(), "0")
                         End If
 
                         If IsValidPAN(CType(sheetDeductor.Cells, Range).Item(rowCount, 2).DisplayText.ToString()) = False Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, 2).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, 2).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, 2).GetReferenceA1.ToString(), "0")
                         End If
                         ' Written back trimmed and upper-cased after the checks, even when
                         ' invalid.
@@ -212,10 +212,10 @@ Partial Public Class Frm_ExcelUtility
                     Case 17 'Designation of the Person Responsible
                         If Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString())) <= 0 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Designation of the Person Responsible.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Designation of the Person Responsible.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         ElseIf Len(Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString())) > 20 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Designation Length of the Person Responsible.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Designation Length of the Person Responsible.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 18 'Address of Responsible Person
@@ -227,7 +227,7 @@ Partial Public Class Frm_ExcelUtility
                         ' The address in column B is required.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Address of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Address of Responsible Person.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                         'GSTN validation
@@ -286,7 +286,7 @@ Partial Public Class Frm_ExcelUtility
                         ' CheckStateName.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid State.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid State.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         Else
                             CheckStateName(rowCount, columnCount)
                         End If
@@ -296,14 +296,14 @@ Partial Public Class Frm_ExcelUtility
                         ' same rule.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PIN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PIN.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 25 'Std Code.
                         ' At most 5 characters.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()).Length > 5 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
                     Case 26 'Tel/Fax No.
                         If CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor.ToKnownColor.ToString().ToUpper = "RED" Then
@@ -316,14 +316,14 @@ Partial Public Class Frm_ExcelUtility
                         ' At most 10 characters.
                         If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()).Length > 10 Then
                             CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Mobile Number", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Mobile Number", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                         End If
                         ' For accounting years after 2009, at least one contact number is
                         ' needed. This row (26) or the telephone in row 12 must be filled.
                         If AccYear > 2009 Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" And Trim(CType(sheetDeductor.Cells, Range).Item(12, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Telephone No.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Telephone No.", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                             End If
 
 
@@ -333,7 +333,7 @@ Partial Public Class Frm_ExcelUtility
                             If Trim(CType(sheetDeductor.Cells, Range).Item(12, columnCount).DisplayText.ToString()) <> "" Then
                                 If Trim(CType(sheetDeductor.Cells, Range).Item(11, columnCount).DisplayText.ToString()) = "" Then
                                     CType(sheetDeductor.Cells, Range).Item(11, columnCount).FillColor = Color.Red
-                                    AddErrorInList("Deductor Detail", 12, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD No.", CType(sheet.Cells, Range).Item(11, columnCount).GetReferenceA1.ToString(), "0")
+                                    AddErrorInList("Deductor Detail", 12, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid STD No.", CType(sheet.Cells, Range).Item(11, columnCount).GetReferenceA1.ToString(), "0")
                                 End If
 
                             End If
@@ -347,14 +347,14 @@ Partial Public Class Frm_ExcelUtility
                             ' in this row (27) or in row 13.
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" And Trim(CType(sheetDeductor.Cells, Range).Item(13, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid EMAIL", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid EMAIL", CType(sheet.Cells, Range).Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                             ' Row 13 always goes through IsValidEmail here, even when blank.
                             ' Whether blank passes depends on IsValidEmail. The hard-coded 14
                             ' is the 1-based number of row 13.
                             If IsValidEmail(CType(sheetDeductor.Cells, Range).Item(13, columnCount).DisplayText.ToString()) = False Then
                                 CType(sheetDeductor.Cells, Range).Item(13, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", 14, CType(sheet.Cells, Range).Item(13, columnCount).DisplayText.ToString(), "Invalid EMAIL", CType(sheet.Cells, Range).Item(13, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", 14, CType(sheetDeductor.Cells, Range).Item(13, columnCount).DisplayText.ToString(), "Invalid EMAIL", CType(sheet.Cells, Range).Item(13, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
                     Case 32 'TOTAL NUMBER OF DEDUCTEE / CONTRATOR / VENDOR
@@ -423,12 +423,12 @@ Partial Public Class Frm_ExcelUtility
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
 
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "A" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "S" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "D" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "E" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "G" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "H" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "L" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "N" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) <> "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -442,12 +442,12 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) = "A" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "A" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "S" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "D" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "E" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "G" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "H" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "L" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "N" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) <> "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Code", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
                     Case 40 'Ministry Name
@@ -461,12 +461,12 @@ Partial Public Class Frm_ExcelUtility
 
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "A" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "S" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "E" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "H" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "L" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "N" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) <> "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -478,7 +478,7 @@ Partial Public Class Frm_ExcelUtility
                         If Trim(CType(sheetDeductor.Cells, Range).Item(41, columnCount).DisplayText.ToString()) = Trim("Others") Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Other Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Other Ministry Name", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -493,7 +493,7 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "A" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "S" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "D" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "E" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "G" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "H" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "L" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "N" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) <> "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Registration No.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid PAO Registration No.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
                     Case 43 'DDO Registration number
@@ -506,7 +506,7 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "A" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "S" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "D" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "E" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "G" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "H" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "L" And GetCompTypeCode(Trim(CType(sheetDeductor.Cells, Range).Item(15, columnCount).DisplayText.ToString())) <> "N" Then
                             If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) <> "" Then
                                 CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Registration No.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid DDO Registration No.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -537,7 +537,7 @@ Partial Public Class Frm_ExcelUtility
                             If CheckBookEntryForAIN(13) = True Then
                                 If Trim(CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString()) = "" Then
                                     CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).FillColor = Color.Red
-                                    AddErrorInList("Deductor Detail", rowCount + 1, CType(sheet.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid AIN Number.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
+                                    AddErrorInList("Deductor Detail", rowCount + 1, CType(sheetDeductor.Cells, Range).Item(rowCount, columnCount).DisplayText.ToString(), "Invalid AIN Number.", CType(sheet.Cells, Range).Item(12, columnCount).GetReferenceA1.ToString(), "0")
                                 End If
 
                             End If

@@ -66,7 +66,7 @@ Partial Public Class Frm_ExcelUtility
                         ' and written back, even when it failed the check.
                         If IsValidTAN(sheetDeductor.Cells(r, c).DisplayText.ToString) = False Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid TAN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid TAN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
@@ -80,7 +80,7 @@ Partial Public Class Frm_ExcelUtility
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                             If IsValidPAN(sheetDeductor.Cells(r, c).DisplayText.ToString) = False Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PAN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PAN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -91,14 +91,14 @@ Partial Public Class Frm_ExcelUtility
                         ' is kept in strOrgnaisation even when it is out of range.
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 0 Or Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 75 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Name of Deductor", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Name of Deductor", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                         strOrgnaisation = Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)
                     Case 3
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Branch/ Division", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Branch/ Division", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 4
@@ -106,33 +106,33 @@ Partial Public Class Frm_ExcelUtility
                         ' to 7 are optional, with the same 25-character limit.
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Or Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 25 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Flat / Door/ Block No.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Flat / Door/ Block No.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 5
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 25 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Name of Premises / Building", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Name of Premises / Building", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
                     Case 6
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 25 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Road / Street / Lane", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Road / Street / Lane", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
                     Case 7
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 25 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Area / Locality", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Area / Locality", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 9  'STATE
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid STATE", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid STATE", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         Else
                             ' A blank state is reported here. CheckStateName only sees a non-blank
                             ' value.
@@ -150,7 +150,7 @@ Partial Public Class Frm_ExcelUtility
                         ' Only blank is rejected; the PIN's format is not checked here.
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PIN", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PIN", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
@@ -160,7 +160,7 @@ Partial Public Class Frm_ExcelUtility
                         ' number is given in row 12.
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString).Length > 5 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid STD", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Detail", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid STD", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
                         ' For years from 2026 on, a blank column C in row 11 defaults to "INDIA".
                         If Val(AccYear) >= 2026 Then
@@ -172,13 +172,13 @@ Partial Public Class Frm_ExcelUtility
                     Case 12
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString).Length > 10 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Telephone Number", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Detail", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Telephone Number", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
                     Case 14
                         ' "NA" in any letter case counts the same as blank.
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Or Trim(sheetDeductor.Cells(r, c).DisplayText.ToString.ToUpper) = "NA" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Change of Address of Deductor ", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Change of Address of Deductor ", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 15
@@ -187,13 +187,13 @@ Partial Public Class Frm_ExcelUtility
                         ' 43 and 49, so it decides which government codes are needed.
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 0 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Status of Deductor.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Status of Deductor.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
                     Case 16
                         sheetDeductor.Cells(r, c).FillColor = Color.White
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 0 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Name of the Person Responsible for Deduction.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Name of the Person Responsible for Deduction.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
                         sheetDeductor.Cells(r, 2).FillColor = Color.White
 
@@ -203,12 +203,12 @@ Partial Public Class Frm_ExcelUtility
                         ' below. The value is then trimmed, uppercased and written back.
                         If IsValidPAN(sheetDeductor.Cells(r, 2).DisplayText.ToString) = False Then
                             sheetDeductor.Cells(r, 2).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", sheet.Cells(r, 2).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", sheet.Cells(r, 2).GetReferenceA1.ToString(), "0")
                         End If
 
                         If Len(Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString)) > 10 Then
                             sheetDeductor.Cells(r, 2).FillColor = Color.Red
-                            AddErrorInList("Deductor Detail", r + 1, sheet.Cells(r, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", sheet.Cells(r, 2).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Deductor Detail", r + 1, sheetDeductor.Cells(r, 2).DisplayText.ToString(), "Invalid PAN of Responsible Person.", sheet.Cells(r, 2).GetReferenceA1.ToString(), "0")
                         End If
 
                         sheetDeductor.Cells(r, 2).SetValue(Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString).ToUpper)
@@ -216,10 +216,10 @@ Partial Public Class Frm_ExcelUtility
                         If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 0 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
                             ' The designation must have 1 to 20 characters after trimming.
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Designation of the Person Responsible.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Designation of the Person Responsible.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         ElseIf Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) > 20 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Designation Length of the Person Responsible.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Designation Length of the Person Responsible.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
@@ -227,7 +227,7 @@ Partial Public Class Frm_ExcelUtility
                         sheetDeductor.Cells(r, c).FillColor = Color.White
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Address of Responsible Person.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Address of Responsible Person.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
 
@@ -283,20 +283,20 @@ Partial Public Class Frm_ExcelUtility
                         ' the responsible person's address.
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid State.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid State.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         Else
                             CheckStateName(r, c)
                         End If
                     Case 24
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PIN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PIN.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 25  'STD
                         If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString).Length > 5 Then
                             sheetDeductor.Cells(r, c).FillColor = Color.Red
-                            AddErrorInList("Collector Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid STD", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                            AddErrorInList("Collector Detail", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid STD", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                         End If
 
                     Case 26 'TELEPHONE NUMBER
@@ -313,12 +313,12 @@ Partial Public Class Frm_ExcelUtility
                             ' most 10 characters.
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" And Trim(sheetDeductor.Cells(12, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Mobile/Telephone No.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Mobile/Telephone No.", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                             End If
 
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString).Length > 10 Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Mobile Number", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Detail", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Mobile Number", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                             End If
 
                             If Trim(sheetDeductor.Cells(12, c).DisplayText.ToString) <> "" Then
@@ -326,7 +326,7 @@ Partial Public Class Frm_ExcelUtility
                                     sheetDeductor.Cells(11, c).FillColor = Color.Red
                                     ' The error is listed against sheet row 12, which is row index
                                     ' 11.
-                                    AddErrorInList("Collector Details", 12, sheet.Cells(r, c).DisplayText.ToString(), "Invalid STD No.", sheet.Cells(11, c).GetReferenceA1.ToString(), "0")
+                                    AddErrorInList("Collector Details", 12, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid STD No.", sheet.Cells(11, c).GetReferenceA1.ToString(), "0")
                                 End If
 
                             End If
@@ -340,11 +340,11 @@ Partial Public Class Frm_ExcelUtility
                             ' listed against sheet row 14.
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" And Trim(sheetDeductor.Cells(13, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid EMAIL", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid EMAIL", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                             End If
                             If IsValidEmail(sheetDeductor.Cells(13, c).DisplayText.ToString) = False Then
                                 sheetDeductor.Cells(13, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", 14, sheet.Cells(13, c).DisplayText.ToString(), "Invalid EMAIL", sheet.Cells(13, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", 14, sheetDeductor.Cells(13, c).DisplayText.ToString(), "Invalid EMAIL", sheet.Cells(13, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -394,12 +394,12 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) = "A" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PAO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PAO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "A" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "S" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "D" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "E" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "G" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "H" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "L" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "N" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PAO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PAO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -408,12 +408,12 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) = "A" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid DDO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid DDO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "A" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "S" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "D" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "E" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "G" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "H" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "L" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "N" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid DDO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid DDO Code", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
                     Case 40  'MINISTRY
@@ -422,12 +422,12 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) = "A" Or GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) = "D" Or GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) = "G" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         ElseIf GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "A" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "S" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "E" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "H" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "L" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "N" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -437,7 +437,7 @@ Partial Public Class Frm_ExcelUtility
                         If Trim(sheetDeductor.Cells(40, c).DisplayText.ToString) = Trim("Others") Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Other Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid Other Ministry Name", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -447,7 +447,7 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "A" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "S" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "D" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "E" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "G" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "H" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "L" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "N" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid PAO Registration No.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid PAO Registration No.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -455,7 +455,7 @@ Partial Public Class Frm_ExcelUtility
                         If GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "A" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "S" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "D" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "E" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "G" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "H" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "L" And GetCompTypeCode(Trim(sheetDeductor.Cells(15, c).DisplayText.ToString)) <> "N" Then
                             If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) <> "" Then
                                 sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid DDO Registration No.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid DDO Registration No.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                             End If
                         End If
 
@@ -476,7 +476,7 @@ Partial Public Class Frm_ExcelUtility
                             If CheckBookEntryForAIN(13) = True Then
                                 If Trim(sheetDeductor.Cells(r, c).DisplayText.ToString) = "" Then
                                     sheetDeductor.Cells(r, c).FillColor = Color.Red
-                                    AddErrorInList("Collector Details", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid AIN Number.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
+                                    AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), "Invalid AIN Number.", sheet.Cells(12, c).GetReferenceA1.ToString(), "0")
                                 End If
                             End If
                         End If
