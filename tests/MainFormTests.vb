@@ -46,6 +46,24 @@ Public Class MainFormTests
         Assert.Empty(HiddenRows(MdlMain.sheet))
     End Sub
 
+    ' Filter puts a drop-down on each header cell of the deductee filter row; picking a name in
+    ' it leaves only that deductee's rows in view, and Clear Filter shows every row again.
+    <Fact>
+    Public Sub PickingANameInTheFilterDropDownLeavesThatDeducteeAndClearFilterShowsAll()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        main.FilterMenuItem1.PerformClick()
+        Dim grid = main.SpreadsheetControl1.Controls.OfType(Of DataGridView)().Single()
+        Dim onMark As New DataGridViewCellMouseEventArgs(4, 1, grid.Columns(4).Width - 8, 8, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {onMark})
+        Dim dropDown = CType(GetType(DevExpress.XtraSpreadsheet.SpreadsheetControl).GetField("m_FilterMenu", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main.SpreadsheetControl1), ContextMenuStrip)
+        Assert.Equal({"(All)", "MEERA MEHTA", "SURESH SHARMA"}, dropDown.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+        dropDown.Items(1).PerformClick()
+        Assert.Equal({"MEERA MEHTA"}, {2, 3}.Except(HiddenRows(MdlMain.sheet)).Select(Function(r) MdlMain.sheet.Cells(r, 4).DisplayText))
+        Click(main, "ClearFilterMenuItem_Click")
+        Assert.Empty(HiddenRows(MdlMain.sheet))
+        main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub SaveWritesTheWorkbookBackToItsFile()
         Dim file As String = Path.Combine(Path.GetTempPath(), "save-" & Guid.NewGuid().ToString("N") & ".xlsm")

@@ -120,6 +120,13 @@ Namespace DevExpress.Spreadsheet
             m_Filter.Refilter()
         End Sub
 
+        ''' <summary>Shows the rows again that this column's criteria hid.</summary>
+        Friend Sub ClearCriteria()
+            m_First = Nothing
+            m_Second = Nothing
+            m_Filter.Refilter()
+        End Sub
+
         Friend Function Matches(text As String) As Boolean
             Dim first As Boolean = m_First.Matches(text)
             If m_Second Is Nothing Then Return first

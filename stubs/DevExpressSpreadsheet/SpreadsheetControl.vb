@@ -11,7 +11,8 @@ Namespace DevExpress.XtraSpreadsheet
     ''' sheet, with a tab per visible sheet below it. What the user types goes into the cells;
     ''' fill colours show, frozen rows are frozen in the grid (Mono's grid does not keep them in
     ''' view when scrolling), and rows hidden by the autofilter are left out (the grid lists only
-    ''' the sheet rows shown, and its row headers give their sheet numbers). Changes
+    ''' the sheet rows shown, and its row headers give their sheet numbers). Each header cell of
+    ''' an applied autofilter carries a drop-down of its column's values. Changes
     ''' made by code appear at EndUpdate, when a sheet, cell or scroll position is picked, or
     ''' within 0.2 s.
     ''' </summary>
@@ -23,11 +24,13 @@ Namespace DevExpress.XtraSpreadsheet
         Private Const ExtraColumns As Integer = 4
         Private Const MinColumns As Integer = 26
         Private Shared ReadOnly SelectionColor As Color = Color.FromArgb(190, 215, 245)
+        Private Const FilterMarkWidth As Integer = 16
 
         Private ReadOnly m_Book As New WorkbookModel()
         Private ReadOnly m_Grid As New DataGridView()
         Private ReadOnly m_Tabs As New ToolStrip()
         Private ReadOnly m_Timer As New Timer()
+        Private ReadOnly m_FilterMenu As New ContextMenuStrip()
         ''' <summary>Sheet row shown in each grid row (ascending).</summary>
         Private m_RowMap As New List(Of Integer)
         Private m_Shown As Worksheet
@@ -68,6 +71,8 @@ Namespace DevExpress.XtraSpreadsheet
             AddHandler m_Grid.CurrentCellChanged, AddressOf Grid_CurrentCellChanged
             AddHandler m_Grid.RowPostPaint, AddressOf Grid_RowPostPaint
             AddHandler m_Grid.Click, AddressOf Grid_Click
+            AddHandler m_Grid.CellPainting, AddressOf Grid_CellPainting
+            AddHandler m_Grid.CellMouseClick, AddressOf Grid_CellMouseClick
             AddHandler m_Book.ActiveSheetChanged, AddressOf Book_ActiveSheetChanged
             AddHandler m_Book.SelectionRequested, AddressOf Book_SelectionRequested
             AddHandler m_Book.UpdateEnded, AddressOf Book_UpdateEnded
@@ -143,7 +148,10 @@ Namespace DevExpress.XtraSpreadsheet
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then m_Timer.Dispose()
+            If disposing Then
+                m_Timer.Dispose()
+                m_FilterMenu.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
@@ -325,6 +333,62 @@ Namespace DevExpress.XtraSpreadsheet
 
         Private Sub Grid_Click(sender As Object, e As EventArgs)
             OnClick(e)
+        End Sub
+
+        ' ---- autofilter drop-downs ----
+
+        ''' <summary>The filter column offset of a grid cell in the header row of the applied autofilter, or -1.</summary>
+        Private Function FilterOffset(rowIndex As Integer, columnIndex As Integer) As Integer
+            If m_Shown Is Nothing OrElse rowIndex < 0 OrElse rowIndex >= m_RowMap.Count OrElse columnIndex < 0 Then Return -1
+            Dim area As DevExpress.Spreadsheet.Range = m_Shown.AutoFilter.Area
+            If area Is Nothing OrElse m_RowMap(rowIndex) <> area.BottomRowIndex Then Return -1
+            If columnIndex < area.LeftColumnIndex OrElse columnIndex > area.RightColumnIndex Then Return -1
+            Return columnIndex - area.LeftColumnIndex
+        End Function
+
+        ''' <summary>Draws the cell, then a drop-down mark at its right edge.</summary>
+        Private Sub Grid_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
+            If FilterOffset(e.RowIndex, e.ColumnIndex) < 0 Then Return
+            e.Paint(e.ClipBounds, DataGridViewPaintParts.All)
+            Dim mark As New Rectangle(e.CellBounds.Right - FilterMarkWidth - 2, e.CellBounds.Top + 2, FilterMarkWidth, e.CellBounds.Height - 5)
+            e.Graphics.FillRectangle(SystemBrushes.Control, mark)
+            e.Graphics.DrawRectangle(SystemPens.ControlDark, mark)
+            Dim middle As Integer = mark.Left + mark.Width \ 2
+            Dim top As Integer = mark.Top + mark.Height \ 2 - 2
+            e.Graphics.FillPolygon(SystemBrushes.ControlText, {New Point(middle - 4, top), New Point(middle + 4, top), New Point(middle, top + 4)})
+            e.Handled = True
+        End Sub
+
+        ''' <summary>A click on the mark lists the column's values (from the filter's data rows) below it.</summary>
+        Private Sub Grid_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+            Dim offset As Integer = FilterOffset(e.RowIndex, e.ColumnIndex)
+            If offset < 0 OrElse e.X < m_Grid.Columns(e.ColumnIndex).Width - FilterMarkWidth - 2 Then Return
+            Dim filter As SheetAutoFilter = m_Shown.AutoFilter
+            Dim values As New SortedSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
+            For row As Integer = filter.FirstDataRow() To filter.LastDataRow()
+                Dim text As String = m_Shown.DisplayTextAt(row, filter.Area.LeftColumnIndex + offset)
+                values.Add(If(text.Trim() = "", "", text))
+            Next
+            m_FilterMenu.Items.Clear()
+            m_FilterMenu.Tag = offset
+            m_FilterMenu.Items.Add("(All)", Nothing, AddressOf FilterMenu_Click)
+            For Each value As String In values
+                Dim item As ToolStripItem = m_FilterMenu.Items.Add(If(value = "", "(Blanks)", value), Nothing, AddressOf FilterMenu_Click)
+                item.Tag = If(value = "", FilterValue.FilterByBlank, CType(value, FilterValue))
+            Next
+            Dim cell As Rectangle = m_Grid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
+            m_FilterMenu.Show(m_Grid, cell.Left, cell.Bottom)
+        End Sub
+
+        ''' <summary>Filters the column on the value picked (equal), or clears its criteria for (All).</summary>
+        Private Sub FilterMenu_Click(sender As Object, e As EventArgs)
+            Dim column As AutoFilterColumn = m_Shown.AutoFilter.Columns(CInt(m_FilterMenu.Tag))
+            Dim value As FilterValue = CType(DirectCast(sender, ToolStripItem).Tag, FilterValue)
+            If value Is Nothing Then
+                column.ClearCriteria()
+            Else
+                column.ApplyCustomFilter(value, FilterComparisonOperator.Equal, Nothing, FilterComparisonOperator.Equal, False)
+            End If
         End Sub
     End Class
 
