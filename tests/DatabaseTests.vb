@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports ExcelTestVB
 Imports MySql.Data.MySqlClient
 
@@ -11,10 +10,6 @@ Public Class DatabaseTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         install.Dispose()
-    End Sub
-
-    Friend Shared Sub Click(target As Object, handler As String)
-        target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, {target, EventArgs.Empty})
     End Sub
 
     Friend Shared Function Find(Of T As Control)(form As Form, name As String) As T
@@ -42,7 +37,7 @@ Public Class DatabaseTests
                                                  list.Items(1).Checked = True
                                                  Find(Of Button)(f, "btnSelectCompany").PerformClick()
                                              End Sub)
-            Click(main, "BtnImportDeductor_Click")
+            MainFormTests.Click(main, "BtnImportDeductor_Click")
             Assert.Equal({"101 ALPHA TEXTILES LIMITED", "102 BETA WORKS DEPARTMENT"}, listed)
             Assert.Equal("File Imported Successfully." & Environment.NewLine & "Please restart revise excel application.", dialogs.Messages.Single())
         End Using
@@ -65,7 +60,7 @@ Public Class DatabaseTests
                                                  waiting = Application.OpenForms.OfType(Of frmProcess)().Any(Function(w) w.Visible)
                                                  f.Close()
                                              End Sub)
-            Click(main, "BtnImportDeductor_Click")
+            MainFormTests.Click(main, "BtnImportDeductor_Click")
         End Using
         Assert.Equal(0, listed)
         Assert.False(waiting)
@@ -89,7 +84,7 @@ Public Class DatabaseTests
         Dim tanShown As String = "", userShown As String = ""
         Using dialogs As New Dialogs()
             dialogs.Answer("FrmTracesDetails", Sub(f) EnterTracesDetails(f, "MUMA12345B", "Traces@2025", tanShown, userShown))
-            Click(main, "BtnCertificateDetail_Click")
+            MainFormTests.Click(main, "BtnCertificateDetail_Click")
             Assert.Equal({"Updated Successful."}, dialogs.Messages)
         End Using
         Assert.Equal("MUMA12345B", tanShown)
@@ -109,7 +104,7 @@ Public Class DatabaseTests
         Dim tanShown As String = "", userShown As String = ""
         Using dialogs As New Dialogs()
             dialogs.Answer("FrmTracesDetails", Sub(f) EnterTracesDetails(f, "MUMA12345B", "Traces@2025", tanShown, userShown))
-            Click(main, "BtnCertificateDetail_Click")
+            MainFormTests.Click(main, "BtnCertificateDetail_Click")
             Assert.Equal({"Password should not be Blank!" & vbNewLine, "Updated Successful."}, dialogs.Messages)
         End Using
         Assert.Equal("MUMA12345B", userShown)
@@ -131,7 +126,7 @@ Public Class DatabaseTests
                                                  list.Items(0).Checked = True
                                                  Find(Of Button)(f, "cmdOpenfile").PerformClick()
                                              End Sub)
-            Click(main, "RecentFilesToolStripMenuItem1_Click")
+            MainFormTests.Click(main, "RecentFilesToolStripMenuItem1_Click")
         End Using
         Assert.Equal("1|Regular27Q.xlsm|SAMPLE TRADERS PRIVATE LIMITED|MUMA12345B|2025-26|Q1|27Q", listed)
         Assert.Equal(MainProgramTests.Sample("Regular27Q.xlsm"), MdlMain.FileName)
@@ -150,7 +145,7 @@ Public Class DatabaseTests
         Try
             Using dialogs As New Dialogs()
                 dialogs.Answer("Frm_WebCore", answer)
-                Click(main, "WebLoginToolStripMenuItem_Click")
+                MainFormTests.Click(main, "WebLoginToolStripMenuItem_Click")
                 messages.AddRange(dialogs.Messages)
             End Using
             Return IO.File.ReadAllLines(file)

@@ -4,10 +4,10 @@ Imports ExcelTestVB
 ' The main form's jobs on the workbook: the error list, search and filter, save.
 <Settled>
 Public Class MainFormTests
-    ' Raises a handler as a click would; a Nothing sender is how the program calls save without
-    ' its confirmation message.
-    Private Shared Sub Click(main As Frm_ExcelUtility, handler As String, Optional sender As Object = "")
-        GetType(Frm_ExcelUtility).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(main, {sender, EventArgs.Empty})
+    ' Raises a form's handler as a click would; a Nothing sender is how the program calls save
+    ' without its confirmation message.
+    Friend Shared Sub Click(target As Form, handler As String, Optional sender As Object = "")
+        target.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, {sender, EventArgs.Empty})
     End Sub
 
     <Fact>

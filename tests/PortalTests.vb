@@ -23,7 +23,7 @@ Public Class PortalTests
                                                         DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
                                                         DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
                                                     End Sub)
-                DatabaseTests.Click(main, "BtnImportDeductor_Click")
+                MainFormTests.Click(main, "BtnImportDeductor_Click")
                 Assert.Equal({"File Imported Successfully."}, answers.Messages)
             End Using
             Assert.Equal({Tan, "SUNRISE TEXTILES PRIVATE LIMITED", "RAVI MEHTA", "ABCPM1234K"},
@@ -57,7 +57,7 @@ Public Class PortalTests
                                                          grid.Rows(0).Cells(0).Value = True
                                                          DatabaseTests.Find(Of Button)(f, "btnSelectChallan").PerformClick()
                                                      End Sub)
-                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                MainFormTests.Click(main, "BtnImportChallanfromITPortal_Click")
                 Assert.Empty(answers.Messages)
             End Using
             Assert.Equal({"07-May-2025 194C 0510308 00123 15000", "06-Jun-2025 194J 6390009 00456 27500"}, listed)
@@ -89,14 +89,14 @@ Public Class PortalTests
             signOut.CallMethod("SignIn", {Tan, "", "", ""})
             Using answers As New Dialogs()
                 answers.Answer("Frm_ChallanDetails", Sub(f)
-                                                         DatabaseTests.Click(f, "btn_update_Click")
+                                                         MainFormTests.Click(f, "btn_update_Click")
                                                          f.Close()
                                                      End Sub)
                 answers.Answer("frm_DepartmentLogin", Sub(f)
                                                           DatabaseTests.Find(Of TextBox)(f, "txtCaptcha").Text = "K7QX2M"
                                                           DatabaseTests.Find(Of Button)(f, "btnProceed").PerformClick()
                                                       End Sub)
-                DatabaseTests.Click(main, "BtnImportChallanfromITPortal_Click")
+                MainFormTests.Click(main, "BtnImportChallanfromITPortal_Click")
                 Assert.Empty(answers.Messages)
             End Using
             Assert.Equal({"123 2500", "456 0"}, install.Rows("SELECT ChallanNumber, UnconsumedAmt FROM DowloadedChallan ORDER BY ChallanNumber"))

@@ -74,7 +74,7 @@ Public Class ReturnFilingTests
                                                   ackId = CType(f, frm_RegisterDSC).DSCId
                                                   f.Close()
                                               End Sub)
-            DatabaseTests.Click(main, "Timer2_Tick")
+            MainFormTests.Click(main, "Timer2_Tick")
             Assert.Equal({"Do you want to upload FVU file to portal? ", "No DSC token found. Insert the DSC token and try again."}, dialogs.Messages)
             main.Dispose()
         End Using
@@ -89,7 +89,7 @@ Public Class ReturnFilingTests
     Public Sub AReturnThePortalAlreadyHoldsIsNotUploadedAgain()
         Using dialogs As New Dialogs()
             Dim main = ValidatedReturn("27Q", dialogs)
-            DatabaseTests.Click(main, "Timer2_Tick")
+            MainFormTests.Click(main, "Timer2_Tick")
             Assert.Equal({"Do you want to upload FVU file to portal? ", "Already Uploaded. Ack No : ACK260000067890 On 2025-07-20."}, dialogs.Messages)
             main.Dispose()
         End Using
@@ -110,7 +110,7 @@ Public Class ReturnFilingTests
             For Each copy As String In copies
                 File.Copy(host, copy, True)
             Next
-            DatabaseTests.Click(MdlMain.obj_FrmMain, "ADPToolStripMenuItem_Click")
+            MainFormTests.Click(MdlMain.obj_FrmMain, "ADPToolStripMenuItem_Click")
             For attempt As Integer = 1 To 60
                 If File.Exists(log) Then Exit For
                 Threading.Thread.Sleep(500)
