@@ -366,7 +366,7 @@ Namespace DevExpress.XtraSpreadsheet
             Dim filter As SheetAutoFilter = m_Shown.AutoFilter
             Dim values As New SortedSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
             For row As Integer = filter.FirstDataRow() To filter.LastDataRow()
-                Dim text As String = m_Shown.DisplayTextAt(row, filter.Area.LeftColumnIndex + offset)
+                Dim text As String = m_Shown.DisplayTextAt(row, e.ColumnIndex)
                 values.Add(If(text.Trim() = "", "", text))
             Next
             m_FilterMenu.Items.Clear()
