@@ -187,7 +187,7 @@ End Class
 ' the system drive (kept aside and put back afterwards) names the Settings folder shipped beside
 ' the program, whose Config\config.xml names the server; the calls that name no folder read the
 ' server from Config\config.xml beside the running program, put there meanwhile; the jobs' tables
-' start empty.
+' start empty and are left empty, as the schema load leaves them.
 Friend Class HostInstall
     Implements IDisposable
     Private Shared ReadOnly PathFile As String = Path.Combine(Path.GetPathRoot(Environment.SystemDirectory & Path.DirectorySeparatorChar), "TdsPath.txt")
@@ -196,15 +196,20 @@ Friend Class HostInstall
     Private ReadOnly keptPathFile As String = If(File.Exists(PathFile), File.ReadAllText(PathFile), Nothing)
     Private ReadOnly keptType As String = mdlregistrationcheck.Glb_TDSType
     Private ReadOnly keptDatabase As String = mdlData.DatabaseComp_Main
+    Private Shared ReadOnly JobTables As String() = {"mstCompany", "MstCompanyExt", "DowloadedChallan", "TANRegistration", "TDSRegularExcelMain.TDSRegularExcelDetail"}
 
     Public Sub New()
         File.WriteAllText(PathFile, settings & vbLf)
         Directory.CreateDirectory(Path.GetDirectoryName(programConfig))
         File.Copy(Path.Combine(settings, "..", "Config", "config.xml"), programConfig, True)
-        For Each table As String In {"mstCompany", "MstCompanyExt", "DowloadedChallan", "TANRegistration", "TDSRegularExcelMain.TDSRegularExcelDetail"}
+        EmptyJobTables()
+        mdlregistrationcheck.Glb_TDSType = Nothing
+    End Sub
+
+    Private Sub EmptyJobTables()
+        For Each table As String In JobTables
             Execute("DELETE FROM " & table)
         Next
-        mdlregistrationcheck.Glb_TDSType = Nothing
     End Sub
 
     ' The program's own connection to the server its settings name; the mode it reads for this
@@ -239,6 +244,7 @@ Friend Class HostInstall
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        EmptyJobTables()
         If keptPathFile Is Nothing Then File.Delete(PathFile) Else File.WriteAllText(PathFile, keptPathFile)
         File.Delete(programConfig)
         mdlregistrationcheck.Glb_TDSType = keptType
