@@ -232,6 +232,11 @@ Friend Class HostInstall
         End Using
     End Sub
 
+    ' The portal's company, with its ITD password stored for the TAN as the portal jobs look it up.
+    Public Sub AddPortalCompany(tan As String)
+        Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", tan)
+    End Sub
+
     ' Each row's fields joined by spaces.
     Public Function Rows(sql As String) As List(Of String)
         Dim result As New List(Of String)

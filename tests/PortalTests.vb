@@ -41,7 +41,7 @@ Public Class PortalTests
     <Fact>
     Public Sub ImportsTheChallansFromTheItPortal()
         Using install As New HostInstall()
-            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            install.AddPortalCompany(Tan)
             Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
             MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
             mdlregistrationcheck.Global_FYear = 0
@@ -111,7 +111,7 @@ Public Class PortalTests
     <Fact>
     Public Sub GetsTheEarlierReceiptNumberFromTheItPortal()
         Using install As New HostInstall()
-            install.Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", Tan)
+            install.AddPortalCompany(Tan)
             Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
             MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
             main.VerifyData_Brasatia_ETDS()

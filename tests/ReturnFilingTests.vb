@@ -27,7 +27,7 @@ Public Class ReturnFilingTests
     ' with the ITD password stored for the TAN and downloads TDSCSI.csi into the text file's folder.
     <Fact>
     Public Sub TheCsiFileComesFromTheItPortal()
-        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
+        install.AddPortalCompany(Tan)
         MainProgramTests.Open("Regular26Q.xlsm", "26Q")
         MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
         mdlData.TANNoForCSI = MdlMain.sheetDeductor.Cells(0, 1).DisplayText
@@ -45,7 +45,7 @@ Public Class ReturnFilingTests
     ' .fvu) in the folder and lets Timer2 hand it on; the upload is agreed to and FrmFVU_Uplaod's
     ' Upload pressed.
     Private Function ValidatedReturn(form As String, dialogs As Dialogs) As Frm_ExcelUtility
-        install.Execute("INSERT INTO mstCompany (ID, OrgCode, TANNo, ITDPassword) VALUES (1, '1', @p0, 'Itd@2025')", Tan)
+        install.AddPortalCompany(Tan)
         Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
         MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
         MdlMain.savewhere = Path.Combine(folder, "eTDS.txt")
