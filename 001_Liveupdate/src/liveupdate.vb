@@ -57,7 +57,7 @@ Here:
             My.Resources.ResourceManager.ReleaseAllResources()
             Dim p() As Process = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower() <> "tdsliv~3" And proc.ProcessName.ToLower <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -70,7 +70,7 @@ Here:
         Catch ex As Exception
             Dim p() As Process = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower() <> "tdsliv~3" And proc.ProcessName.ToLower <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     counter += 1
                     If (counter <= 3) Then
                         GoTo Here
@@ -96,7 +96,7 @@ Here:
         Dim p(), proc As Process
         p = Process.GetProcesses
         For Each proc In p
-            If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower() <> "tdsliv~3" And proc.ProcessName.ToLower <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+            If IsOtherUpdater(proc) Then
                 proc.CloseMainWindow()
                 If (Not proc.HasExited) Then
                     proc.Kill()
@@ -195,7 +195,7 @@ Here:
             Dim alpro() As Process = Process.GetProcesses
             alpro = Process.GetProcesses
             For Each p As Process In alpro
-                If (p.ProcessName.ToLower() <> "web-e-tdsserver" And p.ProcessName.ToLower() <> "web-e-~1" And p.ProcessName.ToLower() <> "web-e-~2" And p.ProcessName.ToLower() <> "web-e-~3" And p.ProcessName.ToLower <> "web-e-~4" And p.ProcessName.ToLower() <> "web-e-~5" And p.ProcessName.ToLower() <> "tdseserver" And p.ProcessName.ToLower() <> "tdsese~1" And p.ProcessName.ToLower() <> "Web-e-TDSRegularExcel".ToLower() And p.ProcessName.ToLower() <> "Web-e-TDSReviseExcel".ToLower() And p.ProcessName.ToLower() <> "tdsese~2") Or p.ProcessName.ToLower() = "tdsese~3" Then
+                If p.ProcessName.ToLower() = "web-e-tdsserver" Or p.ProcessName.ToLower() = "web-e-~1" Or p.ProcessName.ToLower() = "web-e-~2" Or p.ProcessName.ToLower() = "web-e-~3" Or p.ProcessName.ToLower = "web-e-~4" Or p.ProcessName.ToLower() = "web-e-~5" Or p.ProcessName.ToLower() = "tdseserver" Or p.ProcessName.ToLower() = "tdsese~1" Or p.ProcessName.ToLower() = "Web-e-TDSRegularExcel".ToLower() Or p.ProcessName.ToLower() = "Web-e-TDSReviseExcel".ToLower() Or p.ProcessName.ToLower() = "tdsese~2" Or p.ProcessName.ToLower() = "tdsese~3" Then
                     p.Kill()
                 End If
             Next
@@ -220,7 +220,7 @@ Here:
             Dim p(), proc As Process
             p = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower() <> "tdsliv~3" And proc.ProcessName.ToLower <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -253,7 +253,7 @@ Here:
             Dim p(), proc As Process
             p = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower() <> "tdsliv~3" And proc.ProcessName.ToLower <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -537,7 +537,7 @@ CompareVersions:
         End If
         If v1 > v2 Then
             boolExcelLiveUpdate = True
-            Lvi = List_status.Items.Add("Live Update Excel Updates")
+            Lvi = List_status.Items.Add("Excel Live Update Updates")
         End If
         WriteLog("Compare boolExcelLiveUpdate =" & boolExcelLiveUpdate)
 
@@ -587,7 +587,7 @@ CompareVersions:
                 My.Resources.ResourceManager.ReleaseAllResources()
                 Dim ps() As Process = Process.GetProcesses
                 For Each p As Process In ps
-                    If (p.ProcessName.ToLower() <> "tdsliveupdate" And p.ProcessName.ToLower() <> "tdsliv~1" And p.ProcessName.ToLower() <> "tdsliv~2" And p.ProcessName.ToLower <> "tdsliv~3" And p.ProcessName.ToLower() <> "tdsliveupdate~1") Or p.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                    If IsOtherUpdater(p) Then
                         p.CloseMainWindow()
                         If (Not p.HasExited) Then
                             p.Kill()
@@ -839,7 +839,7 @@ CompareVersions:
             End If
             List_status.Refresh()
             For i = 0 To List_status.Items.Count - 1
-                If List_status.Items(i).Text = "Regular Excel Sheet Updates" Then
+                If List_status.Items(i).Text = "Regular ExcelSheet Updates" Then
                     List_status.Items(i).Text = "Downloading Completed (Regular Excel Sheet)"
                     List_status.Items(i).Checked = True
                     Exit For
@@ -861,7 +861,7 @@ CompareVersions:
             End If
             List_status.Refresh()
             For i = 0 To List_status.Items.Count - 1
-                If List_status.Items(i).Text = "Revise Excel Sheet Updates" Then
+                If List_status.Items(i).Text = "Revise ExcelSheet Updates" Then
                     List_status.Items(i).Text = "Downloading Completed (Revise Excel Sheet)"
                     List_status.Items(i).Checked = True
                     Exit For
@@ -937,7 +937,7 @@ CompareVersions:
             My.Resources.ResourceManager.ReleaseAllResources()
             Dim p() As Process = Process.GetProcesses
             For Each proc As Process In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -961,6 +961,7 @@ CompareVersions:
         lblInfo.Refresh()
         Try
             CloseAllSwInstance()
+            BackupCurrentFiles()
             movefile()
         Catch ex As Exception
             lblInfo.Text = "Error Updating Files : Rolling Back Previous Files."
@@ -980,7 +981,7 @@ CompareVersions:
             My.Resources.ResourceManager.ReleaseAllResources()
             Dim p() As Process = Process.GetProcesses
             For Each proc As Process In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -1317,7 +1318,7 @@ CompareVersions:
                 Dim p() As Process = Process.GetProcesses
                 WriteLog("1.2")
                 For Each proc In p
-                    If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                    If IsOtherUpdater(proc) Then
                         proc.CloseMainWindow()
                         If (Not proc.HasExited) Then
                             proc.Kill()
@@ -1348,7 +1349,7 @@ CompareVersions:
                 Dim p() As Process = Process.GetProcesses
                 WriteLog("1.1.4")
                 For Each proc In p
-                    If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                    If IsOtherUpdater(proc) Then
                         proc.CloseMainWindow()
                         If (Not proc.HasExited) Then
                             proc.Kill()
@@ -1379,6 +1380,23 @@ CompareVersions:
         End Try
         Return Nothing
     End Function
+
+    Private Function IsOtherUpdater(ByVal proc As Process) As Boolean
+        Dim n As String = proc.ProcessName.ToLower()
+        Return (n = "tdsliveupdate" Or n = "tdsliv~1" Or n = "tdsliv~2" Or n = "tdsliv~3" Or n = "tdsliveupdate~1" Or n = "tdsliveupdate~2") AndAlso proc.Id <> Process.GetCurrentProcess().Id
+    End Function
+
+    Private Sub BackupCurrentFiles()
+        For Each fName As String In New String() {"Entity.dll", "DALC.dll", "BLL.dll", "Controllar.dll", "Web-e-TDS.exe", "TDSeServer.exe", "TDSLiveUpdate.exe"}
+            Try
+                If File.Exists(Application.StartupPath & "\" & fName) Then
+                    File.Copy(Application.StartupPath & "\" & fName, Application.StartupPath & "\UpdateVer" & "\Ver" & glb_ver & "\" & fName, True)
+                End If
+            Catch ex As Exception
+                WriteLog("Backup " & fName & " Exception : " & ex.Message)
+            End Try
+        Next
+    End Sub
 
     Private Sub RollBack()
         Try
@@ -1487,7 +1505,7 @@ Here:
             My.Resources.ResourceManager.ReleaseAllResources()
             Dim p() As Process = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     proc.CloseMainWindow()
                     If (Not proc.HasExited) Then
                         proc.Kill()
@@ -1500,7 +1518,7 @@ Here:
         Catch ex As Exception
             Dim p() As Process = Process.GetProcesses
             For Each proc In p
-                If (proc.ProcessName.ToLower() <> "tdsliveupdate" And proc.ProcessName.ToLower() <> "tdsliv~1" And proc.ProcessName.ToLower() <> "tdsliv~2" And proc.ProcessName.ToLower <> "tdsliv~3" And proc.ProcessName.ToLower() <> "tdsliveupdate~1") Or proc.ProcessName.ToLower() = "tdsliveupdate~2" Then
+                If IsOtherUpdater(proc) Then
                     counter += 1
                     If (counter <= 3) Then
                         GoTo Here
@@ -1596,6 +1614,7 @@ Download:
             WriteLog(sUrl.ToString.Substring(sUrl.LastIndexOf("/") + 1).ToString & " Download Complete")
         Catch ex As Exception
             WriteLog(ex.Message.ToString & ":Download")
+            Throw
         End Try
     End Sub
 
@@ -1695,19 +1714,20 @@ Download:
             DES.IV = Encoding.ASCII.GetBytes(sKey)
 
             ' Create a file stream to read the encrypted file back.
-            Dim fsread As New FileStream(sInputFilename, FileMode.Open, FileAccess.Read)
-            ' Create a DES decryptor from the DES instance.
-            Dim desdecrypt As ICryptoTransform = DES.CreateDecryptor()
-            ' Create crypto stream set to read and do a DES decryption transform on incoming bytes.
-            Dim cryptostreamDecr As New CryptoStream(fsread, desdecrypt, CryptoStreamMode.Read)
-            Dim fsDecrypted As New StreamReader(cryptostreamDecr)
-            Dim plainText As String = ""
-            plainText = fsDecrypted.ReadToEnd()
+            Using fsread As New FileStream(sInputFilename, FileMode.Open, FileAccess.Read)
+                ' Create a DES decryptor from the DES instance.
+                Dim desdecrypt As ICryptoTransform = DES.CreateDecryptor()
+                ' Create crypto stream set to read and do a DES decryption transform on incoming bytes.
+                Dim cryptostreamDecr As New CryptoStream(fsread, desdecrypt, CryptoStreamMode.Read)
+                Dim fsDecrypted As New StreamReader(cryptostreamDecr)
+                Dim plainText As String = ""
+                plainText = fsDecrypted.ReadToEnd()
 
-            fsread.Close()
-            cryptostreamDecr.Close()
+                fsread.Close()
+                cryptostreamDecr.Close()
 
-            Return plainText
+                Return plainText
+            End Using
         Catch
         End Try
         Return Nothing
@@ -1781,10 +1801,12 @@ Download:
                     entry.Extract(InstallDir, ExtractExistingFileAction.OverwriteSilently)
                 Catch ex As Exception
                     WriteLog("UnPack Extract Exception : " & ex.Message)
+                    Throw
                 End Try
             Next
         Catch ex As Exception
             WriteLog("UnPack Creating Instance Ionic.Zip.ZipFile Exception : " & ex.Message)
+            Throw
         End Try
     End Sub
 
