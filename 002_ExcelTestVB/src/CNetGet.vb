@@ -140,6 +140,9 @@ Public Class CNetGet
             Me.SetStatus("Ready")
             Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
+            sLastError = ex.Message.ToString
+            Me.SetStatus("Ready")
+            Windows.Forms.Cursor.Current = Cursors.Default
         End Try
     End Function
 #End Region
@@ -165,8 +168,10 @@ Public Class CNetGet
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Me.SetStatus("Opening: " & sUrl)
 
+            hUrlFile = 0
             If Not IsNothing(vFileName) Then
                 fileHandle = CShort(FreeFile())
+                System.IO.File.Delete(CStr(vFileName))
                 FileOpen(CInt(fileHandle), CStr(vFileName), OpenMode.Binary)
                 isFileOpen = True
             End If
@@ -204,18 +209,22 @@ Public Class CNetGet
                 Loop
 
                 InternetCloseHandle(hUrlFile)
+                hUrlFile = 0
                 ' FileClose with no arguments closes every file opened through FileOpen, not just
                 ' this one.
                 If isFileOpen Then FileClose()
                 ReadUrl = True
             Else
                 Me.CheckError()
+                If isFileOpen Then FileClose(CInt(fileHandle))
             End If
 
             Me.SetStatus("Ready")
             Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
             sLastError = ex.Message.ToString
+            If hUrlFile Then InternetCloseHandle(hUrlFile)
+            If isFileOpen Then FileClose(CInt(fileHandle))
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
     End Function
@@ -223,7 +232,8 @@ Public Class CNetGet
 
     Private Sub SetStatus(ByRef sInStatus As String)
         Try
-            objWindow = sInStatus
+            sStatus = sInStatus
+            If TypeOf objWindow Is Windows.Forms.Control Then CType(objWindow, Windows.Forms.Control).Text = sInStatus
             ' DoEvents lets queued window messages run, including user input, while the download
             ' is still in progress.
             Windows.Forms.Application.DoEvents() 'Give the form a chance to update
