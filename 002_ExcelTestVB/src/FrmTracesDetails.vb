@@ -102,8 +102,8 @@ Public Class FrmTracesDetails
     End Sub
     Private Sub FrmTracesDetails_Load(sender As Object, e As EventArgs) Handles Me.Load
         WebControlCS.Theme.ApplyTheme(Me, MyTheme)           'Background and foreground color of this form as per theme
-        gettaninfo()
         TdsFilePath = SearchOSDrivePath()
+        gettaninfo()
         txtTan.Text = Global_TANNo
     End Sub
     Private Sub gettaninfo()
