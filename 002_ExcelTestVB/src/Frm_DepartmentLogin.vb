@@ -154,18 +154,21 @@ Public Class frm_DepartmentLogin
             objPostActivity = New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "testRequest.TracesNewSite", "TDS")
             Dim ofrmWait As New frm_wait
             ofrmWait.Show("")
+            Try
 
-            Dim ctaptchaText As String = ""
-            Dim ParaMeter() As Object = {ctaptchaText}
-            Dim bImage As System.Drawing.Image = objPostActivity.CallMethod("GetTracesCaptcha", ParaMeter)
-            ' Proceed appears only once a captcha image arrives. Refresh is always shown so
-            ' another can be requested.
-            If Not (bImage Is Nothing) Then
-                PictureBoxCaptcha.BackgroundImage = bImage
-                btnProceed.Visible = True
-            End If
-            btnRefresh.Visible = True
-            ofrmWait.Close()
+                Dim ctaptchaText As String = ""
+                Dim ParaMeter() As Object = {ctaptchaText}
+                Dim bImage As System.Drawing.Image = objPostActivity.CallMethod("GetTracesCaptcha", ParaMeter)
+                ' Proceed appears only once a captcha image arrives. Refresh is always shown so
+                ' another can be requested.
+                If Not (bImage Is Nothing) Then
+                    PictureBoxCaptcha.BackgroundImage = bImage
+                    btnProceed.Visible = True
+                End If
+                btnRefresh.Visible = True
+            Finally
+                ofrmWait.Close()
+            End Try
         End If
         txtCaptcha.Select()
     End Sub
@@ -393,7 +396,7 @@ Public Class frm_DepartmentLogin
                                     Else
                                         Str = Str & " Invalid Rate"
                                     End If
-                                ElseIf Not (DTCertificate.Select("deducteepan = '" & Row.Item("PermanentAccountNumber") & "' and validfrm <= #" & CDate(Row.Item("DateOnWhichAmountPaid")).ToString("dd/MMM/yyyy") & "# or validto >= #" & CDate(Row.Item("DateOnWhichAmountPaid")).ToString("dd/MMM/yyyy") & "#").Length > 0) Then
+                                ElseIf Not (DTCertificate.Select("deducteepan = '" & Row.Item("PermanentAccountNumber") & "' and validfrm <= #" & CDate(Row.Item("DateOnWhichAmountPaid")).ToString("dd/MMM/yyyy") & "# and validto >= #" & CDate(Row.Item("DateOnWhichAmountPaid")).ToString("dd/MMM/yyyy") & "#").Length > 0) Then
 
                                     If Str <> "" Then
                                         Str = Str & ", Invalid Date"
@@ -504,11 +507,11 @@ Public Class frm_DepartmentLogin
                 Dim ParaMeter() As Object = {txtTAN.Text.ToString, Val(AccYear).ToString, "", strerror}
                 Dim dt3 As DataTable = objPostActivity.CallMethod("GetCertificateList", ParaMeter)
 
-                If dt3 Is Nothing AndAlso dt3.Rows.Count <= 0 Then
+                If dt3 Is Nothing OrElse dt3.Rows.Count <= 0 Then
 
-                    If para.Length > 0 Then
+                    If ParaMeter.Length > 0 Then
                         FinishWaiting()
-                        strerror = para(3)
+                        strerror = ParaMeter(3)
                         If strerror.Length > 0 Then
                             MessageBox.Show(strerror, "Web-e-TDS")
                         Else
@@ -516,7 +519,7 @@ Public Class frm_DepartmentLogin
                         End If
                     End If
                 Else
-                    If para.Length > 0 Then
+                    If ParaMeter.Length > 0 Then
                         dt1 = dt3
                     End If
                 End If
@@ -585,13 +588,11 @@ Public Class frm_DepartmentLogin
                     Else
                         If MessageBox.Show(ErrorStatus, "Web-e-Tds", MessageBoxButtons.RetryCancel, MessageBoxIcon.Stop) = DialogResult.Retry Then
                             Call BindCaptcha(True)
-                            LoadCertificate(True)
                             txtCaptcha.Text = String.Empty
                             SkipToProceed = False
                             Exit Sub
                         Else
                             SkipToProceed = False
-                            LoadCertificate(True)
                             DirectClose = True
                             Me.Close()
                             Exit Sub
