@@ -127,6 +127,7 @@ GetData:
                     Dim objdata As System.Threading.Tasks.Task(Of DataTable)
                     objdata = mdlregistrationcheck.GetCompanyListIncomeTax(str_Url, username, password, Global_TAN)
                     ' Result blocks the UI thread until the web call finishes.
+                    dscheckimport.Tables.Clear()
                     dscheckimport.Tables.Add(objdata.Result)
 
                 Else
