@@ -62,6 +62,8 @@ Partial Public Class Frm_ExcelUtility
                     Return Nothing
                 End If
             Catch ex As Exception
+                CreateLog(ex.Message, "frm_ChallanList", "GetandInsertChallanInTable")
+                Return Nothing
 
             End Try
 
@@ -74,7 +76,12 @@ Partial Public Class Frm_ExcelUtility
             FY2 = AccYear & "-" & (AccYear + 1).ToString().Substring(2, 2)
             AssessYear = Val(AccYear) + 1 & "-" & (Val(AccYear) + 2).ToString().Substring(2, 2)
 
-            dtChallanListDownload = dtPaymentHistory.Select("[assessmentYear]='" & AssessYear & "'").CopyToDataTable()
+            Dim AYRows As DataRow() = dtPaymentHistory.Select("[assessmentYear]='" & AssessYear & "'")
+            If AYRows.Length > 0 Then
+                dtChallanListDownload = AYRows.CopyToDataTable()
+            Else
+                dtChallanListDownload = dtPaymentHistory.Clone()
+            End If
 
             dtPaymentHistory.Rows.Clear()
             challanMaxSerialno = 0
@@ -95,6 +102,7 @@ Partial Public Class Frm_ExcelUtility
                 Else
                     ' Handle the case where the array is shorter than expected
                     MessageBox.Show("webapp.ini does not have enough values.")
+                    FinishWaiting()
                     Return Nothing
                 End If
                 Dim dttable1 As DataTable
@@ -124,6 +132,7 @@ Partial Public Class Frm_ExcelUtility
                     Else
                         ' Handle the case where the array is shorter than expected
                         MessageBox.Show("webapp.ini does not have enough values.")
+                        FinishWaiting()
                         Return Nothing
                     End If
                     challanMaxSerialno = mdlregistrationcheck.GetDowloadedChallanMaxNo(str_Url, username, password).Result
@@ -138,6 +147,7 @@ Partial Public Class Frm_ExcelUtility
                     challanMaxSerialno = ExecuteScalar(strMaxSerialQuery)
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
             ChallanMatchRowscount = Nothing
@@ -165,8 +175,8 @@ Partial Public Class Frm_ExcelUtility
                 For Each rw As DataRow In dtChallanListDownload.Rows
 
                     If ds.Tables.Count > 0 Then
-                        If ds.Tables(0).Rows.Count > 0 Then
-                            ChallanMatchRowscount = ds.Tables("DowloadedChallan").Select("CIN ='" & rw("CIN") & "' ")
+                        If ds.Tables(ds.Tables.Count - 1).Rows.Count > 0 Then
+                            ChallanMatchRowscount = ds.Tables(ds.Tables.Count - 1).Select("CIN ='" & rw("CIN") & "' ")
                         End If
                     End If
 
@@ -231,12 +241,12 @@ Partial Public Class Frm_ExcelUtility
                         MajorCode = NullCheckString(rw("majorHead")).Trim()
                         If ChallanMatchRowscount Is Nothing Then
                             challanMaxSerialno = challanMaxSerialno + 1
-                            strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN & "','" & ReferenceNo & "','" & DateofPayment & "','" & TenderDate & "','" & BankName & "'," & BSRCode & "," & ChallanNo & "," & Amount & ", '" & CreateDate1 & "','" & SecCode & "','" & MajorCode & "')"
+                            strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN.Replace("'", "''") & "','" & ReferenceNo.Replace("'", "''") & "','" & DateofPayment & "','" & TenderDate & "','" & BankName.Replace("'", "''") & "'," & BSRCode & "," & ChallanNo & "," & Amount & ", '" & CreateDate1 & "','" & SecCode.Replace("'", "''") & "','" & MajorCode.Replace("'", "''") & "')"
                         ElseIf ChallanMatchRowscount.Length = 0 Then
                             challanMaxSerialno = challanMaxSerialno + 1
-                            strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN & "','" & ReferenceNo & "','" & DateofPayment & "','" & TenderDate & "','" & BankName & "'," & BSRCode & "," & ChallanNo & "," & Amount & ", '" & CreateDate1 & "','" & SecCode & "','" & MajorCode & "')"
-                        ElseIf ChallanMatchRowscount.Length = 1 Then
-                            strInsertUpdatequery = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName & "' ,BSRcode=" & BSRCode & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = '" & CreateDate1 & "',SecCode='" & SecCode & "',MajorHead='" & MajorCode & "' WHERE cin = '" & CIN & "' And Tanno='" & Global_TANNo & "' "
+                            strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN.Replace("'", "''") & "','" & ReferenceNo.Replace("'", "''") & "','" & DateofPayment & "','" & TenderDate & "','" & BankName.Replace("'", "''") & "'," & BSRCode & "," & ChallanNo & "," & Amount & ", '" & CreateDate1 & "','" & SecCode.Replace("'", "''") & "','" & MajorCode.Replace("'", "''") & "')"
+                        ElseIf ChallanMatchRowscount.Length >= 1 Then
+                            strInsertUpdatequery = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo.Replace("'", "''") & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName.Replace("'", "''") & "' ,BSRcode=" & BSRCode & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = '" & CreateDate1 & "',SecCode='" & SecCode.Replace("'", "''") & "',MajorHead='" & MajorCode.Replace("'", "''") & "' WHERE cin = '" & CIN.Replace("'", "''") & "' And Tanno='" & Global_TANNo & "' "
                         End If
                         issuceed = ExecuteNonQuery(strInsertUpdatequery, DatabaseComp_Main, TdsFilePath)
                     Else
@@ -264,34 +274,34 @@ Partial Public Class Frm_ExcelUtility
                         CIN = NullCheckString(rw("cin")).Trim()
                         SecCode = NullCheckString(rw("SecCode")).Trim()
                         MajorCode = NullCheckString(rw("majorHead")).Trim()
-                        ActualCIN = CIN.Substring(7, 8)
-                        If DateofPayment = "0" And CIN.Length > 0 Then
+                        ActualCIN = If(CIN.Length >= 15, CIN.Substring(7, 8), "")
+                        If DateofPayment = "0" And ActualCIN.Length > 0 Then
                             DateofPayment = ActualCIN.Substring(4, 4) + ActualCIN.Substring(2, 2) + ActualCIN.Substring(0, 2)
 
                         End If
-                        If TenderDate = "0" And CIN.Length > 0 Then
+                        If TenderDate = "0" And ActualCIN.Length > 0 Then
                             TenderDate = ActualCIN.Substring(4, 4) + ActualCIN.Substring(2, 2) + ActualCIN.Substring(0, 2)
 
                         End If
 
                         If File.Exists(Application.StartupPath & "\webapp.ini") = True Then
                             Dim chllan As ChallanUpdate = New ChallanUpdate
-                            If ChallanMatchRowscount.Length = 0 Then
+                            If ChallanMatchRowscount Is Nothing OrElse ChallanMatchRowscount.Length = 0 Then
                                 challanMaxSerialno = challanMaxSerialno + 1
-                                chllan.Querystr = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TAN & "','" & FY1 & "','" & CIN & "','" & ReferenceNo & "','" & DateofPayment & "','" & TenderDate & "','" & BankName & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode & "','" & MajorCode & "')"
+                                chllan.Querystr = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TAN & "','" & FY1 & "','" & CIN.Replace("'", "''") & "','" & ReferenceNo.Replace("'", "''") & "','" & DateofPayment & "','" & TenderDate & "','" & BankName.Replace("'", "''") & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode.Replace("'", "''") & "','" & MajorCode.Replace("'", "''") & "')"
                             ElseIf ChallanMatchRowscount.Length = 1 Then
-                                chllan.Querystr = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName & "' ,BSRcode=" & BSRCode.ToString().PadLeft(7, "0") & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & CreateDate1 & "',SecCode='" & SecCode & "',MajorHead='" & MajorCode & "' WHERE cin = '" & CIN & "' And Tanno='" & Global_TAN & "' "
+                                chllan.Querystr = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo.Replace("'", "''") & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName.Replace("'", "''") & "' ,BSRcode=" & BSRCode.ToString().PadLeft(7, "0") & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & CreateDate1 & "',SecCode='" & SecCode.Replace("'", "''") & "',MajorHead='" & MajorCode.Replace("'", "''") & "' WHERE cin = '" & CIN.Replace("'", "''") & "' And Tanno='" & Global_TAN & "' "
                             End If
                             lstList.Add(chllan)
                         Else
                             If ChallanMatchRowscount Is Nothing Then
                                 challanMaxSerialno = challanMaxSerialno + 1
-                                strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN & "','" & ReferenceNo & "','" & DateofPayment & "','" & TenderDate & "','" & BankName & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode & "','" & MajorCode & "')"
+                                strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN.Replace("'", "''") & "','" & ReferenceNo.Replace("'", "''") & "','" & DateofPayment & "','" & TenderDate & "','" & BankName.Replace("'", "''") & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode.Replace("'", "''") & "','" & MajorCode.Replace("'", "''") & "')"
                             ElseIf ChallanMatchRowscount.Length = 0 Then
                                 challanMaxSerialno = challanMaxSerialno + 1
-                                strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN & "','" & ReferenceNo & "','" & DateofPayment & "','" & TenderDate & "','" & BankName & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode & "','" & MajorCode & "')"
-                            ElseIf ChallanMatchRowscount.Length = 1 Then
-                                strInsertUpdatequery = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName & "' ,BSRcode=" & BSRCode.ToString().PadLeft(7, "0") & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & CreateDate1 & "',SecCode='" & SecCode & "',MajorHead='" & MajorCode & "' WHERE cin = '" & CIN & "' And Tanno='" & Global_TANNo & "' "
+                                strInsertUpdatequery = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & challanMaxSerialno & ",'" & Global_TANNo & "','" & FY1 & "','" & CIN.Replace("'", "''") & "','" & ReferenceNo.Replace("'", "''") & "','" & DateofPayment & "','" & TenderDate & "','" & BankName.Replace("'", "''") & "'," & BSRCode.ToString().PadLeft(7, "0") & "," & ChallanNo & "," & Amount & ",CURRENT_DATE()+0,'" & CreateDate1 & "','" & SecCode.Replace("'", "''") & "','" & MajorCode.Replace("'", "''") & "')"
+                            ElseIf ChallanMatchRowscount.Length >= 1 Then
+                                strInsertUpdatequery = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & ReferenceNo.Replace("'", "''") & "', DateofPayment ='" & DateofPayment & "',TenderDate='" & TenderDate & "',BankName ='" & BankName.Replace("'", "''") & "' ,BSRcode=" & BSRCode.ToString().PadLeft(7, "0") & ",ChallanNumber =" & ChallanNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & CreateDate1 & "',SecCode='" & SecCode.Replace("'", "''") & "',MajorHead='" & MajorCode.Replace("'", "''") & "' WHERE cin = '" & CIN.Replace("'", "''") & "' And Tanno='" & Global_TANNo & "' "
                             End If
                             issuceed = ExecuteNonQuery(strInsertUpdatequery, DatabaseComp_Main, TdsFilePath)
                         End If
@@ -357,7 +367,8 @@ Partial Public Class Frm_ExcelUtility
             End If
             PremUnconsumedAmt = False
             Dim dttable1 As DataTable
-            dttable1 = mdlregistrationcheck.GetDowloadedChallanListData(str_Url, username, password, Global_TAN, FY, startDate1, toDate1, PremUnconsumedAmt).Result
+            dttable1 = mdlregistrationcheck.GetDowloadedChallanListData(str_Url, username, password, Global_TAN, FY3, startDate1, toDate1, PremUnconsumedAmt).Result
+            ds = New DataSet
             ds.Tables.Add(dttable1)
 
         Else

@@ -32,7 +32,8 @@ Partial Public Class Frm_ExcelUtility
 
                 End If
             Catch ex As Exception
-
+                CreateLog(ex.Message, "frm_ChallanList", "GetandInsertChallanInTable")
+                Exit Function
             End Try
 
             Application.DoEvents()
@@ -43,7 +44,8 @@ Partial Public Class Frm_ExcelUtility
 
             Str_FY = Val(AccYear) + 1 & "-" & (Val(AccYear) + 2).ToString().Substring(2, 2)
 
-            dtChallanListDownload = dtPaymentHistory.Select("[assessmentYear]='" + Str_FY + "'").CopyToDataTable()
+            Dim AYRows() As DataRow = dtPaymentHistory.Select("[assessmentYear]='" + Str_FY + "'")
+            dtChallanListDownload = If(AYRows.Length > 0, AYRows.CopyToDataTable(), dtPaymentHistory.Clone())
             dtPaymentHistory.Rows.Clear()
             MaxNo = 0
             If File.Exists(Application.StartupPath & "\webapp.ini") Then
@@ -52,6 +54,7 @@ Partial Public Class Frm_ExcelUtility
 
                 If ceckar.Length < 3 Then
                     MessageBox.Show("webapp.ini does not have enough values.")
+                    FinishWaiting()
 
                     Exit Function
 
@@ -112,7 +115,7 @@ Partial Public Class Frm_ExcelUtility
                 End If
 
             Catch ex As Exception
-
+                Throw
             End Try
 
             rows = Nothing
@@ -136,8 +139,8 @@ Partial Public Class Frm_ExcelUtility
 
                 For Each DRow As DataRow In dtChallanListDownload.Rows
                     If dsChallan.Tables.Count > 0 Then
-                        If dsChallan.Tables(0).Rows.Count > 0 Then
-                            rows = dsChallan.Tables("DowloadedChallan").Select("CIN ='" & DRow("CIN") & "' ")
+                        If dsChallan.Tables(dsChallan.Tables.Count - 1).Rows.Count > 0 Then
+                            rows = dsChallan.Tables(dsChallan.Tables.Count - 1).Select("CIN ='" & DRow("CIN") & "' ")
                         End If
                     End If
                     str_AYearArr = DRow("assessmentYear").ToString.Split("-"c)
@@ -203,12 +206,12 @@ Partial Public Class Frm_ExcelUtility
                         str_MajorCode = NullCheckString(DRow("majorHead")).Trim()
                         If rows Is Nothing Then
                             MaxNo = MaxNo + 1
-                            Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin & "','" & Str_brnNum & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName & "'," & BsrCode & "," & Str_ChlNo & "," & Amount & ", '" & AYear & "','" & str_SecCode & "','" & str_MajorCode & "')"
+                            Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin.Replace("'", "''") & "','" & Str_brnNum.Replace("'", "''") & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName.Replace("'", "''") & "'," & BsrCode & "," & Str_ChlNo & "," & Amount & ", '" & AYear & "','" & str_SecCode.Replace("'", "''") & "','" & str_MajorCode.Replace("'", "''") & "')"
                         ElseIf rows.Length = 0 Then
                             MaxNo = MaxNo + 1
-                            Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin & "','" & Str_brnNum & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName & "'," & BsrCode & "," & Str_ChlNo & "," & Amount & ", '" & AYear & "','" & str_SecCode & "','" & str_MajorCode & "')"
-                        ElseIf rows.Length = 1 Then
-                            Str_InsCI = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName & "' ,BSRcode=" & BsrCode & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = '" & AYear & "',SecCode='" & str_SecCode & "',MajorHead='" & str_MajorCode & "' WHERE cin = '" & Cin & "' And Tanno='" & Global_TANNo & "' "
+                            Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin.Replace("'", "''") & "','" & Str_brnNum.Replace("'", "''") & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName.Replace("'", "''") & "'," & BsrCode & "," & Str_ChlNo & "," & Amount & ", '" & AYear & "','" & str_SecCode.Replace("'", "''") & "','" & str_MajorCode.Replace("'", "''") & "')"
+                        ElseIf rows.Length >= 1 Then
+                            Str_InsCI = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum.Replace("'", "''") & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName.Replace("'", "''") & "' ,BSRcode=" & BsrCode & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = '" & AYear & "',SecCode='" & str_SecCode.Replace("'", "''") & "',MajorHead='" & str_MajorCode.Replace("'", "''") & "' WHERE cin = '" & Cin.Replace("'", "''") & "' And Tanno='" & Global_TANNo & "' "
                         End If
                         issuceed = ExecuteNonQuery(Str_InsCI, DatabaseComp_Main, TdsFilePath)
                     Else
@@ -242,14 +245,14 @@ Partial Public Class Frm_ExcelUtility
                         Cin = NullCheckString(DRow("cin")).Trim()
                         str_SecCode = NullCheckString(DRow("SecCode")).Trim()
                         str_MajorCode = NullCheckString(DRow("majorHead")).Trim()
-                        Strdate = Cin.Substring(7, 8)
+                        Strdate = If(Cin.Length >= 15, Cin.Substring(7, 8), "")
 
 
-                        If str_DOP = "0" And Cin.Length > 0 Then
+                        If str_DOP = "0" And Strdate.Length > 0 Then
                             str_DOP = Strdate.Substring(4, 4) & Strdate.Substring(2, 2) & Strdate.Substring(0, 2)
 
                         End If
-                        If str_TenderDate = "0" And Cin.Length > 0 Then
+                        If str_TenderDate = "0" And Strdate.Length > 0 Then
                             str_TenderDate = Strdate.Substring(4, 4) & Strdate.Substring(2, 2) & Strdate.Substring(0, 2)
 
                         End If
@@ -258,23 +261,23 @@ Partial Public Class Frm_ExcelUtility
                         If File.Exists(Application.StartupPath & "\webapp.ini") Then
 
                             Dim objdwChallanListUpdate As New ChallanUpdate
-                            If rows.Length = 0 Then
+                            If rows Is Nothing OrElse rows.Length = 0 Then
                                 MaxNo = MaxNo + 1
-                                objdwChallanListUpdate.Querystr = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & mdlMain.Global_TAN & "','" & str_FinancialYear & "','" & Cin & "','" & Str_brnNum & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode & "','" & str_MajorCode & "')"
+                                objdwChallanListUpdate.Querystr = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & mdlMain.Global_TAN & "','" & str_FinancialYear & "','" & Cin.Replace("'", "''") & "','" & Str_brnNum.Replace("'", "''") & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName.Replace("'", "''") & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode.Replace("'", "''") & "','" & str_MajorCode.Replace("'", "''") & "')"
                             ElseIf rows.Length = 1 Then
 
-                                objdwChallanListUpdate.Querystr = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName & "' ,BSRcode=" & BsrCode.ToString().PadLeft(7, "0"c) & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & AYear & "',SecCode='" & str_SecCode & "',MajorHead='" & str_MajorCode & "' WHERE cin = '" & Cin & "' And Tanno='" & mdlMain.Global_TAN & "' "
+                                objdwChallanListUpdate.Querystr = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum.Replace("'", "''") & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName.Replace("'", "''") & "' ,BSRcode=" & BsrCode.ToString().PadLeft(7, "0"c) & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & AYear & "',SecCode='" & str_SecCode.Replace("'", "''") & "',MajorHead='" & str_MajorCode.Replace("'", "''") & "' WHERE cin = '" & Cin.Replace("'", "''") & "' And Tanno='" & mdlMain.Global_TAN & "' "
                             End If
                             dwChallanListUpdate.Add(objdwChallanListUpdate)
                         Else
                             If rows Is Nothing Then
                                 MaxNo = MaxNo + 1
-                                Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin & "','" & Str_brnNum & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode & "','" & str_MajorCode & "')"
+                                Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin.Replace("'", "''") & "','" & Str_brnNum.Replace("'", "''") & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName.Replace("'", "''") & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode.Replace("'", "''") & "','" & str_MajorCode.Replace("'", "''") & "')"
                             ElseIf rows.Length = 0 Then
                                 MaxNo = MaxNo + 1
-                                Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin & "','" & Str_brnNum & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode & "','" & str_MajorCode & "')"
-                            ElseIf rows.Length = 1 Then
-                                Str_InsCI = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName & "' ,BSRcode=" & BsrCode.ToString().PadLeft(7, "0"c) & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & AYear & "',SecCode='" & str_SecCode & "',MajorHead='" & str_MajorCode & "' WHERE cin = '" & Cin & "' And Tanno='" & Global_TANNo & "' "
+                                Str_InsCI = "INSERT into DowloadedChallan(SerialNo,Tanno,FinancialYear,cin,BankReferenceNumber,DateofPayment,TenderDate,BankName,BSRcode,ChallanNumber,Amount,CreateDt,CreateTime,SecCode,MajorHead) values (" & MaxNo & ",'" & Global_TANNo & "','" & str_FinancialYear & "','" & Cin.Replace("'", "''") & "','" & Str_brnNum.Replace("'", "''") & "','" & str_DOP & "','" & str_TenderDate & "','" & str_BankName.Replace("'", "''") & "'," & BsrCode.ToString().PadLeft(7, "0"c) & "," & Str_ChlNo & "," & Amount & ",CURRENT_DATE()+0,'" & AYear & "','" & str_SecCode.Replace("'", "''") & "','" & str_MajorCode.Replace("'", "''") & "')"
+                            ElseIf rows.Length >= 1 Then
+                                Str_InsCI = "UPDATE DowloadedChallan SET BankReferenceNumber = '" & Str_brnNum.Replace("'", "''") & "', DateofPayment ='" & str_DOP & "',TenderDate='" & str_TenderDate & "',BankName ='" & str_BankName.Replace("'", "''") & "' ,BSRcode=" & BsrCode.ToString().PadLeft(7, "0"c) & ",ChallanNumber =" & Str_ChlNo & ",Amount =" & Amount & ",UpdateDt = CURRENT_DATE() + 0,UpdateTime='" & AYear & "',SecCode='" & str_SecCode.Replace("'", "''") & "',MajorHead='" & str_MajorCode.Replace("'", "''") & "' WHERE cin = '" & Cin.Replace("'", "''") & "' And Tanno='" & Global_TANNo & "' "
                             End If
                             issuceed = ExecuteNonQuery(Str_InsCI, DatabaseComp_Main, TdsFilePath)
 
@@ -342,8 +345,9 @@ Partial Public Class Frm_ExcelUtility
                 password = EncryptionHelper.Decrypt(CheckAry(2))
             End If
             PremUnconsumedAmt = False
-            Dim dtATtchedChallan As DataTable = GetDowloadedChallanListData(str_Url, username, password, mdlMain.Global_TAN, SrNo, DateOfPayment, endDateOfPayment, PremUnconsumedAmt).Result()
+            Dim dtATtchedChallan As DataTable = GetDowloadedChallanListData(str_Url, username, password, mdlMain.Global_TAN, str_FinancialYearr, DateOfPayment, endDateOfPayment, PremUnconsumedAmt).Result()
 
+            dsChallan = New DataSet
             dsChallan.Tables.Add(dtATtchedChallan)
             Return dsChallan
         Else
