@@ -30,6 +30,7 @@ Partial Public Class Frm_ExcelUtility
         ' Counts rows since the last progress message; as a Double it starts at 0 without an
         ' explicit assignment.
         Dim CurrentRowNo As Double
+        Dim IsBatchOpen As Boolean = False
 
         Try
             ' Shared totals are zeroed before any reading, so a second run on the same workbook
@@ -154,8 +155,9 @@ Partial Public Class Frm_ExcelUtility
                 DT.Columns.Add("TotalTaxDeposited", GetType(Decimal))
             End If
             ' Suspends recalculation and redraw while many cells are recoloured; EndUpdate near
-            ' the end of the Try block closes it.
+            ' the end of the Try block, or in the Catch, closes it.
             workbook.BeginUpdate()
+            IsBatchOpen = True
 
             ' Pads the main loop's ceiling by 100 rows past the first blank row. The loop still
             ' stops at the first all-blank row, so the padding only limits how far it may go.
@@ -328,7 +330,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
-                                Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
+                                Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
                                 If res = "7" Then
                                     IsFormulaAlert = False
                                     Exit For
@@ -831,7 +833,7 @@ Partial Public Class Frm_ExcelUtility
                                         ' certificate filled skips the first branch and reaches
                                         ' the below-1.5 branch, which only needs some code.
                                         If ValueOfSectionCol = "194JA" And Val(Value_Rate) = 0 And StrHigherRate = "" Then
-                                            If Not (CurrentVal = "A" And CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U" Or CurrentVal = "P") Then
+                                            If Not (CurrentVal = "A" Or CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U" Or CurrentVal = "P") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
@@ -876,7 +878,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' From AccYear 2018, 194A at rate 0 lists a blank code. R, A,
                                     ' B, D, U, P, Q or Y turn the cell white, and any other code
                                     ' is listed. With a positive rate, code R is listed when
-                                    ' DBNullTodouble of the deduction-date text is 10 or less.
+                                    ' the rate is 10 or less.
                                     If AccYear >= 2018 Then
                                         If ValueOfSectionCol = "194A" Then
                                             If Pan_Ref = "PANNOTAVBL" Or Pan_Ref = "PANINVALID" Or Pan_Ref = "PANAPPLIED" Then
@@ -895,7 +897,7 @@ Partial Public Class Frm_ExcelUtility
                                                         sheet.Cells.Item(i, n).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                                     End If
-                                                ElseIf (DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).Displaytext) > 0 And DBNullTodouble(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText) <= 10) And CurrentVal = "R" Then
+                                                ElseIf (DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).Displaytext) > 0 And DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) <= 10) And CurrentVal = "R" Then
                                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                                 End If
@@ -903,15 +905,15 @@ Partial Public Class Frm_ExcelUtility
                                         End If
                                     ElseIf AccYear < 2018 Then
                                         ' Before AccYear 2018, 194A at rate 0 rejects R, D and E.
-                                        ' A positive rate with R follows the same deduction-date
-                                        ' test as above.
+                                        ' A positive rate with R follows the same rate test as
+                                        ' above.
                                         If ValueOfSectionCol = "194A" Then
                                             If DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) = 0 Then
                                                 If (CurrentVal = "R" Or CurrentVal = "D" Or CurrentVal = "E") Then
                                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                                 End If
-                                            ElseIf (DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).Displaytext) > 0 And DBNullTodouble(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText) <= 10) And CurrentVal = "R" Then
+                                            ElseIf (DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).Displaytext) > 0 And DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) <= 10) And CurrentVal = "R" Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
@@ -1225,6 +1227,7 @@ Partial Public Class Frm_ExcelUtility
             ' once. The forced collections then release the many temporary cell and string objects
             ' created during the pass.
             workbook.EndUpdate()
+            IsBatchOpen = False
             GC.Collect()
             GC.WaitForPendingFinalizers()
             GC.Collect()
@@ -1233,8 +1236,12 @@ Partial Public Class Frm_ExcelUtility
             ' message gives the 1-based row and column where i and n stood, so it points at the
             ' cell being checked when the failure happened.
             CreateLog(ex, Name, "ValidateDeductee26Q")
+            If IsBatchOpen Then
+                IsBatchOpen = False
+                workbook.EndUpdate()
+            End If
             FinishWaiting()
-            MsgBox("Error in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2).DisplayText) + "  , Error Type : " + ex.Message)
+            MsgBox("Error in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + "  , Error Type : " + ex.Message)
         End Try
     End Sub
 
