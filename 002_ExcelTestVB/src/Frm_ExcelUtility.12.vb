@@ -12,7 +12,7 @@ Partial Public Class Frm_ExcelUtility
     ''' Validates the financial year and the return text file, picks a licence key from the settings
     ''' files that match the install type, then starts Web-TDSADP.exe with the key, the text file
     ''' and the program folder. The early checks stop with a message box or silently. From the
-    ''' install-type lookup onward, errors are only logged. The method does not wait for the
+    ''' install-type lookup onward, errors are logged and shown to the user. The method does not wait for the
     ''' launched program and returns nothing to its caller.
     ''' </summary>
     Sub TDSADPFile()
@@ -105,16 +105,23 @@ Partial Public Class Frm_ExcelUtility
 
         ' Cells is indexed from zero, so (30, 1) is row 31, column B for 24Q; (29, 1) is row 30
         ' for 26Q; and (28, 1) is row 29 for every other form. Text shorter than four characters
-        ' throws in Substring here, outside the Try below, so the exception reaches the caller.
+        ' stops the method with a message.
+        Dim YearText As String
         If FormName = "24Q" Then
-            ' AccYear is not a local, so this overwrite changes the year value that other code in
-            ' the program reads later.
-            AccYear = sheetDeductor.Cells(30, 1).DisplayText.ToString().Substring(0, 4)
+            YearText = sheetDeductor.Cells(30, 1).DisplayText.ToString()
         ElseIf FormName = "26Q" Then
-            AccYear = sheetDeductor.Cells(29, 1).DisplayText.ToString().Substring(0, 4)
+            YearText = sheetDeductor.Cells(29, 1).DisplayText.ToString()
         Else
-            AccYear = sheetDeductor.Cells(28, 1).DisplayText.ToString().Substring(0, 4)
+            YearText = sheetDeductor.Cells(28, 1).DisplayText.ToString()
         End If
+
+        If Len(YearText) < 4 Then
+            MsgBox("Financial year not found on the details sheet." + Environment.NewLine + "Please Verify first. ")
+            Return
+        End If
+        ' AccYear is not a local, so this overwrite changes the year value that other code in
+        ' the program reads later.
+        AccYear = YearText.Substring(0, 4)
 
         CreateLog("Step C 1", "TDSADPFile AccYear -" & AccYear, "SaveFileName -" & SaveFileName)
 
@@ -145,7 +152,7 @@ Partial Public Class Frm_ExcelUtility
         Dim CheckADPRegistration As Boolean = False
 
         ' Everything from the key lookup to the process start runs inside this Try. A failed file
-        ' read or a failed Process.Start is therefore only logged, and the user sees no message.
+        ' read or a failed Process.Start is therefore logged and reported to the user.
         Try
 
             ' The match is exact and case-sensitive. Any other value, including an empty one, goes
@@ -892,9 +899,10 @@ Partial Public Class Frm_ExcelUtility
             End If
 
         Catch ex As Exception
-            ' The exception is logged with the form's Name and the method name. Nothing is shown
+            ' The exception is logged with the form's Name and the method name. A message is shown
             ' to the user, and the method then ends.
             CreateLog(ex, Name, "TDSADPFile")
+            MsgBox("Web-TDSADP could not be started." + Environment.NewLine + ex.Message)
         End Try
 
     End Sub

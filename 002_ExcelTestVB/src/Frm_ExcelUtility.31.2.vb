@@ -101,15 +101,21 @@ Partial Public Class Frm_ExcelUtility
         CreateLog("Step C", "TDSADPFile", " ")
         ' Cells.Item is zero-based, so column 1 is column B, and the row differs by form (30 for
         ' 24Q, 29 for 26Q, 28 otherwise). Only the first four characters of the displayed text are
-        ' kept: "2023-24" gives "2023". Text shorter than four characters throws here, outside the
-        ' Try below.
+        ' kept: "2023-24" gives "2023". Text shorter than four characters stops the method with a
+        ' message.
+        Dim YearText As String
         If FormName = "24Q" Then
-            AccYear = sheetDeductor.Cells.Item(30, 1).DisplayText.ToString.Substring(0, 4)
+            YearText = sheetDeductor.Cells.Item(30, 1).DisplayText.ToString
         ElseIf FormName = "26Q" Then
-            AccYear = sheetDeductor.Cells.Item(29, 1).DisplayText.ToString.Substring(0, 4)
+            YearText = sheetDeductor.Cells.Item(29, 1).DisplayText.ToString
         Else
-            AccYear = sheetDeductor.Cells.Item(28, 1).DisplayText.ToString.Substring(0, 4)
+            YearText = sheetDeductor.Cells.Item(28, 1).DisplayText.ToString
         End If
+        If Len(YearText) < 4 Then
+            MsgBox("Financial year not found on the details sheet." & Environment.NewLine & "Please Verify first. ")
+            Exit Sub
+        End If
+        AccYear = YearText.Substring(0, 4)
         CreateLog("Step C 1", "TDSADPFile AccYear -" & AccYear, "SaveFileName -" & scdFilePath)
         ' The error file sits beside the text file: "C:\Data\R1.txt" gives "C:\Data\R1.err". The
         ' match is case-sensitive. With an upper-case ".TXT" the path stays the same, and because
@@ -131,7 +137,7 @@ Partial Public Class Frm_ExcelUtility
             CreateLog("Step 1", "TDSADPFile", "Glb_TDSType :" & Glb_TDSType)
 
             Dim result As Boolean = False
-            ' Any failure from here to the launch is only logged. The user sees no message.
+            ' Any failure from here to the launch is logged and shown to the user.
             Try
                 ' The match is exact and case-sensitive, so any other value goes down the
                 ' single-user path.
@@ -573,8 +579,9 @@ Partial Public Class Frm_ExcelUtility
 
             Catch ex As Exception
                 ' Failures from the registration check, the file reads and the launch all end here
-                ' and are only logged.
+                ' and are logged and shown.
                 CreateLog(ex, Name, "TDSADPFile")
+                MsgBox("Web-TDSADP could not be started." & Environment.NewLine & ex.Message)
             End Try
 
         End If
