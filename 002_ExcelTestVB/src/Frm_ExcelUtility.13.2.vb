@@ -35,24 +35,24 @@ Partial Public Class Frm_ExcelUtility
 
                 If ChallanBook = "" Or ChallanBook = "Y" Then
                     sheetChallan.Cells(r, 11).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 11).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1.ToString, "0")
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 11).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1.ToString, "0")
                     Exit Sub
                 Else
                     If Len(ChallanNo) <= 0 Then
                         sheetChallan.Cells(r, 12).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf Len(ChallanNo) > 5 Then
                         sheetChallan.Cells(r, 12).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf BSRCode = "" Then
                         sheetChallan.Cells(r, 9).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 9).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 9).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf ChallanDate <> "" AndAlso VoucherNo <> "" Then
                         sheetChallan.Cells(r, 13).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
                         Exit Sub
                     End If
                 End If
@@ -66,16 +66,16 @@ Partial Public Class Frm_ExcelUtility
                 If DT.Select("ChallanNo='" & sheetChallan.Cells(r, 0).DisplayText.Replace("'", "''") & "'").Length > 0 Then
                     If ChallanBook = "" Then
                         sheetChallan.Cells(r, 11).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 11).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 11).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf ChallanBook = "N" Then
                         If ChallanNo = "" Then
                             sheetChallan.Cells(r, 12).FillColor = Color.Red
-                            AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                            AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                             Exit Sub
                         ElseIf BSRCode = "" Then
                             sheetChallan.Cells(r, 9).FillColor = Color.Red
-                            AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 9).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1.ToString, "0")
+                            AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 9).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1.ToString, "0")
                             Exit Sub
                         ElseIf ChallanDate = "" Then
 
@@ -91,7 +91,7 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             If ChallanNo <> "" Then
                                 sheetChallan.Cells(r, 12).FillColor = Color.Red
-                                AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                                AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                                 Exit Sub
                             End If
                         End If
@@ -110,24 +110,24 @@ Partial Public Class Frm_ExcelUtility
 
                 If ChallanBook = "" Or ChallanBook = "Y" Then
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                     Exit Sub
                 Else
                     If Len(ChallanNo) <= 0 Then
                         sheetChallan.Cells(r, 13).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf Len(ChallanNo) > 5 Then
                         sheetChallan.Cells(r, 13).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf BSRCode = "" Then
                         sheetChallan.Cells(r, 10).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 10).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 10).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 10).DisplayText.ToString, "Invalid BSRCode .", sheetChallan.Cells(r, 10).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf ChallanDate <> "" AndAlso VoucherNo <> "" Then
                         sheetChallan.Cells(r, 14).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 14).DisplayText.ToString, "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 14).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 14).DisplayText.ToString, "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 14).GetReferenceA1.ToString, "0")
                         Exit Sub
                     End If
                 End If
@@ -137,12 +137,12 @@ Partial Public Class Frm_ExcelUtility
                 ' Unlike the 24Q branch, this runs without any DT lookup.
                 If ChallanBook = "" Then
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString, "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1.ToString, "0")
                     Exit Sub
                 ElseIf ChallanBook = "N" Then
                     If ChallanNo = "" Then
                         sheetChallan.Cells(r, 13).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString, "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1.ToString, "0")
                         Exit Sub
                     ElseIf BSRCode = "" Then
                         sheetChallan.Cells(r, 10).FillColor = Color.Red
@@ -207,8 +207,8 @@ Partial Public Class Frm_ExcelUtility
     Private Sub checkChallanDate(ByVal r As Double, ByVal c As Double)
         Try
             ' OrElse keeps blank text away from CDate. Text that is not blank but cannot be parsed
-            ' throws, and the Catch leaves the cell unchanged.
-            If Trim(sheetChallan.Cells(r, c).DisplayText.ToString) = "" OrElse CDate(sheetChallan.Cells(r, c).DisplayText.ToString) > Date.Today Then
+            ' is flagged before CDate is reached.
+            If Trim(sheetChallan.Cells(r, c).DisplayText.ToString) = "" OrElse Not IsDate(sheetChallan.Cells(r, c).DisplayText.ToString) OrElse CDate(sheetChallan.Cells(r, c).DisplayText.ToString) > Date.Today Then
                 sheetChallan.Cells(r, c).FillColor = Color.Red
             End If
         Catch ex As Exception

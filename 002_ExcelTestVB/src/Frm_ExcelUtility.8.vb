@@ -35,13 +35,13 @@ Partial Public Class Frm_ExcelUtility
                 If (BookEntry = "" Or BookEntry = "Y") Then
 
                     sheetChallan.Cells(r, 11).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 11).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 11).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
 
                 If (Len(ChallanNo) <= 0) Then
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
 
@@ -49,12 +49,12 @@ Partial Public Class Frm_ExcelUtility
                 ' "12345" passes and "123456" (length 6) is flagged.
                 If (Len(ChallanNo) > 5) Then
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
                 If (BSRCode = "") Then
                     sheetChallan.Cells(r, 9).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 9).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 9).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1().ToString(), 0)
 
                     Exit Sub
                 End If
@@ -64,7 +64,7 @@ Partial Public Class Frm_ExcelUtility
 
 
                     sheetChallan.Cells(r, 13).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
                     Exit Sub
 
                 End If
@@ -76,18 +76,18 @@ Partial Public Class Frm_ExcelUtility
                 If (DT.Select("ChallanNo='" & Replace(sheetChallan.Cells(r, 0).DisplayText, "'", "''") & "'").Length > 0) Then
                     If (BookEntry = "") Then
                         sheetChallan.Cells(r, 11).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 11).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1().ToString(), 0)
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 11).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 11).GetReferenceA1().ToString(), 0)
                         Exit Sub
                     ElseIf (BookEntry = "N") Then
                         If (ChallanNo = "") Then
                             sheetChallan.Cells(r, 12).FillColor = Color.Red
-                            AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                            AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                             Exit Sub
                         End If
 
                         If (BSRCode = "") Then
                             sheetChallan.Cells(r, 9).FillColor = Color.Red
-                            AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 9).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1().ToString(), 0)
+                            AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 9).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1().ToString(), 0)
                             Exit Sub
                         End If
 
@@ -106,7 +106,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If (ChallanNo <> "") Then
                                 sheetChallan.Cells(r, 12).FillColor = Color.Red
-                                AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                                AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                                 Exit Sub
                             End If
                         End If
@@ -125,31 +125,31 @@ Partial Public Class Frm_ExcelUtility
                 If (BookEntry = "" Or BookEntry = "Y") Then
 
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
 
                 If (Len(ChallanNo) <= 0) Then
                     sheetChallan.Cells(r, 13).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
 
                 If (Len(ChallanNo) > 5) Then
                     sheetChallan.Cells(r, 13).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 End If
                 If (BSRCode = "") Then
                     sheetChallan.Cells(r, 10).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 10).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 10).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 10).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 10).GetReferenceA1().ToString(), 0)
 
                     Exit Sub
                 End If
 
                 If (DepositDate <> "" AndAlso TRNo <> "") Then
                     sheetChallan.Cells(r, 14).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 14).DisplayText.ToString(), "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 14).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 14).DisplayText.ToString(), "Invalid Transfer Voucher no .", sheetChallan.Cells(r, 14).GetReferenceA1().ToString(), 0)
                     Exit Sub
 
                 End If
@@ -158,12 +158,12 @@ Partial Public Class Frm_ExcelUtility
                 ' DT lookup.
                 If (BookEntry = "") Then
                     sheetChallan.Cells(r, 12).FillColor = Color.Red
-                    AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
+                    AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 12).DisplayText.ToString(), "Invalid Book entry. .", sheetChallan.Cells(r, 12).GetReferenceA1().ToString(), 0)
                     Exit Sub
                 ElseIf (BookEntry = "N") Then
                     If (ChallanNo = "") Then
                         sheetChallan.Cells(r, 13).FillColor = Color.Red
-                        AddErrorInList("Challan Details", r, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
+                        AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 13).DisplayText.ToString(), "Invalid Bank challan no. .", sheetChallan.Cells(r, 13).GetReferenceA1().ToString(), 0)
                         Exit Sub
                     End If
 
