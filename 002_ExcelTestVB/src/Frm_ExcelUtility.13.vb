@@ -14,6 +14,7 @@ Partial Public Class Frm_ExcelUtility
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim PANS As String = ""
+        Dim IsInUpdate As Boolean = False
         Try
             TotalError = 0
             dlDeducteeTotal = 0
@@ -22,6 +23,7 @@ Partial Public Class Frm_ExcelUtility
 
             sheet = workbook.Worksheets("Deductee Details")
             workbook.BeginUpdate()
+            IsInUpdate = True
             sheetChallan = workbook.Worksheets("Challan Details")
             Dim ChallanTotRows As Integer = sheetChallan.GetDataRange().BottomRowIndex + 100
             ChallanNoList = New Dictionary(Of String, Integer)
@@ -58,6 +60,7 @@ Partial Public Class Frm_ExcelUtility
                 If System.IO.File.Exists(Application.StartupPath + "\Settings\FilePrem.enc") Then
                     Dim objReader As New StreamReader(Application.StartupPath + "\Settings\FilePrem.enc")
                     Status = objReader.ReadLine
+                    objReader.Close()
                 End If
                 If Status = False Then
                     Status = PostDeducteeDetails(lblAssessName.Text, Strings.Right(nQuarter, 1), FormName, TotalDeducteeCount)
@@ -121,6 +124,7 @@ Partial Public Class Frm_ExcelUtility
                     StartWaiting("Verifing Deductee - Total Row Is:" & iTotalRows - 1 & " Current Row Is:" & iDeducteeInfo)
 
                     For j = 0 To 44
+                        IsExist = False
                         Select Case j
                             Case 0
 
@@ -254,6 +258,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
 
                             Case 9
+                                LCToDt = ""
                                 If DBNullToStr(sheet.Cells(i, 16).DisplayText) <> "" Then
                                     QtrEndDt = Val(AccYear) + 1
                                     LCToDt = "31/03/" & QtrEndDt
@@ -290,11 +295,11 @@ Partial Public Class Frm_ExcelUtility
                                 Dim PinCode As String = DBNullToStr(sheet.Cells(i, 37).DisplayText)
                                 Dim TIN_UIDValue As String = ""
 
-                                TIN_UIDValue = Trim(LCFrmDt) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
-                                TIN_UIDValue = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
-                                TIN_UIDValue = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
-                                TIN_UIDValue = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
-                                TIN_UIDValue = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
+                                TIN_UIDValue = Trim(DBNullToStr(sheet.Cells(i, 27).DisplayText)) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
+                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
+                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
+                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
+                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
 
                                 CheckRateAmount(i, j)
                                 If AccYear > 2009 Then
@@ -303,7 +308,7 @@ Partial Public Class Frm_ExcelUtility
                                         Dim SectionPANS As String = DBNullToStr(sheet.Cells(i, 0).DisplayText).ToString()
 
 
-                                        If Not ((City) <> "" And (Country) <> "" And (PinCode) <> "" And (TIN_UIDValue) <> "") Then
+                                        If Not ((City) <> "" And (Country) <> "" And (PinCode) <> "" And Trim(TIN_UIDValue) <> "") Then
                                             If DBNullTodouble(sheet.Cells(i, j).DisplayText) < 20 Then
                                                 sheet.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Rate", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -638,7 +643,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
 
                                 If sheet.Cells(i, 16).DisplayText.ToString() <> "" AndAlso SectionID <> "194NF" Then
-                                    If CDate(DBNullToStr(sheet.Cells(i, 16).DisplayText)) >= CDate("14/05/2020") And CDate(DBNullToStr(sheet.Cells(i, 16).DisplayText)) < CDate("01/04/2021") Then
+                                    If CDate(DBNullToStr(sheet.Cells(i, 16).DisplayText)) >= New Date(2020, 5, 14) And CDate(DBNullToStr(sheet.Cells(i, 16).DisplayText)) < New Date(2021, 4, 1) Then
                                         If (Not (CheckNewTDSRate26Q(sheet.Cells(i, 0).DisplayText.ToString(), sheet.Cells(i, 10).DisplayText.ToString())) And CurrentVal = "") Then
                                             sheet.Cells(i, 21).FillColor = Color.Red
                                             AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -905,7 +910,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
 
                                 ElseIf j = 41 Then
-                                    If Year(CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText))) >= 2023 Then
+                                    If DBNullToStr(sheet.Cells(i, 8).DisplayText) <> "" AndAlso Year(CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText))) >= 2023 Then
                                         If sheet.Cells(i, j).DisplayText = "" Then
                                             sheet.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Whether deductee opting out of taxation regime u/s 115BAC (1A)", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -934,6 +939,7 @@ PassblankPAN:
                 End If
 
                 workbook.EndUpdate()
+                IsInUpdate = False
                 If dlTotalNoDeductee = 0 Then
                     If Trim(sheet.Cells(2, 0).DisplayText.ToString) <> "" And Trim(sheet.Cells(2, 6).DisplayText.ToString) <> "" And Trim(sheet.Cells(2, 4).DisplayText.ToString) <> "" Then
                         dlTotalNoDeductee = 1
@@ -953,6 +959,10 @@ PassblankPAN:
             MsgBox("R:" & i & ",C" & j)
             FinishWaiting()
             MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & "  , Error Type : " & ex.Message)
+        Finally
+            If IsInUpdate Then
+                workbook.EndUpdate()
+            End If
         End Try
 
 
