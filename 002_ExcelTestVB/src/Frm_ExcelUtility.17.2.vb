@@ -244,10 +244,9 @@ Partial Public Class Frm_ExcelUtility
                                 If Val(sheet.Cells(iRow, 10).DisplayText.ToString()) > 0 And Val(sheet.Cells(iRow, iCol).DisplayText.ToString()) = 0 Then
                                     sheet.Cells(iRow, iCol).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString(), "Invalid Date of Deduction", sheet.Cells(iRow, iCol).GetReferenceA1().ToString(), "0")
-                                ElseIf Val(sheet.Cells(iRow, 10).DisplayText.ToString()) <> 0 Then
+                                Else
                                     CheckQTRDateDeductee(iRow, iCol)
                                 End If
-                                CheckQTRDateDeductee(iRow, iCol)
                             Case 14
                                 If UtilityFunction.DBNullToStr(sheet.Cells(iRow, iCol).DisplayText) = "" And UtilityFunction.DBNullToStr(sheet.Cells(iRow, 11).DisplayText) <> "" Then
                                     sheet.Cells(iRow, iCol).FillColor = Color.Red
