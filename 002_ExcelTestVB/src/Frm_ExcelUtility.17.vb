@@ -118,7 +118,7 @@ Partial Public Class Frm_ExcelUtility
 
             ' As with 194D, AccYear selects the minimum. For example, with AccYear 2025 a rate of
             ' 2 passes, while with AccYear 2023 the same rate fails because 2 < 5.
-            If (Val(AccYear) > 2024 And Val(rate) < 2) Then
+            If (Val(AccYear) >= 2024 And Val(rate) < 2) Then
                 Flag = False
             ElseIf (Val(AccYear) < 2024 And Val(rate) < 5) Then
                 Flag = False
@@ -245,17 +245,16 @@ Partial Public Class Frm_ExcelUtility
 
     ''' <summary>
     ''' Returns the rate that applies to the section on TdsDate, picking one of two rate sets on
-    ''' either side of a single cutoff date. Sections not named in the set that applies keep TDSrate
-    ''' at its starting 0.0, and that value is returned.
+    ''' either side of a single cutoff date. Section 194D uses its own cutoff, and any other section
+    ''' not named in either set returns the passed Rate.
     ''' </summary>
     Private Function GetNewTDSRate26Q(section As String, Rate As Double, TdsDate As Date) As Double
         GetNewTDSRate26Q = 0.0
         Dim TDSrate As Double = 0.0
         section = section.Trim.ToUpper
-        ' TdsDate is compared with a string literal, which is converted to a Date using the
-        ' current culture's date format. The two branches split every date into before the cutoff
-        ' or on or after it.
-        If TdsDate < "01/10/2024" Then
+        ' TdsDate is compared with a Date built from year, month and day, so the cutoff does not
+        ' depend on the current culture. The two date branches apply only to the sections they name.
+        If TdsDate < New Date(2024, 10, 1) And (section = "194DA" Or section = "194G" Or section = "194H" Or section = "194IB" Or section = "194M" Or section = "194O" Or section = "194F") Then
             ' Before the cutoff these five sections share a rate of 5.0. For example, 194H
             ' deducted before the cutoff returns 5.0, while on or after it the next branch returns
             ' 2.0.
@@ -266,7 +265,7 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194F" Then
                 TDSrate = 20.0
             End If
-        ElseIf TdsDate >= "01/10/2024" Then
+        ElseIf TdsDate >= New Date(2024, 10, 1) And (section = "194DA" Or section = "194G" Or section = "194H" Or section = "194IB" Or section = "194M" Or section = "194O" Or section = "194F") Then
             If section = "194DA" Or section = "194G" Or section = "194H" Or section = "194IB" Or section = "194M" Then
                 TDSrate = 2.0
             ElseIf section = "194O" Then
@@ -276,14 +275,14 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194F" Then
                 TDSrate = 20.0
             End If
-        ElseIf section = "194D" And TdsDate < "01/04/2025" Then
+        ElseIf section = "194D" And TdsDate < New Date(2025, 4, 1) Then
             TDSrate = 5.0
-        ElseIf section = "194D" And TdsDate >= "01/04/2025" Then
+        ElseIf section = "194D" And TdsDate >= New Date(2025, 4, 1) Then
             TDSrate = 2.0
         Else
             TDSrate = Rate
         End If
-        ' The caller receives TDSrate as set by whichever date branch ran.
+        ' The caller receives TDSrate as set by whichever branch ran.
         GetNewTDSRate26Q = TDSrate
     End Function
 End Class
