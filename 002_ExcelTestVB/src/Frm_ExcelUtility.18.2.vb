@@ -109,7 +109,7 @@ Partial Public Class Frm_ExcelUtility
             SalaryInf(SalaryRows).Deduction16iii = SheetSalary.Cells(intSalaryRow, 11).DisplayText
             ' The total is computed rather than read, and Val treats a blank cell as 0. For
             ' example, 1500 in column 10 and 2500 in column 11 give 4000.
-            SalaryInf(SalaryRows).Total16Deduction = Val(SheetSalary.Cells(intSalaryRow, 10).DisplayText) + Val(SheetSalary.Cells(intSalaryRow, 11).DisplayText)
+            SalaryInf(SalaryRows).Total16Deduction = Val(SheetSalary.Cells(intSalaryRow, 10).DisplayText.Replace(",", "")) + Val(SheetSalary.Cells(intSalaryRow, 11).DisplayText.Replace(",", ""))
             SalaryInf(SalaryRows).TaxableSalary = SheetSalary.Cells(intSalaryRow, 12).DisplayText
             SalaryInf(SalaryRows).OtherIncome = SheetSalary.Cells(intSalaryRow, 13).DisplayText
             SalaryInf(SalaryRows).GrossTotalIncome = SheetSalary.Cells(intSalaryRow, 14).DisplayText
