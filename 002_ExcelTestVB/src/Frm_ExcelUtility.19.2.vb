@@ -51,16 +51,16 @@ Partial Public Class Frm_ExcelUtility
                 SalaryInf(SalaryRows).Valueofperquisites_Us_172 = SheetSalary.Cells(i, 8).DisplayText.ToString
                 SalaryInf(SalaryRows).Profitsinlieuofsalary_US_173_asForm12BA = SheetSalary.Cells(i, 9).DisplayText.ToString
                 ' Column 10 is not read. Its value is the sum of columns 7 to 9, for example
-                ' 500000 + 20000 + 0 = 520000. Val reads only the leading number of the display
-                ' text, so "5,00,000" counts as 5. Amounts need to appear without separators.
-                SalaryInf(SalaryRows).TaxableAmount_deducted_by_currentemployer = Val(SalaryInf(SalaryRows).GrossSalary_undersection_171) + Val(SalaryInf(SalaryRows).Valueofperquisites_Us_172) + Val(SalaryInf(SalaryRows).Profitsinlieuofsalary_US_173_asForm12BA)
+                ' 500000 + 20000 + 0 = 520000. Commas are removed from the display text before Val
+                ' reads it, so "5,00,000" counts as 500000.
+                SalaryInf(SalaryRows).TaxableAmount_deducted_by_currentemployer = Val(Replace(SalaryInf(SalaryRows).GrossSalary_undersection_171, ",", "")) + Val(Replace(SalaryInf(SalaryRows).Valueofperquisites_Us_172, ",", "")) + Val(Replace(SalaryInf(SalaryRows).Profitsinlieuofsalary_US_173_asForm12BA, ",", ""))
                 ' The gross salary from this employer is always set equal to the taxable amount
                 ' above.
                 SalaryInf(SalaryRows).Totalamountofgrosssalary_received_from_current_employer = SalaryInf(SalaryRows).TaxableAmount_deducted_by_currentemployer
                 SalaryInf(SalaryRows).ReportedTaxableAmount = SheetSalary.Cells(i, 11).DisplayText.ToString
                 ' Column 12 is not read. The total is this employer's gross plus the reported
                 ' amount in column 11, for example 520000 + 80000 = 600000.
-                SalaryInf(SalaryRows).TotalSalary = Val(SalaryInf(SalaryRows).Totalamountofgrosssalary_received_from_current_employer) + Val(SalaryInf(SalaryRows).ReportedTaxableAmount)
+                SalaryInf(SalaryRows).TotalSalary = Val(SalaryInf(SalaryRows).Totalamountofgrosssalary_received_from_current_employer) + Val(Replace(SalaryInf(SalaryRows).ReportedTaxableAmount, ",", ""))
                 SalaryInf(SalaryRows).TravelConcession_us_105 = SheetSalary.Cells(i, 13).DisplayText.ToString
                 SalaryInf(SalaryRows).Deathcumretirementgratuity_us_1010 = SheetSalary.Cells(i, 14).DisplayText.ToString
                 SalaryInf(SalaryRows).CommutedPension_us_1010A = SheetSalary.Cells(i, 15).DisplayText.ToString
@@ -73,7 +73,7 @@ Partial Public Class Frm_ExcelUtility
                 SalaryInf(SalaryRows).Deduction16iii = SheetSalary.Cells(i, 22).DisplayText.ToString
                 ' Total of the three section 16 deductions, computed from columns 20 to 22 instead
                 ' of read from the sheet.
-                SalaryInf(SalaryRows).Total16Deduction = Val(SalaryInf(SalaryRows).Deduction16ia_stddeduction) + Val(SalaryInf(SalaryRows).Deduction16ii) + Val(SalaryInf(SalaryRows).Deduction16iii)
+                SalaryInf(SalaryRows).Total16Deduction = Val(Replace(SalaryInf(SalaryRows).Deduction16ia_stddeduction, ",", "")) + Val(Replace(SalaryInf(SalaryRows).Deduction16ii, ",", "")) + Val(Replace(SalaryInf(SalaryRows).Deduction16iii, ",", ""))
                 SalaryInf(SalaryRows).IncomeChargeableAmount = SheetSalary.Cells(i, 23).DisplayText.ToString
                 SalaryInf(SalaryRows).OtherIncomeandLossfromProperty = SheetSalary.Cells(i, 24).DisplayText.ToString
                 SalaryInf(SalaryRows).Income_from_othersources = SheetSalary.Cells(i, 25).DisplayText.ToString
