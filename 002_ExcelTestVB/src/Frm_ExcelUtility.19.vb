@@ -77,11 +77,11 @@ Partial Public Class Frm_ExcelUtility
             sheet.Cells(r, 19 + NewSectionColno).SetValue("0")
         End If
         If (sTDS = 0) Then
-            ' A tax of 0 with a nonzero rate reddens the rate cell, while the listed value and
-            ' cell reference are taken from column 11 plus the offset.
+            ' A tax of 0 with a nonzero rate reddens the rate cell, and the listed value and
+            ' cell reference are taken from that same rate cell.
             If (sRate <> 0) Then
                 sheet.Cells(r, 9 + NewSectionColno).FillColor = Color.Red
-                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, 11 + NewSectionColno).DisplayText.ToString(), "Invalid RATE", sheet.Cells(r, 11 + NewSectionColno).GetReferenceA1().ToString(), "0")
+                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, 9 + NewSectionColno).DisplayText.ToString(), "Invalid RATE", sheet.Cells(r, 9 + NewSectionColno).GetReferenceA1().ToString(), "0")
             End If
             sheet.Cells(r, 19 + NewSectionColno).SetValue("0")
         End If
@@ -119,8 +119,8 @@ Partial Public Class Frm_ExcelUtility
             End If
         Else
             ' DateDiff counts whole days from now to the cell's date, so a positive result means a
-            ' future date; tomorrow, for example, gives 1. A future 27EQ date is colored red but
-            ' returns before any error is listed.
+            ' future date; tomorrow, for example, gives 1. A future 27EQ date is listed under
+            ' strSheetname.
             If DateDiff("d", System.DateTime.Now, CurrentVal) > 0 Then
                 sheet.Cells(r, c).FillColor = Color.Red
                 If FormName = "24Q" Then
@@ -128,7 +128,7 @@ Partial Public Class Frm_ExcelUtility
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Date Of Payment / credit", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
                 ElseIf FormName = "27EQ" Then
-                    Exit Sub
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Date On which tax deducted", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
                 Else
                     sheet.Cells(r, c).FillColor = Color.Red
                     If c = 6 Then
