@@ -33,26 +33,26 @@ Partial Public Class Frm_ExcelUtility
             End If
             Exit Sub
         End If
-        Dim DateFrom As String
-        Dim DateTo As String
+        Dim DateFrom As Date
+        Dim DateTo As Date
         ' The quarter code comes from sheetDeductor cell (31, 1). Q1 to Q3 cover April–June,
         ' July–September and October–December of AccYear. Any other text, blank included, is taken
         ' as January–March of AccYear + 1. For example, AccYear "2023" with "Q4" gives 01/01/2024
         ' to 31/03/2024.
         If UCase(Trim(sheetDeductor.Cells(31, 1).DisplayText.ToString())) = "Q1" Then
-            DateFrom = "01/04/" & AccYear
-            DateTo = "30/06/" & AccYear
+            DateFrom = DateSerial(CInt(Val(AccYear)), 4, 1)
+            DateTo = DateSerial(CInt(Val(AccYear)), 6, 30)
         ElseIf UCase(Trim(sheetDeductor.Cells(31, 1).DisplayText.ToString())) = "Q2" Then
-            DateFrom = "01/07/" & AccYear
-            DateTo = "30/09/" & AccYear
+            DateFrom = DateSerial(CInt(Val(AccYear)), 7, 1)
+            DateTo = DateSerial(CInt(Val(AccYear)), 9, 30)
         ElseIf UCase(Trim(sheetDeductor.Cells(31, 1).DisplayText.ToString())) = "Q3" Then
-            DateFrom = "01/10/" & AccYear
-            DateTo = "31/12/" & AccYear
+            DateFrom = DateSerial(CInt(Val(AccYear)), 10, 1)
+            DateTo = DateSerial(CInt(Val(AccYear)), 12, 31)
         Else
-            DateFrom = "01/01/" & (Val(AccYear) + 1)
-            DateTo = "31/03/" & (Val(AccYear) + 1)
+            DateFrom = DateSerial(CInt(Val(AccYear) + 1), 1, 1)
+            DateTo = DateSerial(CInt(Val(AccYear) + 1), 3, 31)
         End If
-        ' DateDiff turns the day-first strings built above into dates. A negative day count means
+        ' DateDiff compares the quarter dates built above with the cell date. A negative day count means
         ' the deduction falls before the quarter starts, and this is rejected for every form name.
         If DateDiff("d", DateFrom, CurrentVal) < 0 Then
             sheet.Cells(r, c).FillColor = Color.Red
@@ -105,7 +105,7 @@ Partial Public Class Frm_ExcelUtility
 
         Try
             If CurrentState = "PANNOTAVBL" Or CurrentState = "PANINVALID" Or CurrentState = "PANAPPLIED" Then
-                If CurrentVal = "" Then
+                If Trim(CurrentVal) = "" Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     ' The error entry uses the cell's Value here, not the DisplayText that was
                     ' tested.
@@ -135,7 +135,7 @@ Partial Public Class Frm_ExcelUtility
 
         Try
             If (CurrentState = "PANNOTAVBL" Or CurrentState = "PANINVALID" Or CurrentState = "PANAPPLIED") Then
-                If CurrentVal = "" Then
+                If Trim(CurrentVal) = "" Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).Value.ToString(), "Invalid PAN Ref", sheet.Cells(r, c).GetReferenceA1.ToString(), "0")
                 End If
