@@ -37,7 +37,7 @@ Partial Public Class Frm_ExcelUtility
             ' is checked.
             AccYear = sheetDeductor.Cells(30, 1).DisplayText.ToString.Substring(0, 4)
             SheetSalary194P = workbook.Worksheets("Section 194P Details")
-            lval = SheetSalary.GetDataRange().BottomRowIndex
+            lval = SheetSalary194P.GetDataRange().BottomRowIndex
             dlTotalNoSalary = 0
             Dim is115BAC_194P As String = ""
             ' Data starts at row index 2. The loop stops at the first row where columns 0 and 2
