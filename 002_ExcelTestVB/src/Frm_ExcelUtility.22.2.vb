@@ -126,11 +126,10 @@ Partial Public Class Frm_ExcelUtility
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                             End If
 
-                            ' The display text is converted to Decimal implicitly. Text that does
-                            ' not convert, such as a blank cell or letters, throws
-                            ' InvalidCastException. The Catch below then ends the whole
-                            ' verification at this row instead of logging a cell error.
-                            Dim varvalueSalR17_1 As Decimal = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            ' The display text is parsed as Decimal. Text that does not parse,
+                            ' such as a blank cell or letters, is treated as 0 here.
+                            Dim varvalueSalR17_1 As Decimal = 0
+                            Decimal.TryParse(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText), varvalueSalR17_1)
                             ' A value with a fractional part is rejected, for example 1500.50,
                             ' while 1500 or 1500.00 passes. Column 8 at j = 8 and column 59 at j =
                             ' 59 use the same rule.
@@ -142,7 +141,8 @@ Partial Public Class Frm_ExcelUtility
 
                         Case 8 ' Value of perquisites under section 17(2 )
                             CheckAmountSalary(i, j)
-                            Dim varvaluePeruR17_2 As Decimal = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            Dim varvaluePeruR17_2 As Decimal = 0
+                            Decimal.TryParse(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText), varvaluePeruR17_2)
                             If Not (Math.Truncate(varvaluePeruR17_2) = varvaluePeruR17_2) Then
                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid Value of perquisites in decimal amount", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -673,7 +673,8 @@ Partial Public Class Frm_ExcelUtility
                             CheckAmountSalary(i, j)
                         Case 59 'Reported amount of Tax deducted at source by previous employer
                             CheckAmountSalary(i, j)
-                            Dim varvalueSalR22 As Decimal = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            Dim varvalueSalR22 As Decimal = 0
+                            Decimal.TryParse(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText), varvalueSalR22)
                             If Not (Math.Truncate(varvalueSalR22) = varvalueSalR22) Then
                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid Value of Reported amount of Tax deducted at source by previous employer in decimal amount", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -859,7 +860,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 3 And varFloodAffected <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -900,7 +901,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 4 And varFloodAffected <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -922,16 +923,16 @@ Partial Public Class Frm_ExcelUtility
                         Case 73 ' Interest paid  to the lender 
                             If AccYear > 2015 Then
                                 strYesNo = ""
-                                ' Column 73 is compared without uppercasing, so only "Y" or "N" as
-                                ' typed passes here. The later checks that read strYesNo uppercase
-                                ' it and would also accept "y".
+                                ' Column 73 is uppercased for comparison, so "y" and "n" pass here
+                                ' too. The later checks that read strYesNo uppercase it the same
+                                ' way.
                                 strYesNo = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
 
                                 ' From 2016 on, column 73 must not be blank.
                                 If strYesNo = "" Then
                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
-                                ElseIf (strYesNo <> "Y" And strYesNo <> "N") Then
+                                ElseIf (UCase(strYesNo) <> "Y" And UCase(strYesNo) <> "N") Then
                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                 Else : SheetSalary.Cells(i, j).FillColor = Color.White
@@ -1050,7 +1051,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 3 And varFloodAffected <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -1088,7 +1089,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 4 And varFloodAffected <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
