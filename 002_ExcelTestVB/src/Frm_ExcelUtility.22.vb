@@ -105,7 +105,7 @@ Partial Public Class Frm_ExcelUtility
                 ' With these flags FormatNumber gives two decimals, a leading zero, a minus sign
                 ' for negatives and no digit grouping; with a point as decimal separator, 123456.5
                 ' becomes 123456.50 and 0.5 becomes 0.50.
-                SD13 = FormatNumber("" & drSD("TotalSalary"), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()       ''Total Amount ( Total of any amount paid during the period )
+                SD13 = FormatNumber(Val("" & drSD("TotalSalary")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()       ''Total Amount ( Total of any amount paid during the period )
 
                 SD14 = AddDelimiter() & "" '                        ''Unique reference number allocated to challan (as mentioned by employer in Challan relating to deposit of tax) 
 
@@ -258,10 +258,10 @@ Partial Public Class Frm_ExcelUtility
                             ' SD60 to SD66 take the fund name, the contribution period, the amount
                             ' paid, the rate, the tax and the gross income for this row.
                             SD60 = "" & drSD("Name_superannuationfund") & AddDelimiter() ''Name of Super annuation fund
-                            ' The trimmed date text is passed to Format with ddMMyyyy, then
-                            ' through the same xplace calls as the employment dates.
-                            SD61 = "" & xplace(xplace(xplace(Format(Trim(drSD("Datefrom_Contributions")), "ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter() ''Date from (DD/MM/YYYY)
-                            SD62 = "" & xplace(xplace(xplace(Format(Trim(drSD("Dateto_Contributions")), "ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter() ''Date to (DD/MM/YYYY)
+                            ' The trimmed date text is converted to a Date and written as ddMMyyyy,
+                            ' then passed through the same xplace calls as the employment dates.
+                            SD61 = "" & xplace(xplace(xplace(CDate(Trim(drSD("Datefrom_Contributions"))).ToString("ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter() ''Date from (DD/MM/YYYY)
+                            SD62 = "" & xplace(xplace(xplace(CDate(Trim(drSD("Dateto_Contributions"))).ToString("ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter() ''Date to (DD/MM/YYYY)
                             SD63 = FormatNumber(Val(drSD("AmountPaid_Contributions")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter() ''Amount Paid / Credited
                             ' The rate keeps four decimals, so 10 becomes 10.0000 and 7.5 becomes
                             ' 7.5000, while the other amounts keep two.
