@@ -71,7 +71,7 @@ Partial Public Class Frm_ExcelUtility
             workbook = SpreadsheetControl1.Document 'Get Work Book
             SheetSalary = workbook.Worksheets("SalaryDetailsNew") 'get Sheet
 
-            Dim TotalDeducteeRows As Integer = SheetSalary.GetDataRange.BottomRowIndex - 1
+            Dim TotalDeducteeRows As Integer = SheetSalary.GetDataRange.BottomRowIndex
             CreateLog("ValidateSalary Checking.. start", "Excel 26Q", "ValidateSalary")
 
             StartWaiting("")
@@ -873,11 +873,11 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 If UCase(FinalTaxDedByEmp) = "Y" Then
                                     ' With the pension flag Y this cell is overwritten with the
-                                    ' total of columns 26 and 74 before the presence check. The
+                                    ' total of columns 25 and 73 before the presence check. The
                                     ' check below therefore looks at the computed value, not what
                                     ' was typed. With any other flag nothing is written, and any
                                     ' entered value is reported.
-                                    SheetSalary.Cells(i, z).SetValue(CalculateTotal(i, z, "26,74"))
+                                    SheetSalary.Cells(i, z).SetValue(CalculateTotal(i, z, "25,73"))
                                 End If
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
                                 If UCase(FinalTaxDedByEmp) = "Y" Then
