@@ -320,9 +320,9 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    ' Any count above 1 makes this column required, the same test
-                                    ' used for landlords 3 and 4 in columns 36 and 38. A count of
-                                    ' 1 or less together with a filled cell is an error.
+                                    ' Any count above 1 makes this column required; landlords 3
+                                    ' and 4 in columns 36 and 38 need counts above 2 and 3. A count
+                                    ' of 1 or less together with a filled cell is an error.
                                     If totalPAN > 1 Then
                                         ' A placeholder value skips the blank test and goes on to
                                         ' IsValidPAN like any other text.
@@ -364,7 +364,7 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    If totalPAN > 1 Then
+                                    If totalPAN > 2 Then
                                         If estimatedtax <> "PANNOTAVBL" And estimatedtax <> "PANINVALID" And estimatedtax <> "PANAPPLIED" Then
                                             If estimatedtax = "" Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -380,7 +380,7 @@ Partial Public Class Frm_ExcelUtility
                                                 End If
                                             End If
                                         End If
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 3 And estimatedtax <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -402,7 +402,7 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    If totalPAN > 1 Then
+                                    If totalPAN > 3 Then
                                         If estimatedtax <> "PANNOTAVBL" And estimatedtax <> "PANINVALID" And estimatedtax <> "PANAPPLIED" Then
                                             If estimatedtax = "" Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -418,7 +418,7 @@ Partial Public Class Frm_ExcelUtility
                                                 End If
                                             End If
                                         End If
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 4 And estimatedtax <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -442,8 +442,8 @@ Partial Public Class Frm_ExcelUtility
                             ' from column 30.
                             estimatedtaxstatus = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
                             ' When AccYear is above 2015, the first letter taken above is replaced
-                            ' by the whole cell text and compared without UCase, so "y" and "Yes"
-                            ' are rejected here. For 2015 or less the first letter stays and
+                            ' by the whole cell text and compared upper-cased, so "y" passes but
+                            ' "Yes" is rejected here. For 2015 or less the first letter stays and
                             ' nothing is checked.
                             If AccYear > 2015 Then
                                 estimatedtaxstatus = ""
@@ -451,7 +451,7 @@ Partial Public Class Frm_ExcelUtility
                                 If estimatedtaxstatus = "" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
-                                ElseIf estimatedtaxstatus <> "Y" And estimatedtaxstatus <> "N" Then
+                                ElseIf UCase(estimatedtaxstatus) <> "Y" And UCase(estimatedtaxstatus) <> "N" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                 Else
@@ -512,9 +512,9 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    ' Lenders 2 to 4 become required when the count is above 1,
-                                    ' and a blank cell is then an error. A filled cell with a
-                                    ' count of 1 or less is an error as well.
+                                    ' Lenders 2 to 4 become required when the count reaches their
+                                    ' number, and a blank cell is then an error. A filled cell
+                                    ' with a smaller count is an error as well.
                                     If totalPAN > 1 Then
                                         If estimatedtax <> "" Then
                                             If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
@@ -549,7 +549,7 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    If totalPAN > 1 Then
+                                    If totalPAN > 2 Then
                                         If estimatedtax <> "" Then
                                             If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
@@ -562,7 +562,7 @@ Partial Public Class Frm_ExcelUtility
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                         End If
 
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 3 And estimatedtax <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -584,7 +584,7 @@ Partial Public Class Frm_ExcelUtility
                             estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
                                 If UCase(estimatedtaxstatus) = "Y" Then
-                                    If totalPAN > 1 Then
+                                    If totalPAN > 3 Then
                                         If estimatedtax <> "" Then
                                             If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
@@ -598,7 +598,7 @@ Partial Public Class Frm_ExcelUtility
                                         End If
 
 
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 4 And estimatedtax <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
 
@@ -621,9 +621,8 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 estimatedtaxstatus = ""
                                 ' The text is upper-cased before comparing, so "y" and "n" pass
-                                ' here although column 40 rejects them. From here on,
-                                ' estimatedtaxstatus is the trustee flag that columns 51 to 57
-                                ' follow.
+                                ' here as in column 40. From here on, estimatedtaxstatus is the
+                                ' trustee flag that columns 51 to 57 follow.
                                 estimatedtaxstatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
                                 If estimatedtaxstatus = "" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -758,9 +757,9 @@ Partial Public Class Frm_ExcelUtility
 
             Next
 
-            ' dlTotalNoSalary is one less than the number of processed rows, so the flag turns
-            ' True from the second data row on; a single data row leaves it at 0.
-            If (dlTotalNoSalary > 0) Then
+            ' iDeducteeInfo counts the processed rows, so the flag turns True once at least one
+            ' data row was checked.
+            If (iDeducteeInfo > 0) Then
                 isSalaryDetailsfound = True
             Else
                 isSalaryDetailsfound = False
