@@ -62,10 +62,12 @@ Partial Public Class Frm_ExcelUtility
 				' through SpaceReplace.
 				SD7 = SpaceReplace(CStr(R("EmpPAN").ToUpper())) & AddDelimiter()
 
-				If UCase(Trim(CStr(R("EmpPAN")))) = "PANNOTAVBL" And UCase(Trim(CStr(R("EmpPAN")))) = "PANAPPLIED" And UCase(Trim(CStr(R("EmpPAN")))) = "PANINVALID" Then
+				If UCase(Trim(CStr(R("EmpPAN")))) = "PANNOTAVBL" Or UCase(Trim(CStr(R("EmpPAN")))) = "PANAPPLIED" Or UCase(Trim(CStr(R("EmpPAN")))) = "PANINVALID" Then
 
 					If Val(Trim(CStr(R("PANRef")))) > 0 Then
 						SD8 = AddZero(UCase(Trim(CStr(R("PANRef")))) & "", 10) & AddDelimiter()
+					Else
+						SD8 = (AddDelimiter()) & ""
 					End If
 				Else
 					SD8 = (AddDelimiter()) & ""
@@ -96,7 +98,7 @@ Partial Public Class Frm_ExcelUtility
 
 				' FormatNumber with 2 decimals, a leading zero, no parentheses and no grouping
 				' turns 1234.5 into "1234.50" and 0.5 into "0.50".
-				SD13 = FormatNumber(CStr("") & R("TotalSalary"), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD13 = FormatNumber(Val(CStr("") & R("TotalSalary")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 				SD14 = (AddDelimiter()) & ""
 
 
@@ -438,7 +440,7 @@ Partial Public Class Frm_ExcelUtility
 					SD66 = (AddDelimiter()) & ""
 
 					SD67 = ""
-					strd.Append(xplace(xplace(SD1 & SD2 & SD3 & SD4 & SD5 & SD6 & SD7 & SD8 & SD9 & SD10 & SD11 & SD12 & SD13 & SD14 & SD15 & SD16 & SD17 & SD18 & SD19 & SD20 & SD21 & SD22 & SD23 & SD24 & SD25 & SD26 & SD27 & SD28 & SD29 & SD30 & SD31 & SD32 & SD33 & SD34 & SD35 & SD36 & SD37 & SD38 & SD39 & SD40 & SD41 & SD42 & SD43 & SD44 & SD45 & SD46 & SD47 & SD48 & SD49 & SD50 & SD51 & SD52 & SD53 & SD54 & SD55 & SD56 & SD57 & SD58 & SD59 & SD60 & SD61 & SD62 & SD63 & SD64 & SD65 & SD66 & SD67, vbTab, ""), vbCr, ""))
+					strd.Append(xplace(xplace(SD1 & SD2 & SD3 & SD4 & SD5 & SD6 & SD7 & SD8 & SD9 & SD10 & SD11 & SD12 & SD13 & SD14 & SD15 & SD16 & SD17 & SD18 & SD19 & SD20 & SD21 & SD22 & SD23 & SD24 & SD25 & SD26 & SD27 & SD28 & SD29 & SD30 & SD31 & SD32 & SD33 & SD34 & SD35 & SD36 & SD37 & SD38 & SD39 & SD40 & SD41 & SD42 & SD43 & SD44 & SD45 & SD46 & SD47 & SD48 & SD49 & SD50 & SD51 & SD52 & SD53 & SD54 & SD55 & SD56 & SD57 & SD58 & SD59 & SD60 & SD61 & SD62 & SD63 & SD64 & SD65 & SD66 & SD67, vbTab, ""), vbCr, "") & Environment.NewLine)
 
 					strd.Append(set16Details_DT(iLineCount, BH3, SD4, savewhere, R))
 					iLineCount = salaryiLineCount
