@@ -17,9 +17,9 @@ Partial Public Class Frm_ExcelUtility
         dlYearslab = 0.0#
         iDeducteeInfo = 0
 
-        ' AccYear is the first four characters of the deductor cell. Substring throws if that text
-        ' is shorter, and this runs before the Try.
-        AccYear = sheetDeductor.Cells.Item(30, 1).DisplayText.ToString.Substring(0, 4)
+        ' AccYear is at most the first four characters of the deductor cell; shorter text is
+        ' taken whole.
+        AccYear = Microsoft.VisualBasic.Left(sheetDeductor.Cells.Item(30, 1).DisplayText.ToString, 4)
 
         'Salary Details
         SheetSalary = workbook.Worksheets("Salary Details")
@@ -62,6 +62,7 @@ Partial Public Class Frm_ExcelUtility
                             ' the cell keeps that form even when invalid. CheckHigherRatePan runs
                             ' whether or not the PAN passes.
                             SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).SetValue(Trim(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText.ToString()).ToUpper())
+                            SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.White
                             If Not IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText))) Then
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.Red
                                 AddErrorInList("Salary Detail", dbRowSalaryCount + 1, SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText.ToString, "Invalid PAN", SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).GetReferenceA1.ToString, "0")
@@ -74,6 +75,7 @@ Partial Public Class Frm_ExcelUtility
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).SetValue(AddZero(DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText), 10))
                             End If
                         Case 3 'Name
+                            SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.White
                             If DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText) = "" Then
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.Red
                                 AddErrorInList("Salary Detail", dbRowSalaryCount + 1, SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText.ToString, "Invalid Name of Employee ", SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).GetReferenceA1.ToString, "0")
@@ -81,6 +83,7 @@ Partial Public Class Frm_ExcelUtility
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).SetValue(xplaceName(DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText)))
                             End If
                         Case 4 'Employee Category
+                            SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.White
                             If DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText) = "" Then
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.Red
                                 AddErrorInList("Salary Detail", dbRowSalaryCount + 1, SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText.ToString, "Invalid Employee Category", SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).GetReferenceA1.ToString, "0")
@@ -93,6 +96,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 5, 6 'Amount Start 
                             ' Only emptiness is checked here; the date text is not parsed.
+                            SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.White
                             If DBNullToStr(SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText) = "" Then
                                 SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).FillColor = Color.Red
                                 AddErrorInList("Salary Detail", dbRowSalaryCount + 1, SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).DisplayText.ToString, "Invalid Date on which amount paid / credited", SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).GetReferenceA1.ToString, "0")
@@ -150,7 +154,7 @@ Partial Public Class Frm_ExcelUtility
                             dlYearslab = 0.0
                             ' Column 23 is columns 19 + 20 + 21 minus column 22. For example,
                             ' 500000 + 0 + 10000 - 50000 = 460000.
-                            dlYearslab = Val(DBNullToStr(SheetSalary.Cells.Item(CInt(dbRowSalaryCount), 22).DisplayText))
+                            dlYearslab = Val(Replace(DBNullToStr(SheetSalary.Cells.Item(CInt(dbRowSalaryCount), 22).DisplayText), ",", ""))
                             dlCalculatedAmt = CalculateTotal(dbRowSalaryCount, dbPaycolCount, "19,20,21")
                             SheetSalary.Cells.Item(dbRowSalaryCount, dbPaycolCount).SetValue(Val(dlCalculatedAmt - dlYearslab))
                         Case 24
@@ -165,8 +169,9 @@ Partial Public Class Frm_ExcelUtility
             CreateLog("verifySalary Checking.. End", "Excel 24Q", "verifySalary")
 
             ' This is reached only when the loop ends without an exception. On failure the Catch
-            ' leaves isSalaryDetailsfound at its earlier value.
-            If dlTotalNoSalary > 0 Then
+            ' leaves isSalaryDetailsfound at its earlier value. iDeducteeInfo counts the checked
+            ' rows, so a single data row is enough.
+            If iDeducteeInfo > 0 Then
                 isSalaryDetailsfound = True
             Else
                 isSalaryDetailsfound = False
@@ -208,7 +213,7 @@ Partial Public Class Frm_ExcelUtility
         On Error Resume Next
         Dim arr As Object
         arr = Split(Columns, ",")
-        CalculateSubstract = Val(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(0))).DisplayText)) - Val(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(1))).DisplayText))
+        CalculateSubstract = Val(Replace(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(0))).DisplayText), ",", "")) - Val(Replace(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(1))).DisplayText), ",", ""))
     End Function
 
     ''' <summary>
@@ -218,7 +223,7 @@ Partial Public Class Frm_ExcelUtility
         On Error Resume Next
         Dim arr As Object
         arr = Split(Columns, ",")
-        CalculateSubstract_194P = Val(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(0))).DisplayText)) - Val(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(1))).DisplayText))
+        CalculateSubstract_194P = Val(Replace(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(0))).DisplayText), ",", "")) - Val(Replace(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(1))).DisplayText), ",", ""))
     End Function
 
     Function CalculateTotal(r As Double, c As Double, Columns As String) As Double
@@ -228,9 +233,9 @@ Partial Public Class Frm_ExcelUtility
         Dim iLoop As Double
         arr = Split(Columns, ",")
         For iLoop = 0 To UBound(arr)
-            ' Val stops at the first character it cannot read, so display text "1,500" adds only
-            ' 1.
-            CalculateTotal = CalculateTotal + Val(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(iLoop))).DisplayText))
+            ' Thousands separators are removed before Val, so display text "1,500" adds
+            ' 1500.
+            CalculateTotal = CalculateTotal + Val(Replace(DBNullToStr(SheetSalary.Cells.Item(CInt(r), CInt(arr(iLoop))).DisplayText), ",", ""))
         Next
     End Function
 
@@ -243,7 +248,7 @@ Partial Public Class Frm_ExcelUtility
         Dim iLoop As Double
         arr = Split(Columns, ",")
         For iLoop = 0 To UBound(arr)
-            CalculateTotal194P = CalculateTotal194P + Val(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(iLoop))).DisplayText))
+            CalculateTotal194P = CalculateTotal194P + Val(Replace(DBNullToStr(SheetSalary194P.Cells.Item(CInt(r), CInt(arr(iLoop))).DisplayText), ",", ""))
         Next
     End Function
 
@@ -289,14 +294,15 @@ Partial Public Class Frm_ExcelUtility
         End If
         Dim i As Double
         For i = 0 To UBound(arr)
-            ' If the last piece is empty, as with a trailing dot or space, the result keeps one
-            ' trailing space. "Ram." gives "Ram ".
+            ' If the last piece is empty, as with a trailing dot or space, the trailing space is
+            ' trimmed after the loop. "Ram." gives "Ram".
             If i = UBound(arr) And Len(Trim(arr(i))) <> 0 Then
                 xplaceName = xplaceName & arr(i)
             ElseIf Len(Trim(arr(i))) <> 0 Then
                 xplaceName = xplaceName & arr(i) & " "
             End If
         Next
+        xplaceName = Trim(xplaceName)
     End Function
 
 End Class
