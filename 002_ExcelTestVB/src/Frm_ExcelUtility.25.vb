@@ -82,7 +82,7 @@ Partial Public Class Frm_ExcelUtility
         Try
             ' Val reads the leading number of the cell's text, so a blank or non-numeric value
             ' counts as 0 and writes no line.
-            If Val(DR("Ded80CCE")) > 0 Then
+            If Val("" & DR("Ded80CCE")) > 0 Then
                 iLineno = iLineno + 1
                 strD1 = iLineno & AddDelimiter()
                 strD20 = "C6A" & AddDelimiter()
@@ -94,13 +94,13 @@ Partial Public Class Frm_ExcelUtility
                 strD5 = "80CCE" & AddDelimiter()
                 ' Two decimals with a leading zero, no parentheses for negatives and no digit
                 ' grouping: 150000 becomes 150000.00 and 0.5 becomes 0.50.
-                strD6 = FormatNumber(Val(DR("Ded80CCE")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                strD6 = FormatNumber(Val("" & DR("Ded80CCE")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 strD7 = ""
 
                 strText.Append(strD1 & strD20 & strD3 & strD31 & strD4 & strD5 & strD6 & strD7 & strD8 & strD9)
                 i = i + 1
             End If
-            If Val(DR("Ded80CCF")) > 0 Then
+            If Val("" & DR("Ded80CCF")) > 0 Then
                 iLineno = iLineno + 1
                 strD1 = iLineno & AddDelimiter()
                 strD20 = "C6A" & AddDelimiter()
@@ -108,13 +108,13 @@ Partial Public Class Frm_ExcelUtility
                 strD31 = SD4
                 strD4 = i & AddDelimiter()
                 strD5 = "80CCF" & AddDelimiter()
-                strD6 = FormatNumber(Val(DR("Ded80CCF")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                strD6 = FormatNumber(Val("" & DR("Ded80CCF")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 strD7 = ""
 
                 strText.Append(strD1 & strD20 & strD3 & strD31 & strD4 & strD5 & strD6 & strD7 & strD8 & strD9)
                 i = i + 1
             End If
-            If Val(DR("OtherDeduction")) > 0 Then
+            If Val("" & DR("OtherDeduction")) > 0 Then
                 iLineno = iLineno + 1
                 strD1 = iLineno & AddDelimiter()
                 strD20 = "C6A" & AddDelimiter()
@@ -122,7 +122,7 @@ Partial Public Class Frm_ExcelUtility
                 strD31 = SD4
                 strD4 = i & AddDelimiter()
                 strD5 = "OTHERS" & AddDelimiter()
-                strD6 = FormatNumber(Val(DR("OtherDeduction")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                strD6 = FormatNumber(Val("" & DR("OtherDeduction")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 strD7 = ""
 
                 strText.Append(strD1 & strD20 & strD3 & strD31 & strD4 & strD5 & strD6 & strD7 & strD8 & strD9)
