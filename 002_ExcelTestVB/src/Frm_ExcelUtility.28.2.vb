@@ -150,7 +150,7 @@ Partial Public Class Frm_ExcelUtility
                             ' including a blank ID cell. For a "P" ID whose reference and code
                             ' both match, neither this test nor the next one holds, and the row is
                             ' left as is.
-                            If UCase(Trim(Mid(sheet.Cells(R, 4).DisplayText, 4, 1))) <> "P" And sheet.Cells(R, 1).DisplayText.Trim.ToUpper <> "393(1) [Table Sl. No. 6 (i).D(b)]" Then
+                            If UCase(Trim(Mid(sheet.Cells(R, 4).DisplayText, 4, 1))) <> "P" And sheet.Cells(R, 1).DisplayText.Trim.ToUpper <> "393(1) [Table Sl. No. 6 (i).D(b)]".ToUpper Then
                                 sheet.Cells(R, 1).SetValue("393(1) [Table Sl. No. 6 (i).D(b)]")
                                 sheet.Cells(R, 2).SetValue("1024")
                             Else
