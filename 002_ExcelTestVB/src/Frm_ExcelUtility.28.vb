@@ -122,8 +122,8 @@ Partial Public Class Frm_ExcelUtility
                         sblineTxt.Append(FormatNumber(Val(rowCh("Latefee")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter)
                         sblineTxt.Append(FormatNumber(Val(rowCh("OtherAmountInChallan")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter)
                         sblineTxt.Append(FormatNumber(Val(rowCh("TotalTAxDepositedInChallan")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter)
-                        ' This comparison is case-sensitive, so a lowercase "y" is written as "C".
-                        If rowCh("WhetherTdsDepositedbyBookEntry").Trim = "Y" Then
+                        ' The flag is uppercased before comparing, so a lowercase "y" is written as "B".
+                        If UCase(rowCh("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
                             sblineTxt.Append("B" & AddDelimiter)
                         Else
                             sblineTxt.Append("C" & AddDelimiter)
@@ -521,15 +521,15 @@ Partial Public Class Frm_ExcelUtility
 
 
                         ' Cheque/DD field exists only before AccYear 2013. For the listed deductor
-                        ' types, a book-entry challan leaves it blank; the test uppercases but
-                        ' does not trim the flag. Other types and cash challans get the cheque
+                        ' types, a book-entry challan leaves it blank; the test trims and
+                        ' uppercases the flag. Other types and cash challans get the cheque
                         ' value under the same Val rule as 24Q.
                         If AccYear < 2013 Then
                             If Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "S" _
                                                               Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "E" _
                                                               Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "H" _
                                                               Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "N" Then
-                                If rowCh("WhetherTdsDepositedbyBookEntry").ToUpper = "Y" Then
+                                If UCase(rowCh("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
                                     sblineTxt.Append("" & AddDelimiter)
                                 Else
                                     sblineTxt.Append(IIf(Len(Trim(rowCh("TransferVoucherNo"))) > 1, Trim(rowCh("Cheque_DDNo")), Val(Trim(rowCh("Cheque_DDNo"))) & "") & AddDelimiter)
