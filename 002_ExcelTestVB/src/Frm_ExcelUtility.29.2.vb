@@ -41,6 +41,7 @@ Partial Public Class Frm_ExcelUtility
         Dim dlpaymnetslab As Integer = 150000
         Dim dlcur As Double = 0
         Dim r As Double = 0
+        Dim bUpdateBegun As Boolean = False
 
         Try
             ' Totals and counters are reset here so that a second run on the same workbook does
@@ -74,6 +75,7 @@ Partial Public Class Frm_ExcelUtility
             ' Each normal way out of the method calls EndUpdate to match this call: the premium
             ' stop, the "Delete This Row" branch and the end of validation.
             workbook.BeginUpdate()
+            bUpdateBegun = True
             'Challan Details
             sheetChallan = workbook.Worksheets("Challan Details")
             ' The +100 only bounds the loop. Reading stops at the first row whose column A is
@@ -180,7 +182,7 @@ Partial Public Class Frm_ExcelUtility
                 CreateLog("ValidateDeductee Checking.. start", "Excel 26Q", "ValidateDeductee")
                 Dim ldeductee26Q As String = sheet.Cells(3, 15 + NewSectionColno).DisplayText
                 '2010 onwards
-                If intTotalRow > 0 Then
+                If intTotalRow >= 0 Then
                     ' DT gets one row per validated deductee and is the source for the challan
                     ' totals.
                     DT = New DataTable
@@ -378,7 +380,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                     If TotalDeducteeCount < 100000 Then
                                         If Strings.Left(vTmpVal(j), 1) = "=" And vFlag = False Then
-                                            If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(vRowData(4)) & " , PAN No : " & Trim(vRowData(2)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                            If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(vRowData(4 + NewSectionColno)) & " , PAN No : " & Trim(vRowData(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
                                                 vFlag = False
                                                 Exit For
                                             Else
@@ -1146,7 +1148,7 @@ Partial Public Class Frm_ExcelUtility
                                                             sheet.Cells(i, j).FillColor = Color.Red
                                                             AddErrorInList(strSheetname, i + 1, vRowData(j), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                         End If
-                                                    ElseIf (DBNullTodouble(vRowData(8 + NewSectionColno)) > 0 And DBNullTodouble(vRowData(6 + NewSectionColno)) <= 10) And CurrentVal = "R" Then
+                                                    ElseIf (DBNullTodouble(vRowData(8 + NewSectionColno)) > 0 And DBNullTodouble(vRowData(8 + NewSectionColno)) <= 10) And CurrentVal = "R" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, i + 1, vRowData(j), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     End If
@@ -1160,7 +1162,7 @@ Partial Public Class Frm_ExcelUtility
                                                             sheet.Cells(i, j).FillColor = Color.Red
                                                             AddErrorInList(strSheetname, i + 1, vRowData(j), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                         End If
-                                                    ElseIf (DBNullTodouble(vRowData(8 + NewSectionColno)) > 0 And DBNullTodouble(vRowData(6 + NewSectionColno)) <= 10) And CurrentVal = "R" Then
+                                                    ElseIf (DBNullTodouble(vRowData(8 + NewSectionColno)) > 0 And DBNullTodouble(vRowData(8 + NewSectionColno)) <= 10) And CurrentVal = "R" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, i + 1, vRowData(j), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     End If
@@ -1193,7 +1195,7 @@ Partial Public Class Frm_ExcelUtility
                                                             End If
                                                         ElseIf (DBNullTodouble(vRowData(8 + NewSectionColno)) > 2 And DBNullTodouble(vRowData(8 + NewSectionColno)) < 10) And CurrentVal = "" Then
                                                             If (CDate(UtilityFunction.DBNullToStr(vRowData(6 + NewSectionColno))) >= CDate("14/05/2020") And CDate(UtilityFunction.DBNullToStr(vRowData(6 + NewSectionColno))) < CDate("01/04/2021")) Then
-                                                                If Not CheckNewTDSRate26Q(vRowData(0), vRowData(6 + NewSectionColno)) And CurrentVal = "" Then
+                                                                If Not CheckNewTDSRate26Q(vRowData(0), vRowData(8 + NewSectionColno)) And CurrentVal = "" Then
                                                                     sheet.Cells(i, j).FillColor = Color.Red
                                                                     AddErrorInList(strSheetname, i + 1, vRowData(j), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                                 End If
@@ -1504,6 +1506,7 @@ Partial Public Class Frm_ExcelUtility
 
             CreateLog(ex, Me.Name, "ValidateDeductee26Q")
             FinishWaiting()
+            If bUpdateBegun Then workbook.EndUpdate()
             ' After more than 150,000 validated rows, a failure writes TRUE and the challan and
             ' deductee counts into row 0, columns 52 to 54, saves through btn_Save_Click and ends
             ' the process. The message below is shown only for smaller sheets.
@@ -1516,7 +1519,7 @@ Partial Public Class Frm_ExcelUtility
             End If
             ' i and j still hold the row and column being checked when the exception was raised; i
             ' + 1 is the row number as the sheet shows it.
-            MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 4).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2).DisplayText) & "  , Error Type : " & ex.Message)
+            MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & "  , Error Type : " & ex.Message)
         End Try
 
 

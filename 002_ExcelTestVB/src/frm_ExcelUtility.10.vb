@@ -42,6 +42,7 @@ Partial Public Class Frm_ExcelUtility
         ' tests Not LastButtonClickOK, so from then on no further prompt appears and later formula
         ' cells are not marked for the rest of this run.
         Dim LastButtonClickOK As Boolean
+        Dim IsUpdateBegun As Boolean = False
         Try
             ' These totals live on the form, so they are reset here. Without the reset, a second
             ' validation would add onto the figures from the previous run.
@@ -72,8 +73,9 @@ Partial Public Class Frm_ExcelUtility
             Dim objValues(ColCount) As Object
             Dim AllFormaula(ColCount) As String
             ' Suspends spreadsheet redraw while a very large number of cell colours and values may
-            ' be written. EndUpdate is called near the end of the normal path.
+            ' be written. EndUpdate is called near the end of the normal path, or in the Finally.
             workbook.BeginUpdate()
+            IsUpdateBegun = True
 
             sheetChallan = workbook.Worksheets.Item("Challan Details")
             ' Uses 100 rows past the bottom of the data range as a ceiling. The real stop is the
@@ -193,7 +195,7 @@ Partial Public Class Frm_ExcelUtility
                 ' DT collects one row per deductee: the challan serial and the tax figures, under
                 ' the column names below. Columns this method never assigns, such as NoOfDeductee,
                 ' InterestAmount and OtherAmount, stay DBNull in every row.
-                If nto > 0 Then
+                If nto >= 0 Then
                     DT = New DataTable()
                     DT.Columns.Add("NoOfDeductee", GetType(Integer))
                     DT.Columns.Add("ChallanNo", GetType(String))
@@ -1139,7 +1141,7 @@ Partial Public Class Frm_ExcelUtility
                                             Dim certNo = UCase(values(20 + NewSectionColno))
                                             If strSection = "194JA" And Val(dlTaxRate) = 0 And certNo = "" Then
 
-                                                If Not (CurrentVal = "A" And CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U" Or CurrentVal = "P" Or CurrentVal = "Z") Then
+                                                If Not (CurrentVal = "A" Or CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U" Or CurrentVal = "P" Or CurrentVal = "Z") Then
                                                     sheet.Cells(i, n).FillColor = Color.Red
                                                     AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                 End If
@@ -1222,7 +1224,7 @@ Partial Public Class Frm_ExcelUtility
                                                         sheet.Cells(i, n).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                     End If
-                                                ElseIf DBNullTodouble(values(8 + NewSectionColno)) > 0 And DBNullTodouble(values(6 + NewSectionColno)) <= 10 And CurrentVal = "R" Then
+                                                ElseIf DBNullTodouble(values(8 + NewSectionColno)) > 0 And DBNullTodouble(values(8 + NewSectionColno)) <= 10 And CurrentVal = "R" Then
                                                     sheet.Cells(i, n).FillColor = Color.Red
                                                     AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                 End If
@@ -1234,7 +1236,7 @@ Partial Public Class Frm_ExcelUtility
                                                         sheet.Cells(i, n).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                     End If
-                                                ElseIf DBNullTodouble(values(8 + NewSectionColno)) > 0 And DBNullTodouble(values(6 + NewSectionColno)) <= 10 And CurrentVal = "R" Then
+                                                ElseIf DBNullTodouble(values(8 + NewSectionColno)) > 0 And DBNullTodouble(values(8 + NewSectionColno)) <= 10 And CurrentVal = "R" Then
                                                     sheet.Cells(i, n).FillColor = Color.Red
                                                     AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                 End If
@@ -1265,7 +1267,7 @@ Partial Public Class Frm_ExcelUtility
                                                     End If
                                                 ElseIf DBNullTodouble(values(8 + NewSectionColno)) > 2 And DBNullTodouble(values(8 + NewSectionColno)) < 10 And CurrentVal = "" Then
                                                     If CDate(UtilityFunction.DBNullToStr(values(6 + NewSectionColno))) >= "14/05/2020" And CDate(UtilityFunction.DBNullToStr(values(6 + NewSectionColno))) < "01/04/2021" Then
-                                                        If CheckNewTDSRate26Q(values(0), values(6 + NewSectionColno)) = False And CurrentVal = "" Then
+                                                        If CheckNewTDSRate26Q(values(0), values(8 + NewSectionColno)) = False And CurrentVal = "" Then
                                                             sheet.Cells(i, n).FillColor = Color.Red
                                                             AddErrorInList(strSheetname, i + 1, values(n), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                                         End If
@@ -1602,6 +1604,7 @@ Partial Public Class Frm_ExcelUtility
                 ' colours. Two forced collections with a finalizer wait between them then release
                 ' memory held after a large run.
                 workbook.EndUpdate()
+                IsUpdateBegun = False
                 GC.Collect()
                 GC.WaitForPendingFinalizers()
                 GC.Collect()
@@ -1630,6 +1633,10 @@ Partial Public Class Frm_ExcelUtility
             ' Reports the failing position using i and n as they were when the exception was
             ' raised, both shown one-based.
             MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & "  , Error Type : " & errObj.Message)
+        Finally
+            If IsUpdateBegun Then
+                workbook.EndUpdate()
+            End If
         End Try
     End Sub
 End Class
