@@ -25,6 +25,8 @@ Partial Public Class Frm_ExcelUtility
             If pingReply.Status = System.Net.NetworkInformation.IPStatus.Success Then Return True
         Catch ex As Exception
             IsInternetAvailable = False
+        Finally
+            ping.Dispose()
 
         End Try
 
@@ -143,8 +145,8 @@ Partial Public Class Frm_ExcelUtility
                     Exit Sub
                 Else
                     ' Only the first five characters of the PAN are searched, in upper case. Input
-                    ' shorter than five characters throws, and the empty Catch below swallows it,
-                    ' so nothing happens.
+                    ' shorter than five characters throws, and the Catch below logs it and shows
+                    ' the message.
                     Call SearchDeducteebyFilter(txtPan.Text.ToUpper.Substring(0, 5), "PAN")
                 End If
             ElseIf rbochallanno.Checked = True Then
@@ -157,6 +159,8 @@ Partial Public Class Frm_ExcelUtility
                 End If
             End If
         Catch ex As Exception
+            CreateLog(ex.Message, Me.Name, "BtnSearch_Click")
+            MsgBox(ex.Message)
 
         End Try
     End Sub
