@@ -83,7 +83,7 @@ Partial Public Class Frm_ExcelUtility
                     searchvalue = "*" & searchvalue & "*"
                     Column.ApplyCustomFilter(searchvalue, FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
                 Else
-                    ActiveRange = "E3"
+                    ActiveRange = "E2"
                     Dim Column As DevExpress.Spreadsheet.AutoFilterColumn = sheet.AutoFilter.Columns(4)
                     searchvalue = "*" & searchvalue & "*"
                     Column.ApplyCustomFilter(searchvalue, FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
@@ -181,7 +181,7 @@ Partial Public Class Frm_ExcelUtility
     ''' <summary>
     ''' Turns on filter dropdowns for the deductee or collectee header row and for the challan sheet
     ''' header row 4, with each form's own column span. It then sorts the deductee sheet by the
-    ''' filter column at offset 18.
+    ''' filter column at offset 18, except for 24Q, whose filter range is narrower.
     ''' </summary>
     Sub DeducteeFilter()
         Dim Rng As DevExpress.Spreadsheet.Range
@@ -222,7 +222,7 @@ Partial Public Class Frm_ExcelUtility
 
         sheetChallan.AutoFilter.Apply(ChallanRng)
         ' The False argument asks for ascending order.
-        sheet.AutoFilter.SortState.Sort(18, False)
+        If FormName <> "24Q" Then sheet.AutoFilter.SortState.Sort(18, False)
 
     End Sub
     ''' <summary>
