@@ -25,6 +25,7 @@ Partial Public Class Frm_ExcelUtility
         Dim j As Integer = 0
         Dim q As Integer = 0
         Dim v As Double
+        Dim updateBegun As Boolean = False
         Try
 
             TotalError = 0
@@ -145,6 +146,7 @@ Partial Public Class Frm_ExcelUtility
             ' This suspends workbook updates while cells are coloured and rewritten. The early
             ' Returns above come before this call, so they need no matching EndUpdate.
             workbook.BeginUpdate()
+            updateBegun = True
             ' The second pass uses the same blank-row test as the first, so it stops on the same
             ' row; adding 100 only widens the loop bound. q keeps this value after the loop.
             q = q + 100
@@ -306,7 +308,7 @@ Partial Public Class Frm_ExcelUtility
                                 AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Amount of payment/ credit", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                             End If
                             If Left(sheet.Cells(i, j).Formula.ToString, 1) = "=" And IsFormulaForced = False Then
-                                If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + (i + 1).ToString() + ",Column no : " + (j + 1).ToString() + ", Deductee name: " + Trim(sheet.Cells(i, 4).DisplayText) + " , PAN No : " + Trim(sheet.Cells(i, 2).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = MsgBoxResult.No Then
+                                If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + (i + 1).ToString() + ",Column no : " + (j + 1).ToString() + ", Deductee name: " + Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = MsgBoxResult.No Then
                                     IsFormulaForced = False
                                     Exit For
                                 Else
@@ -713,7 +715,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText()) = 0 And Val(UtilityFunction.DBNullTodouble(sheet.Cells(i, 18 + NewSectionColno).DisplayText())) = 0 And Trim(sheet.Cells(i, 14 + NewSectionColno).DisplayText.ToString()) = "" Then
                                     If SelectedSection = "194NF" Then
-                                        If CurrentVal = "M" And CDate(UtilityFunction.DBNullToStr(sheet.Cells(i, 8).DisplayText)) < CDate("01/07/2020") Then
+                                        If CurrentVal = "M" And CDate(UtilityFunction.DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) < CDate("01/07/2020") Then
                                             sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                             AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                         Else
@@ -789,7 +791,7 @@ Partial Public Class Frm_ExcelUtility
 
                                         Dim ActionClaim As String = UCase(sheet.Cells(i, 20 + NewSectionColno).DisplayText)
                                         If SelectedSection = "194JA" And Val(TDSAmount1) = 0 And ActionClaim = "" Then
-                                            If Not ((CurrentVal = "A" And CurrentVal = "B" Or
+                                            If Not ((CurrentVal = "A" Or CurrentVal = "B" Or
                                                                 CurrentVal = "E" Or
                                                                 CurrentVal = "S" Or
                                                                 CurrentVal = "Y" Or
@@ -878,7 +880,7 @@ Partial Public Class Frm_ExcelUtility
                                                     sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                                     AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                 End If
-                                            ElseIf UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) > 0 And UtilityFunction.DBNullTodouble(sheet.Cells(i, 6 + NewSectionColno).DisplayText) <= 10 Then
+                                            ElseIf UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) > 0 And UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) <= 10 Then
                                                 If CurrentVal = "R" Then
                                                     sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                                     AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -893,7 +895,7 @@ Partial Public Class Frm_ExcelUtility
                                                         sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                                         AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     End If
-                                                ElseIf UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) > 0 And UtilityFunction.DBNullTodouble(sheet.Cells(i, 6 + NewSectionColno).DisplayText) <= 10 Then
+                                                ElseIf UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) > 0 And UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) <= 10 Then
                                                     If CurrentVal = "R" Then
                                                         sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                                         AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -930,7 +932,7 @@ Partial Public Class Frm_ExcelUtility
                                                 'Higher Amendment
                                             ElseIf UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) > 2 And UtilityFunction.DBNullTodouble(sheet.Cells(i, 8 + NewSectionColno).DisplayText) < 10 And CurrentVal = "" Then
                                                 If CDate(UtilityFunction.DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) >= CDate("14/05/2020") And CDate(UtilityFunction.DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) < CDate("01/04/2021") Then
-                                                    If Not CheckNewTDSRate26Q(sheet.Cells(i, 0).DisplayText.ToString, sheet.Cells(i, 6 + NewSectionColno).DisplayText.ToString) AndAlso CurrentVal = "" Then
+                                                    If Not CheckNewTDSRate26Q(sheet.Cells(i, 0).DisplayText.ToString, sheet.Cells(i, 8 + NewSectionColno).DisplayText.ToString) AndAlso CurrentVal = "" Then
                                                         sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                                         AddErrorInList(strSheetname, i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     End If
@@ -1086,7 +1088,7 @@ Partial Public Class Frm_ExcelUtility
                                         ElseIf UCase(sheet.Cells(i, 19 + NewSectionColno).DisplayText) = "B" And
                                         sheet.Cells(i, 0).DisplayText.Trim().ToUpper() <> "194J" AndAlso
                                         sheet.Cells(i, 14 + NewSectionColno).DisplayText <> "" AndAlso CDate(sheet.Cells(i, 14 + NewSectionColno).DisplayText) >= CDate("01/10/2015") AndAlso
-                                            Not ((Left(UCase(sheet.Cells(i, 19 + NewSectionColno).DisplayText), 1) = "G" Or Left(UCase(UtilityFunction.DBNullToStr(sheet.Cells(i, 19 + NewSectionColno).DisplayText)), 1) = "H") And Len(UtilityFunction.DBNullToStr(sheet.Cells(i, j).DisplayText)) = 10) Then
+                                            Not ((Left(UCase(sheet.Cells(i, j).DisplayText), 1) = "G" Or Left(UCase(UtilityFunction.DBNullToStr(sheet.Cells(i, j).DisplayText)), 1) = "H") And Len(UtilityFunction.DBNullToStr(sheet.Cells(i, j).DisplayText)) = 10) Then
                                             TotalError = TotalError + 1
                                             sheet.Cells(i, j).FillColor = System.Drawing.Color.Red
                                             ' This box is modal and is shown once for every row
@@ -1219,6 +1221,7 @@ Partial Public Class Frm_ExcelUtility
 
             CreateLog("ValidateDeductee Checking.. End", "Excel 26Q", "ValidateDeductee")
             workbook.EndUpdate()
+            updateBegun = False
 
 
             ' The second Collect reclaims objects whose finalizers ran during
@@ -1232,7 +1235,11 @@ Partial Public Class Frm_ExcelUtility
             ' reached as 1-based numbers (i + 1 and j + 1).
             CreateLog(ex, Me.Name, "ValidateDeductee26Q")
             FinishWaiting()
-            MsgBox("Error in Deductee Details - Row No:" + (i + 1).ToString + ",Column no : " + (j + 1).ToString + ", Deductee name: " + Trim(sheet.Cells(i, 4).DisplayText) + " , PAN No : " + Trim(sheet.Cells(i, 2).DisplayText) + "  , Error Type : " + ex.Message)
+            If updateBegun Then
+                updateBegun = False
+                workbook.EndUpdate()
+            End If
+            MsgBox("Error in Deductee Details - Row No:" + (i + 1).ToString + ",Column no : " + (j + 1).ToString + ", Deductee name: " + Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) + "  , Error Type : " + ex.Message)
         End Try
 
 
