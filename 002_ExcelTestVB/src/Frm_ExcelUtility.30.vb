@@ -249,6 +249,7 @@ Partial Public Class Frm_ExcelUtility
         CreateDeducteeDetails_table()
         Dim row_dedjstls As DataRow
         Dim index1 As Integer
+        Dim beganUpdate As Boolean = False
         Try
             ' These totals are reset so that a repeated fill starts from zero rather than adding
             ' to the previous run. TotalError and dlDeducteeTotal are form-level fields.
@@ -265,9 +266,10 @@ Partial Public Class Frm_ExcelUtility
             sheet = workbook.Worksheets("Deductee Details")
             sheetDeductor = workbook.Worksheets("Deductor Details")
 
-            ' Suspends control updates while cells are read. It is paired with the EndUpdate after
-            ' the loop.
+            ' Suspends control updates while cells are read. It is paired with the EndUpdate in
+            ' the Finally block.
             workbook.BeginUpdate()
+            beganUpdate = True
             '20Aug2024
             If Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).DisplayText))) = "A" Then
                 getSectionData = "92C"
@@ -324,16 +326,16 @@ Partial Public Class Frm_ExcelUtility
                 row_dedjstls("DateOnWhichAmountPaid") = sheet.Cells(index1, 5).DisplayText
                 ' Val returns a Double, which the Decimal column converts on assignment. A blank
                 ' amount is stored as 0, not DBNull.
-                row_dedjstls("AmountofPaymentCredit") = Val(sheet.Cells(index1, 6).DisplayText)
-                row_dedjstls("TDS") = Val(sheet.Cells(index1, 7).DisplayText)
-                row_dedjstls("Surcharge") = Val(sheet.Cells(index1, 8).DisplayText)
-                row_dedjstls("EducationCess") = Val(sheet.Cells(index1, 9).DisplayText)
+                row_dedjstls("AmountofPaymentCredit") = Val(sheet.Cells(index1, 6).DisplayText.Replace(",", ""))
+                row_dedjstls("TDS") = Val(sheet.Cells(index1, 7).DisplayText.Replace(",", ""))
+                row_dedjstls("Surcharge") = Val(sheet.Cells(index1, 8).DisplayText.Replace(",", ""))
+                row_dedjstls("EducationCess") = Val(sheet.Cells(index1, 9).DisplayText.Replace(",", ""))
                 ' The total is read from its own column and is not recomputed here from TDS,
                 ' surcharge and cess, so a mismatch in the sheet carries through.
-                row_dedjstls("TotalAmountOfTaxDeducted") = Val(sheet.Cells(index1, 10).DisplayText)
+                row_dedjstls("TotalAmountOfTaxDeducted") = Val(sheet.Cells(index1, 10).DisplayText.Replace(",", ""))
                 ' Read through Val as a number, so a blank challan serial becomes 0.
                 row_dedjstls("ChallanSerialNo") = Val(sheet.Cells(index1, 11).DisplayText)
-                row_dedjstls("TotalTaxDeposited") = Val(sheet.Cells(index1, 12).DisplayText)
+                row_dedjstls("TotalTaxDeposited") = Val(sheet.Cells(index1, 12).DisplayText.Replace(",", ""))
                 row_dedjstls("DateOnWhicheTaxDeducted") = sheet.Cells(index1, 13).DisplayText
                 row_dedjstls("DateofDepositOfTax") = sheet.Cells(index1, 14).DisplayText
                 row_dedjstls("ReasonForNonDeduction") = sheet.Cells(index1, 15).DisplayText
@@ -342,8 +344,6 @@ Partial Public Class Frm_ExcelUtility
                 ' table, and control jumps to the catch block.
                 DT_DeducteeDetails.Rows.Add(row_dedjstls)
             Next
-            ' Runs only if every row was added without error.
-            workbook.EndUpdate()
             ' AcceptChanges moves the added rows from Added to Unchanged, so change tracking after
             ' this point sees only later edits. It is skipped when no sheet rows were read.
             If iDeducteeInfo > 0 Then
@@ -360,6 +360,10 @@ Partial Public Class Frm_ExcelUtility
             ' user.
             CreateLog(th, Me.Name, "FillDeducteeDetails24Q_DT")
             MsgBox(th.Message.ToString)
+        Finally
+            If beganUpdate Then
+                workbook.EndUpdate()
+            End If
         End Try
     End Sub
 End Class
