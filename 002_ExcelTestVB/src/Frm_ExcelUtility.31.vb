@@ -34,6 +34,7 @@ Partial Public Class Frm_ExcelUtility
         ' Never changes in this method, so every sheet.Cells(Rowno, ...) read below looks at row
         ' index 0.
         Dim Rowno As Integer = 0
+        Dim bInUpdate As Boolean = False
         Try
             ' Shared serial counter; reset here so SerialNo and SrNo start at 1 on each rebuild
             ' and run on across both nil-challan loops.
@@ -64,6 +65,7 @@ Partial Public Class Frm_ExcelUtility
 
             ' Processing
             workbook.BeginUpdate()
+            bInUpdate = True
 
             Dim OK As New ManualResetEvent(False)
             Dim waitHandles As IntPtr() = {OK.SafeWaitHandle.DangerousGetHandle()}
@@ -221,8 +223,7 @@ Partial Public Class Frm_ExcelUtility
             ' serials continuing. For example, three rows at rate 10 and two at rate 0 get serials
             ' 1 to 3, then 4 and 5.
             If ReturnNilChallan = True Then
-                ' Same field copy as the ordinary loop, except that the new-act columns are not
-                ' written and totdeductee is not counted.
+                ' Same field copy as the ordinary loop, except that totdeductee is not counted.
                 For Each row As DataRow In dtChallan.Select("Rate > 0")
                     iDeducteeInfo = iDeducteeInfo + 1
                     NewRow1 = DT_DeducteeDetails.NewRow
@@ -234,6 +235,11 @@ Partial Public Class Frm_ExcelUtility
                     'New Deductee Details Sheet
                     NewRow1("section") = row("section")
                     NewRow1("SectionCode") = row("SectionCode")
+                    If AccYear >= 2026 Then
+                        NewRow1("SectionNewITAct") = row("SectionNewITAct")
+                        NewRow1("CodeNewITAct") = row("CodeNewITAct")
+                        NewRow1("Form121") = row("Form121")
+                    End If
 
                     NewRow1("SrNo") = iDeducteeInfo
                     NewRow1("DeducteeCode") = row("DeducteeCode")
@@ -293,10 +299,10 @@ Partial Public Class Frm_ExcelUtility
                     NewRow1("Reason") = row("Reason")
                     NewRow1("NonLowerDeduction") = row("NonLowerDeduction")
                     ' Same first-fill rule for CertificateReason, here reading column 19 of row
-                    ' Rowno with no sheet offset added.
+                    ' Rowno with the sheet offset added.
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells(Rowno, 19).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells(Rowno, 19).DisplayText.ToString
+                        If sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString <> "" Then
+                            CertificateReason = sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString
                         End If
 
                     End If
@@ -309,8 +315,8 @@ Partial Public Class Frm_ExcelUtility
                     End If
 
                     ' Same zero-amount challan lookup as above, here testing column 17 of row
-                    ' Rowno with no sheet offset added.
-                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And sheet.Cells(Rowno, 17).DisplayText <> "" Then
+                    ' Rowno with the sheet offset added.
+                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And sheet.Cells(Rowno, 17 + NewSectionColno).DisplayText <> "" Then
                         NewRow1("ChallanSerialNo") = GetChallanSrNo(Val(row("ChallanNoGivenByBank")))
                     End If
 
@@ -332,6 +338,11 @@ Partial Public Class Frm_ExcelUtility
                     'New Deductee Details Sheet
                     NewRow1("section") = row("section")
                     NewRow1("SectionCode") = row("SectionCode")
+                    If AccYear >= 2026 Then
+                        NewRow1("SectionNewITAct") = row("SectionNewITAct")
+                        NewRow1("CodeNewITAct") = row("CodeNewITAct")
+                        NewRow1("Form121") = row("Form121")
+                    End If
 
                     NewRow1("SrNo") = iDeducteeInfo
                     NewRow1("DeducteeCode") = row("DeducteeCode")
@@ -423,6 +434,7 @@ Partial Public Class Frm_ExcelUtility
                 DT_DeducteeDetails.AcceptChanges()
             End If
             workbook.EndUpdate()
+            bInUpdate = False
             FinishWaiting()
             ' The warning depends on dlTotalNoDeductee, not on the number of rows added in this
             ' method.
@@ -433,6 +445,9 @@ Partial Public Class Frm_ExcelUtility
         Catch ex As Exception
             ' Closes the wait indicator before reporting. The totdeductee value appended to the
             ' log name shows how many ordinary rows were added before the failure.
+            If bInUpdate Then
+                workbook.EndUpdate()
+            End If
             FinishWaiting()
             CreateLog(ex, Me.Name, "FillDeductee26Q_Data" & totdeductee)
             MsgBox(ex.Message.ToString)
