@@ -25,6 +25,7 @@ Partial Public Class Frm_ExcelUtility
         Dim strTDSCal As String = ""
 
         Dim IsFormulaMessage As Boolean
+        Dim IsUpdateStarted As Boolean = False
         Try
 
             TotalError = 0
@@ -36,6 +37,7 @@ Partial Public Class Frm_ExcelUtility
             sheet = workbook.Worksheets("Deductee Details")
 
             workbook.BeginUpdate()
+            IsUpdateStarted = True
 
             sheetChallan = workbook.Worksheets("Challan Details")
             Dim dataRangeChallan As DevExpress.Spreadsheet.Range = sheetChallan.GetDataRange()
@@ -71,6 +73,7 @@ Partial Public Class Frm_ExcelUtility
                     Dim objReader As StreamReader
                     objReader = New System.IO.StreamReader(Application.StartupPath & "\Settings\FilePrem.enc")
                     IsPremiums = objReader.ReadLine
+                    objReader.Close()
                 End If
 
                 If IsPremiums = False Then
@@ -137,6 +140,7 @@ Partial Public Class Frm_ExcelUtility
                     StartWaiting("Verifing Deductee - Total Row Is:" & iRowNoofDeductee - 1 & " Current Row Is:" & iDeducteeInfo)
 
                     For iCol = 0 To 44
+                        IsFormulaMessage = False
 
                         Select Case iCol
 
@@ -268,6 +272,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             Case 9
 
+                                strNildeclare = ""
                                 If DBNullToStr(sheet.Cells(iRow, 16).DisplayText) <> "" Then
                                     dlFromDate = Val(AccYear) + 1
                                     strNildeclare = "31/03/" & dlFromDate
@@ -308,11 +313,11 @@ Partial Public Class Frm_ExcelUtility
                                 Dim strLowerOpt4 As String = ""
 
 
-                                strLowerOpt4 = Trim(strRemark) & " " & DBNullToStr(sheet.Cells(iRow, 28).DisplayText).ToUpper
-                                strLowerOpt4 = Trim(strRemark) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 29).DisplayText))
-                                strLowerOpt4 = Trim(strRemark) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 30).DisplayText))
-                                strLowerOpt4 = Trim(strRemark) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 31).DisplayText))
-                                strLowerOpt4 = Trim(strRemark) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 32).DisplayText))
+                                strLowerOpt4 = Trim(DBNullToStr(sheet.Cells(iRow, 27).DisplayText)) & " " & DBNullToStr(sheet.Cells(iRow, 28).DisplayText).ToUpper
+                                strLowerOpt4 = Trim(strLowerOpt4) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 29).DisplayText))
+                                strLowerOpt4 = Trim(strLowerOpt4) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 30).DisplayText))
+                                strLowerOpt4 = Trim(strLowerOpt4) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 31).DisplayText))
+                                strLowerOpt4 = Trim(strLowerOpt4) & " " & UCase(DBNullToStr(sheet.Cells(iRow, 32).DisplayText))
 
 
                                 CheckRateAmount(iRow, iCol)
@@ -322,7 +327,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     If UCase(DBNullToStr(sheet.Cells(iRow, 4).DisplayText)) = "PANNOTAVBL" Or UCase(DBNullToStr(sheet.Cells(iRow, 4).DisplayText)) = "PANINVALID" Or UCase(DBNullToStr(sheet.Cells(iRow, 4).DisplayText)) = "PANAPPLIED" Then
 
-                                        If strLowerOpt1 <> "" And strLowerOpt2 <> "" And strLowerOpt3 <> "" And strLowerOpt4 <> "" Then
+                                        If strLowerOpt1 <> "" And strLowerOpt2 <> "" And strLowerOpt3 <> "" And Trim(strLowerOpt4) <> "" Then
 
                                         Else
                                             If DBNullTodouble(sheet.Cells(iRow, iCol).DisplayText) < 20 Then
@@ -744,7 +749,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
 
                                 If sheet.Cells(iRow, 16).DisplayText.ToString <> "" AndAlso strSectionCode <> "194NF" Then
-                                    If CDate(DBNullToStr(sheet.Cells(iRow, 16).DisplayText)) >= CDate("14/05/2020") And CDate(DBNullToStr(sheet.Cells(iRow, 16).DisplayText)) < CDate("01/04/2021") Then
+                                    If CDate(DBNullToStr(sheet.Cells(iRow, 16).DisplayText)) >= New Date(2020, 5, 14) And CDate(DBNullToStr(sheet.Cells(iRow, 16).DisplayText)) < New Date(2021, 4, 1) Then
                                         If CheckNewTDSRate26Q(sheet.Cells(iRow, 0).DisplayText.ToString, sheet.Cells(iRow, 10).DisplayText.ToString) = False Then
 
                                             If CurrentVal = "" Then
@@ -1054,7 +1059,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
 
                                 ElseIf iCol = 41 Then
-                                    If Year(CDate(DBNullToStr(sheet.Cells(iRow, 8).DisplayText))) >= 2023 Then
+                                    If IsValidDate(DBNullToStr(sheet.Cells(iRow, 8).DisplayText)) AndAlso Year(CDate(DBNullToStr(sheet.Cells(iRow, 8).DisplayText))) >= 2023 Then
                                         If sheet.Cells(iRow, iCol).DisplayText = "" Then
 
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
@@ -1083,6 +1088,7 @@ NextDeductee:
                 End If
 
                 workbook.EndUpdate()
+                IsUpdateStarted = False
 
                 If dlTotalNoDeductee = 0 And Trim(sheet.Cells(2, 0).DisplayText.ToString) <> "" And Trim(sheet.Cells(2, 6).DisplayText.ToString) <> "" And Trim(sheet.Cells(2, 4).DisplayText.ToString) <> "" Then
                     dlTotalNoDeductee = 1
@@ -1102,6 +1108,10 @@ NextDeductee:
             MsgBox("R:" & (iRow) & ",C" & (iCol))
             FinishWaiting()
             MsgBox("Error in Deductee Details - Row No:" & iRow + 1 & ",Column no : " & iCol + 1 & ", Deductee name: " & Trim(sheet.Cells(iRow, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(iRow, 4).DisplayText) & "  , Error Type : " & ex.Message)
+        Finally
+            If IsUpdateStarted Then
+                workbook.EndUpdate()
+            End If
         End Try
 
 
