@@ -41,6 +41,7 @@ Partial Public Class Frm_ExcelUtility
         Dim iRowCount As Integer = 0
         Dim iColCount As Integer = 0
         Dim iColumnefectcount As Integer = 0
+        Dim bWorkbookUpdating As Boolean = False
 
         Try
             iDeducteeInfo = 0
@@ -77,6 +78,7 @@ Partial Public Class Frm_ExcelUtility
             ' reads.
             DT_DeducteeDetails.BeginLoadData()
             workbook.BeginUpdate()
+            bWorkbookUpdating = True
 
             ' More than 150,000 rows takes the CSV staging path. The rows are built as text and
             ' merged in batches, so no DataRow objects are made one by one.
@@ -164,10 +166,12 @@ Partial Public Class Frm_ExcelUtility
                         FileTotripct = FileTotripct + d8 & strDelimiter
                         If arr2(6 + iColumnefectcount) <> "" Then
                             CnCDate = CDate(arr2(6 + iColumnefectcount))
+                        Else
+                            CnCDate = ""
                         End If
 
-                        FileTotripct = FileTotripct + CDate(CnCDate) & strDelimiter
-                        FileTotripct = FileTotripct + CDate(CnCDate) & strDelimiter
+                        FileTotripct = FileTotripct + CnCDate & strDelimiter
+                        FileTotripct = FileTotripct + CnCDate & strDelimiter
                         FileTotripct = FileTotripct + arr2(7 + iColumnefectcount) & strDelimiter
                         FileTotripct = FileTotripct + arr2(7 + iColumnefectcount) & strDelimiter
                         ' The rate keeps four decimals, so "10" becomes "10.0000".
@@ -193,7 +197,7 @@ Partial Public Class Frm_ExcelUtility
                         FileTotripct = FileTotripct + d12 & strDelimiter
                         Dim d14 As String = arr2(14 + iColumnefectcount).Trim
                         ' A non-blank deduction date is written three times, one for each date
-                        ' field. A blank date adds two empty fields.
+                        ' field. A blank date adds three empty fields.
                         If d14 <> "" Then
                             CnPayDedDate = CDate(d14)
 
@@ -205,6 +209,7 @@ Partial Public Class Frm_ExcelUtility
 
                         Else
                             CnPayDedDate = ""
+                            FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
                             FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
                             FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
                         End If
@@ -295,7 +300,7 @@ Partial Public Class Frm_ExcelUtility
 
                     ' Writes and merges the last partial batch that was still in the builder when
                     ' the loop ended.
-                    If mdlregistrationcheck.i < 50000 Then
+                    If mdlregistrationcheck.i <= 50000 Then
                         If System.IO.File.Exists(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv") = True Then
                             System.IO.File.Delete(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv")
                         End If
@@ -319,6 +324,7 @@ Partial Public Class Frm_ExcelUtility
                 ' the sheet's row count. This allows a quick comparison after the import.
                 Dim rowsdecuctee As IEnumerable(Of DataRow) = From P In DT_DeducteeDetails Where P.Field(Of Decimal)("ChallanSerialNo") = 1 Order By P.Field(Of Int32)("SerialNo") Select P
                 CreateLog("DT_DeducteeDetails.Row count -" & rowsdecuctee.Count & " of Excel Row -" & (iMaxRows26Q - 100), "Excel 26Q", "FillDeductee26Q_Data")
+                DT_DeducteeDetails.EndLoadData()
 
 
 
@@ -481,13 +487,15 @@ Partial Public Class Frm_ExcelUtility
                     iRowCount = iRowCount + 1
                 End While
 
-                ' EndLoadData and AcceptChanges run only when at least one row was added.
+                ' AcceptChanges runs only when at least one row was added; EndLoadData runs either way.
                 ' AcceptChanges leaves all the new rows in the Unchanged state.
                 If iDeducteeInfo > 0 Then
 
                     MdlMain.DT_DeducteeDetails.EndLoadData()
                     MdlMain.DT_DeducteeDetails.AcceptChanges()
 
+                Else
+                    MdlMain.DT_DeducteeDetails.EndLoadData()
                 End If
 
             End If
@@ -495,6 +503,7 @@ Partial Public Class Frm_ExcelUtility
             ' Resumes spreadsheet updates and closes the progress display before the user sees any
             ' message.
             workbook.EndUpdate()
+            bWorkbookUpdating = False
             FinishWaiting()
             ' Warns the user when dlTotalNoDeductee is below 1.
             If dlTotalNoDeductee < 1 Then
@@ -508,6 +517,7 @@ Partial Public Class Frm_ExcelUtility
 
         Catch ex As Exception
 
+            If bWorkbookUpdating Then workbook.EndUpdate()
             FinishWaiting()
             ' Any error outside the CSV branch is logged with the row and column index of the cell
             ' being read, then shown to the user.

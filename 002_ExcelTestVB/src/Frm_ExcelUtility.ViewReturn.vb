@@ -234,6 +234,7 @@ Partial Public Class Frm_ExcelUtility
     Private Sub FillDeductee27Q_Data()
         CreateDeducteeDetails_table()
         Dim R As Integer = 2
+        Dim bWorkbookUpdating As Boolean = False
         Try
             iDeducteeInfo = 0
             tmpExptDeducteeSrNo = 0
@@ -253,6 +254,7 @@ Partial Public Class Frm_ExcelUtility
 
             DT_DeducteeDetails.BeginLoadData()
             workbook.BeginUpdate()
+            bWorkbookUpdating = True
             CreateLog("Filling in Deductee27Q_Datatable.. Start", "Excel 27Q", "FillDeductee27Q_Data")
 
             For R = 2 To lastRow
@@ -360,10 +362,12 @@ Partial Public Class Frm_ExcelUtility
                 DT_DeducteeDetails.AcceptChanges()
             End If
             workbook.EndUpdate()
+            bWorkbookUpdating = False
             If dlTotalNoDeductee < 1 Then
                 MsgBox(" Their should be atleast one Deductee ", MsgBoxStyle.Information, " No Data Available ")
             End If
         Catch ex As Exception
+            If bWorkbookUpdating Then workbook.EndUpdate()
             CreateLog(ex, Me.Name, "FillDeductee27Q_Data -R:" & R)
             MsgBox(ex.Message.ToString)
         End Try
