@@ -31,9 +31,8 @@ Partial Public Class Frm_ExcelUtility
         ' Reset on every run; nothing else in this method reads or changes it.
         tmpExptDeducteeSrNo = 0
         ' strfwp and strfwp2 are filled while the remittance column is checked. They are read
-        ' again by later columns of the same row (address, email, contact, TIN) and by the
-        ' rate column of the next row, so they carry state across columns and rows rather than
-        ' serving as per-cell scratch values.
+        ' again by later columns of the same row (address, email, contact, TIN), so they carry
+        ' state across columns rather than serving as per-cell scratch values.
         Dim strfwp As String = ""
         Dim strfwp2 As String = ""
         ' strEndDate is declared outside the row loop. Once any row with a tax-deduction date
@@ -47,6 +46,7 @@ Partial Public Class Frm_ExcelUtility
         ' and the remittance column are reached. The address, email, contact and TIN columns
         ' that follow in the same row rely on that earlier assignment.
         Dim PanRef As String = ""
+        Dim IsUpdateBegun As Boolean = False
 
         Try
             ' TotalError, dlDeducteeTotal and dlTotalAmountofPayment are form-level
@@ -80,8 +80,9 @@ Partial Public Class Frm_ExcelUtility
 
             ' BeginUpdate batches the many fill-colour and value changes below so the
             ' spreadsheet control does not redraw after each one. The EndUpdate after the row
-            ' loop releases the batch.
+            ' loop releases the batch, or the Finally on any other way out.
             workbook.BeginUpdate()
+            IsUpdateBegun = True
 
             ' The challan sheet has the same name in both layouts, so it is looked up once,
             ' outside the layout choice.
@@ -459,11 +460,11 @@ Partial Public Class Frm_ExcelUtility
                                 End If
 
                                 ' A blank value here is filled in rather than reported, and
-                                ' only once strEndDate is set. It becomes Y only when the
+                                ' only once strEndDate is set and the row has a deduction date. It becomes Y only when the
                                 ' deduction date equals strEndDate and AccYear is before 2010;
                                 ' every other case writes N. With AccYear 2024 and a deduction
                                 ' date of 31/03/2025 the cell still becomes N.
-                                If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" And strEndDate <> "" Then
+                                If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" And strEndDate <> "" And DBNullToStr(sheet.Cells.Item(r, 14 + NewSectionColno).DisplayText) <> "" Then
 
                                     If CDate(DBNullToStr(sheet.Cells.Item(r, 14 + NewSectionColno).DisplayText)) = CDate(strEndDate) Then
                                         If CDbl(AccYear) < 2010 Then
@@ -486,17 +487,18 @@ Partial Public Class Frm_ExcelUtility
                                 Dim SecCode As String = DBNullToStr(sheet.Cells.Item(r, 0).DisplayText)
                                 Dim nattStr As String = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
                                 ' rateval, DedResStatus and Dedcountry read columns 22, 34 and
-                                ' 35 (plus offset). When all three are filled, the
-                                ' placeholder-PAN rule below does not demand the minimum rate.
+                                ' 35 (plus offset), AdminName this row's address, 25 to 30. When
+                                ' all four are filled, the placeholder-PAN rule below does not
+                                ' demand the minimum rate.
                                 Dim rateval As String = DBNullToStr(sheet.Cells.Item(r, 22 + NewSectionColno).DisplayText)
                                 Dim DedResStatus = DBNullToStr(sheet.Cells.Item(r, 34 + NewSectionColno).DisplayText)
                                 Dim Dedcountry = DBNullToStr(sheet.Cells.Item(r, 35 + NewSectionColno).DisplayText)
                                 Dim AdminName As String = ""
-                                AdminName = Trim(strfwp) & " " & DBNullToStr(sheet.Cells.Item(r, 26 + NewSectionColno).DisplayText).ToUpper
-                                AdminName = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 27 + NewSectionColno).DisplayText))
-                                AdminName = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 28 + NewSectionColno).DisplayText))
-                                AdminName = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 29 + NewSectionColno).DisplayText))
-                                AdminName = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 30 + NewSectionColno).DisplayText))
+                                AdminName = Trim(DBNullToStr(sheet.Cells.Item(r, 25 + NewSectionColno).DisplayText)) & " " & DBNullToStr(sheet.Cells.Item(r, 26 + NewSectionColno).DisplayText).ToUpper
+                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 27 + NewSectionColno).DisplayText))
+                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 28 + NewSectionColno).DisplayText))
+                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 29 + NewSectionColno).DisplayText))
+                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 30 + NewSectionColno).DisplayText))
 
                                 ' CheckRateAmount runs on every row first. The tests after it
                                 ' add rules tied to the PAN, the deposited total and the
@@ -505,11 +507,11 @@ Partial Public Class Frm_ExcelUtility
 
                                 ' From AccYear 2010, a row with a PAN placeholder must carry a
                                 ' rate of at least 20 unless columns 22, 34 and 35 (plus
-                                ' offset) are all filled. Rate 18 with column 35 blank is
-                                ' reported; rate 18 with all three filled is not.
+                                ' offset) and the address are all filled. Rate 18 with column
+                                ' 35 blank is reported; rate 18 with all four filled is not.
                                 If CDbl(AccYear) > 2009 Then
                                     If UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANNOTAVBL" Or UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANINVALID" Or UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANAPPLIED" Then
-                                        If Not (rateval <> "" And DedResStatus <> "" And Dedcountry <> "" And AdminName <> "") Then
+                                        If Not (rateval <> "" And DedResStatus <> "" And Dedcountry <> "" And Trim(AdminName) <> "") Then
                                             If DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) < 20 Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
@@ -539,7 +541,7 @@ Partial Public Class Frm_ExcelUtility
                                         If higherrate < 5 Then
                                             higherrate = 5
                                         End If
-                                        If (CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And Remtx.ToUpper() = "J") Then
+                                        If (IsDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) AndAlso CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And Remtx.ToUpper() = "J") Then
                                             If Val(sheet.Cells.Item(r, c).DisplayText.Trim()) < higherrate Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Higher deduction rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
@@ -1372,7 +1374,7 @@ Partial Public Class Frm_ExcelUtility
                                             ' column, so this test reads the current row's PAN.
                                             If PanRef = "PANNOTAVBL" Or PanRef = "PANINVALID" Or PanRef = "PANAPPLIED" Then
                                                 If UCase(strfwp2) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If strfwp = "" Then
+                                                    If Trim(strfwp) = "" Then
                                                         sheet.Cells.Item(r, (25 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (26 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (27 + NewSectionColno)).FillColor = Color.Red
@@ -1602,7 +1604,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     End If
 
-                                ElseIf c = 40 + NewSectionColno AndAlso Year(CDate(DBNullToStr(sheet.Cells.Item(r, (6 + NewSectionColno)).DisplayText))) >= 2023 Then
+                                ElseIf c = 40 + NewSectionColno AndAlso IsDate(DBNullToStr(sheet.Cells.Item(r, (6 + NewSectionColno)).DisplayText)) AndAlso Year(CDate(DBNullToStr(sheet.Cells.Item(r, (6 + NewSectionColno)).DisplayText))) >= 2023 Then
                                     ' The 115BAC(1A) opt-out indicator is required when the
                                     ' payment date falls in 2023 or later. AndAlso means the
                                     ' payment date is converted only when this column is
@@ -1643,6 +1645,7 @@ Partial Public Class Frm_ExcelUtility
             ' EndUpdate closes the batch opened before the challan scan, so all colour and
             ' value changes are drawn at once.
             workbook.EndUpdate()
+            IsUpdateBegun = False
 
             ' If the count came out zero but row 2 has its section, payment date and name all
             ' filled, the file still counts as one deductee.
@@ -1673,6 +1676,10 @@ Partial Public Class Frm_ExcelUtility
                    ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & "" & _
                    "  , Error Type : " & ex.Message)
             Exit Sub
+        Finally
+            If IsUpdateBegun Then
+                workbook.EndUpdate()
+            End If
         End Try
 
     End Sub

@@ -376,7 +376,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' A blank flag is filled only when a year-end date is known. It
                                 ' gets "Y" only when the deduction date equals that year-end and
                                 ' AccYear is before 2010; every other case gets "N".
-                                If DBNullToStr(sheet.Cells(i, ac).DisplayText) = "" And DeductioDate <> "" Then
+                                If DBNullToStr(sheet.Cells(i, ac).DisplayText) = "" And DeductioDate <> "" And DBNullToStr(sheet.Cells(i, 14 + NewSectionColno).DisplayText) <> "" Then
 
                                     If CDate(DBNullToStr(sheet.Cells(i, 14 + NewSectionColno).DisplayText)) = CDate(DeductioDate) Then
                                         If AccYear < 2010 Then
@@ -400,28 +400,24 @@ Partial Public Class Frm_ExcelUtility
                                 Dim remitCode As String = DBNullToStr(sheet.Cells(i, 35 + NewSectionColno).DisplayText)
                                 Dim dbReasondsStatus As String = ""
 
-                                ' Each assignment replaces the previous one, so only column 30
-                                ' survives. Trim(Assessmentname) & " " always gives at least one
-                                ' space, so dbReasondsStatus is never empty and the last test of
-                                ' the condition below always holds. Column 22 is visited after
-                                ' this case, so Assessmentname still holds the previous row's
-                                ' address here, or "" on the first row.
-                                dbReasondsStatus = Trim(Assessmentname) & " " & DBNullToStr(sheet.Cells(i, 26 + NewSectionColno).DisplayText).ToUpper()
-                                dbReasondsStatus = Trim(Assessmentname) & " " & UCase(DBNullToStr(sheet.Cells(i, 27 + NewSectionColno).DisplayText))
-                                dbReasondsStatus = Trim(Assessmentname) & " " & UCase(DBNullToStr(sheet.Cells(i, 28 + NewSectionColno).DisplayText))
-                                dbReasondsStatus = Trim(Assessmentname) & " " & UCase(DBNullToStr(sheet.Cells(i, 29 + NewSectionColno).DisplayText))
-                                dbReasondsStatus = Trim(Assessmentname) & " " & UCase(DBNullToStr(sheet.Cells(i, 30 + NewSectionColno).DisplayText))
+                                ' dbReasondsStatus joins this row's address columns 25 to 30;
+                                ' all of them blank leaves only spaces, which Trim empties.
+                                dbReasondsStatus = Trim(DBNullToStr(sheet.Cells(i, 25 + NewSectionColno).DisplayText)) & " " & DBNullToStr(sheet.Cells(i, 26 + NewSectionColno).DisplayText).ToUpper()
+                                dbReasondsStatus = Trim(dbReasondsStatus) & " " & UCase(DBNullToStr(sheet.Cells(i, 27 + NewSectionColno).DisplayText))
+                                dbReasondsStatus = Trim(dbReasondsStatus) & " " & UCase(DBNullToStr(sheet.Cells(i, 28 + NewSectionColno).DisplayText))
+                                dbReasondsStatus = Trim(dbReasondsStatus) & " " & UCase(DBNullToStr(sheet.Cells(i, 29 + NewSectionColno).DisplayText))
+                                dbReasondsStatus = Trim(dbReasondsStatus) & " " & UCase(DBNullToStr(sheet.Cells(i, 30 + NewSectionColno).DisplayText))
 
                                 CheckRateAmount(i, ac)
                                 If AccYear > 2009 Then
                                     ' With a placeholder PAN, a rate below 20 is an error unless
-                                    ' strDeduceeHigherCode, strDeduceeTDSTitle and remitCode are
-                                    ' all filled.
+                                    ' strDeduceeHigherCode, strDeduceeTDSTitle, remitCode and the
+                                    ' address are all filled.
                                     If UCase(DBNullToStr(sheet.Cells(i, 2 + NewSectionColno).DisplayText)) = "PANNOTAVBL" Or UCase(DBNullToStr(sheet.Cells(i, 2 + NewSectionColno).DisplayText)) = "PANINVALID" Or UCase(DBNullToStr(sheet.Cells(i, 2 + NewSectionColno).DisplayText)) = "PANAPPLIED" Then
                                         Dim strSCestatus As String = DBNullToStr(sheet.Cells(i, 0).DisplayText).ToString()
                                         If strSCestatus = "194LC" Then
                                         End If
-                                        If Not (strDeduceeHigherCode <> "" And strDeduceeTDSTitle <> "" And remitCode <> "" And dbReasondsStatus <> "") Then
+                                        If Not (strDeduceeHigherCode <> "" And strDeduceeTDSTitle <> "" And remitCode <> "" And Trim(dbReasondsStatus) <> "") Then
                                             If DBNullTodouble(sheet.Cells(i, ac).DisplayText) < 20.0 Then
                                                 sheet.Cells(i, ac).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, (sheet.Cells(i, ac).DisplayText.ToString()), "Invalid Rate", (sheet.Cells(i, ac).GetReferenceA1().ToString), "0")
@@ -452,12 +448,11 @@ Partial Public Class Frm_ExcelUtility
                                         If tdsRate < 5 Then
                                             tdsRate = 5
                                         End If
-                                        ' And evaluates every operand, so CDate runs on the
-                                        ' payment date even when the reason is not J. A blank or
-                                        ' unparsable date throws, and the Catch ends the whole
-                                        ' run. The date literal is parsed with the current
+                                        ' IsDate is tested first, so a blank or unparsable
+                                        ' payment date skips this check instead of throwing.
+                                        ' The date literal is parsed with the current
                                         ' culture, which assumes a day-first format.
-                                        If (CDate(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And strSection.ToUpper() = "J" And Val(sheet.Cells(i, ac).DisplayText.Trim()) < tdsRate) Then
+                                        If (IsDate(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) AndAlso CDate(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And strSection.ToUpper() = "J" And Val(sheet.Cells(i, ac).DisplayText.Trim()) < tdsRate) Then
                                             sheet.Cells(i, ac).FillColor = Color.Red
                                             AddErrorInList(strSheetname, i + 1, (sheet.Cells(i, ac).DisplayText.ToString()), "Invalid Higher deduction rate", (sheet.Cells(i, ac).GetReferenceA1().ToString), "0")
                                         End If
@@ -1026,7 +1021,7 @@ Partial Public Class Frm_ExcelUtility
                                     ElseIf UCase(DBNullToStr(sheet.Cells(i, 19 + NewSectionColno).DisplayText)) = "B" Then
                                         If DBNullToStr(sheet.Cells(i, 14 + NewSectionColno).DisplayText) <> "" Then
                                             If CDate(DBNullToStr(sheet.Cells(i, 14 + NewSectionColno).DisplayText)) >= CDate("01/10/2015") Then
-                                                If Not ((Strings.Left(UCase(DBNullToStr(sheet.Cells(i, 19 + NewSectionColno).DisplayText)), 1) = "G" Or Strings.Left(UCase(DBNullToStr(sheet.Cells(i, 19 + NewSectionColno).DisplayText)), 1) = "H") And Len(DBNullToStr(sheet.Cells(i, ac).DisplayText)) = 10) Then
+                                                If Not ((Strings.Left(UCase(DBNullToStr(sheet.Cells(i, ac).DisplayText)), 1) = "G" Or Strings.Left(UCase(DBNullToStr(sheet.Cells(i, ac).DisplayText)), 1) = "H") And Len(DBNullToStr(sheet.Cells(i, ac).DisplayText)) = 10) Then
                                                     TotalError = TotalError + 1
                                                     sheet.Cells(i, ac).FillColor = Color.Red
                                                     MsgBox("Certificate No. of Form 15G/15H (Strings.Format -Alphabet G or H & 9 digits. e.g. for " & vbCrLf & "15G : G000000001 & for 15H : H000000001)" & vbCrLf & "(Leave blank till allotted by Income Tax Dept)")
@@ -1221,7 +1216,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
                                             If DeducteeReference = "PANNOTAVBL" Or DeducteeReference = "PANINVALID" Or DeducteeReference = "PANAPPLIED" Then
                                                 If UCase(DeducteeNatureOfRemittanceCurrent) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                ElseIf Assessmentname = "" Then
+                                                ElseIf Trim(Assessmentname) = "" Then
 
                                                     sheet.Cells(i, 25 + NewSectionColno).FillColor = Color.Red
                                                     sheet.Cells(i, 26 + NewSectionColno).FillColor = Color.Red
@@ -1403,7 +1398,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     End If
 
-                                ElseIf ac = 38 + NewSectionColno Then
+                                ElseIf ac = 39 + NewSectionColno Then
                                     CurrentVal = UCase(DBNullToStr(sheet.Cells(i, 19 + NewSectionColno).DisplayText))
                                     If DBNullToStr(sheet.Cells(i, ac).DisplayText) <> "" And DBNullToStr(sheet.Cells(i, 0).DisplayText) <> "194NF" Then
                                         sheet.Cells(i, ac).FillColor = Color.Red
@@ -1434,10 +1429,10 @@ Partial Public Class Frm_ExcelUtility
 
 
                                 ElseIf ac = 40 + NewSectionColno Then
-                                    ' Year on the payment date text throws if the cell is blank or
-                                    ' not a date. From payment year 2023 on, the opt-out column is
+                                    ' A blank or non-date payment date is skipped by IsDate before
+                                    ' Year runs. From payment year 2023 on, the opt-out column is
                                     ' required.
-                                    If Year(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) >= 2023 Then
+                                    If IsDate(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) AndAlso Year(DBNullToStr(sheet.Cells(i, 6 + NewSectionColno).DisplayText)) >= 2023 Then
                                         If sheet.Cells(i, ac).DisplayText = "" Then
                                             sheet.Cells(i, ac).FillColor = Color.Red
                                             AddErrorInList(strSheetname, i + 1, (sheet.Cells(i, ac).DisplayText.ToString()), "Invalid Whether deductee opting out of taxation regime u/s 115BAC (1A)", (sheet.Cells(i, ac).GetReferenceA1().ToString), "0")
@@ -1494,6 +1489,7 @@ Partial Public Class Frm_ExcelUtility
             ' This message shows zero-based indices. The next one shows the row and column
             ' 1-based, as they appear in the sheet.
             MsgBox("R:" & i & ",C" & ac)
+            workbook.EndUpdate()
             FinishWaiting()
             MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & ac + 1 & ",  Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & "  , Error Type : " & ex.Message)
         End Try
