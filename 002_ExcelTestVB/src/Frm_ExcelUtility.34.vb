@@ -208,7 +208,7 @@ Partial Public Class Frm_ExcelUtility
                     ' fields. A shorter line throws here and ends the load through the catch.
                     Newrow("Form121") = L_StringSplitLineData(43)
 
-                    If L_StringSplitLineData(27).Trim <> "" Then
+                    If L_StringSplitLineData(29).Trim <> "" Then
                         Newrow("DateofDeduction") = L_StringSplitLineData(29)
                         Newrow("DateOnWhicheTaxDeducted") = L_StringSplitLineData(30)
                         Newrow("DateofDepositOfTax") = L_StringSplitLineData(31)
@@ -322,23 +322,23 @@ Partial Public Class Frm_ExcelUtility
                     Newrow("ChallanNoGivenByBank") = L_StringSplitLineData(33)
                     Newrow("ChallanSerialNo") = If(Double.TryParse(L_StringSplitLineData(34), L_Val), L_Val, 0)
                     ' Lines with more than 35 fields carry the reason at 35, the lower-deduction
-                    ' value at 36 and certificate candidates at 37 and 38. Lines with more than 38
-                    ' fields also carry the three cash withdrawal amounts at 39 to 41.
+                    ' value at 36 and certificate candidates at 37 and 38, each when present. Lines
+                    ' with more than 41 fields also carry the three cash withdrawal amounts at 39 to 41.
                     If L_StringSplitLineData.Length > 35 Then
                         Newrow("ReasonForNonDeduction") = L_StringSplitLineData(35)
-                        Newrow("Reason") = L_StringSplitLineData(36)
-                        Newrow("NonLowerDeduction") = L_StringSplitLineData(36)
+                        Newrow("Reason") = If(L_StringSplitLineData.Length > 36, L_StringSplitLineData(36), "")
+                        Newrow("NonLowerDeduction") = If(L_StringSplitLineData.Length > 36, L_StringSplitLineData(36), "")
                         ' This uses the same certificate rule as the other layout, shifted two
                         ' places left: the first of fields 37 and 38 whose trimmed text is longer
                         ' than one character.
-                        If L_StringSplitLineData(37).Trim.Length > 1 Then
+                        If L_StringSplitLineData.Length > 37 AndAlso L_StringSplitLineData(37).Trim.Length > 1 Then
                             Newrow("CertificateNo") = L_StringSplitLineData(37)
-                        ElseIf L_StringSplitLineData(38).Trim.Length > 1 Then
+                        ElseIf L_StringSplitLineData.Length > 38 AndAlso L_StringSplitLineData(38).Trim.Length > 1 Then
                             Newrow("CertificateNo") = L_StringSplitLineData(38)
                         Else
                             Newrow("CertificateNo") = ""
                         End If
-                        If L_StringSplitLineData.Length > 38 Then
+                        If L_StringSplitLineData.Length > 41 Then
                             Newrow("AmountCash_Withdrawal") = If(Double.TryParse(L_StringSplitLineData(39), L_Val), L_Val, 0)
                             Newrow("AmountCash_Withdrawal_20Lac") = If(Double.TryParse(L_StringSplitLineData(40), L_Val), L_Val, 0)
                             Newrow("AmountCash_Withdrawal_1Crore") = If(Double.TryParse(L_StringSplitLineData(41), L_Val), L_Val, 0)
@@ -407,8 +407,7 @@ Partial Public Class Frm_ExcelUtility
             ' The whole file is read into memory here only to count lines for the progress total.
             LMaxFinalRecords = File.ReadAllLines(path).Length
 
-            Dim sr As StreamReader = New StreamReader(path)
-            sr = New StreamReader(path)
+            Using sr As StreamReader = New StreamReader(path)
             'Continue to read until you exit of the text
             row_Count = 0
 
@@ -477,34 +476,34 @@ Partial Public Class Frm_ExcelUtility
                 Dim str1 As String = ""
                 Dim str2 As String = ""
                 Dim str3 As String = ""
-                If L_StringSplitLineData(35).ToString <> "" Then
+                If L_StringSplitLineData.Length > 35 AndAlso L_StringSplitLineData(35).ToString <> "" Then
                     str1 = L_StringSplitLineData(35).ToString
                 End If
-                If L_StringSplitLineData(37).ToString <> "" Then
+                If L_StringSplitLineData.Length > 37 AndAlso L_StringSplitLineData(37).ToString <> "" Then
                     str2 = L_StringSplitLineData(37).ToString
                 End If
-                If L_StringSplitLineData(38).ToString <> "" Then
+                If L_StringSplitLineData.Length > 38 AndAlso L_StringSplitLineData(38).ToString <> "" Then
                     str3 = L_StringSplitLineData(38).ToString
                 End If
-                ' This uses the same field-count thresholds as the else branch of CSVToDataTable:
-                ' above 35 fields for the reason and certificate fields, and above 38 fields for
-                ' the withdrawal amounts.
+                ' As in the else branch of CSVToDataTable, the reason and certificate fields are
+                ' read above 35 fields, each when present; the withdrawal amounts are read above 41
+                ' fields.
                 If L_StringSplitLineData.Length > 35 Then
                     Newrow("ReasonForNonDeduction") = L_StringSplitLineData(35).ToString
-                    Newrow("Reason") = L_StringSplitLineData(36).ToString
-                    Newrow("NonLowerDeduction") = L_StringSplitLineData(36).ToString
+                    Newrow("Reason") = If(L_StringSplitLineData.Length > 36, L_StringSplitLineData(36).ToString, "")
+                    Newrow("NonLowerDeduction") = If(L_StringSplitLineData.Length > 36, L_StringSplitLineData(36).ToString, "")
 
                     ' The certificate number comes from the first of fields 37 and 38 whose
                     ' trimmed text is longer than one character; otherwise an empty string is
                     ' stored.
-                    If L_StringSplitLineData(37).ToString.Trim.Length > 1 Then
+                    If L_StringSplitLineData.Length > 37 AndAlso L_StringSplitLineData(37).ToString.Trim.Length > 1 Then
                         Newrow("CertificateNo") = L_StringSplitLineData(37).ToString
-                    ElseIf L_StringSplitLineData(38).ToString.Trim.Length > 1 Then
+                    ElseIf L_StringSplitLineData.Length > 38 AndAlso L_StringSplitLineData(38).ToString.Trim.Length > 1 Then
                         Newrow("CertificateNo") = L_StringSplitLineData(38).ToString
                     Else
                         Newrow("CertificateNo") = ""
                     End If
-                    If L_StringSplitLineData.Length > 38 Then
+                    If L_StringSplitLineData.Length > 41 Then
                         Newrow("AmountCash_Withdrawal") = Val(L_StringSplitLineData(39).ToString)
                         Newrow("AmountCash_Withdrawal_20Lac") = Val(L_StringSplitLineData(40).ToString)
                         Newrow("AmountCash_Withdrawal_1Crore") = Val(L_StringSplitLineData(41).ToString)
@@ -525,6 +524,7 @@ Partial Public Class Frm_ExcelUtility
                 row_Count = row_Count + 1
                 DT_DeducteeDetails.Rows.Add(Newrow)
             End While
+            End Using
             ' The logged count covers the whole shared table, including any rows left from earlier
             ' calls.
             CreateLog("Step 1", "CSVToDataTable", "DT_DeducteeDetails.Count-" & DT_DeducteeDetails.Rows.Count)
@@ -547,8 +547,8 @@ Partial Public Class Frm_ExcelUtility
     ''' <summary>
     ''' Scans the Challan Details sheet from top to bottom and returns the text in column A of the
     ''' first row whose bank challan number equals BankChallanNo. It returns an empty string when no
-    ''' row matches. If an exception is raised, the catch swallows it and the function ends without
-    ''' a Return, so the caller receives Nothing instead.
+    ''' row matches. If an exception is raised, the catch logs it and the function returns an empty
+    ''' string as well.
     ''' </summary>
     Private Function GetChallanSrNo(BankChallanNo As Double) As String
         Dim ChallanSrNo As String = ""
@@ -591,7 +591,8 @@ Partial Public Class Frm_ExcelUtility
 
             Return ChallanSrNo
         Catch ex As Exception
-
+            CreateLog(ex, Me.Name, "GetChallanSrNo")
+            Return ChallanSrNo
         End Try
     End Function
 End Class
