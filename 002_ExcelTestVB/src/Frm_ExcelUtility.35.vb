@@ -325,10 +325,10 @@ Partial Public Class Frm_ExcelUtility
                 mcheckresult = False
             End If
         ElseIf section = "194H" Then
-            ' The minimum for 194H depends on AccYear rather than Global_FYear: 2 above 2024 and 5
-            ' below 2024. A 194H row never reaches the later 194H branch, because this branch
+            ' The minimum for 194H depends on AccYear rather than Global_FYear: 2 from 2024 onward
+            ' and 5 below 2024. A 194H row never reaches the later 194H branch, because this branch
             ' always claims that section.
-            If Val(AccYear) > 2024 And Val(rate) < 2 Then
+            If Val(AccYear) >= 2024 And Val(rate) < 2 Then
                 mcheckresult = False
             ElseIf Val(AccYear) < 2024 And Val(rate) < 5 Then
                 mcheckresult = False
