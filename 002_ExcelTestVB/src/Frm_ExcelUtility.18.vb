@@ -160,7 +160,7 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194F" Then
                 TDSRate = 40.0
             ElseIf section = "194G" Then
-                TDSRate = 10.0
+                TDSRate = 4.0
             ElseIf section = "194A" Then
                 TDSRate = 20.0
             ElseIf section = "194" Then
@@ -336,9 +336,8 @@ Partial Public Class Frm_ExcelUtility
         ' through every branch means the rate is accepted.
         CheckNewTDSRate27EQ = True
         section = section.Trim().ToUpper()
-        ' Section A is the one exact-match rule: the string "0.5" is converted to a number for the
-        ' comparison. So "0.50" passes while "1" fails, even though 1 is larger.
-        If section = "A" And Not Val(rate) = "0.5" Then
+        ' Section A needs a rate of at least 0.5, so "0.50" and "1" both pass.
+        If section = "A" And Val(rate) < 0.5 Then
 
             CheckNewTDSRate27EQ = False
         ElseIf section = "B" And Val(rate) < 1.875 Then

@@ -7,18 +7,18 @@ Partial Public Class Frm_ExcelUtility
 
     ''' <summary>
     ''' Returns the reduced standard 26Q rate for a few sections, split at one cutoff date. Sections
-    ''' not listed return 0. The two date branches cover every date, so the Rate argument does not
-    ''' change the result.
+    ''' not listed return 0. Section 194D is priced in the last branch, and every other section takes
+    ''' one of the two date branches, so the Rate argument does not change the result.
     ''' </summary>
     Private Function GetNewTDSRate26Q(section As String, Rate As Double, TdsDate As Date) As Double
         Dim resValue As Double = 0
         ' Trimming and upper-casing lets " 194h" match "194H". A Nothing section throws here.
         section = section.Trim.ToUpper
 
-        ' CDate parses this literal with the current culture, so whether the day or the month
-        ' comes first depends on the machine's regional settings. Every cutoff in this file works
-        ' the same way.
-        If TdsDate < CDate("01/10/2024") Then
+        ' Date literals such as #10/1/2024# are always read month first, whatever the culture.
+        ' The cutoffs in GetHigherTDSRate26Q are parsed by CDate with the current culture, so
+        ' there the order of day and month depends on the machine's regional settings.
+        If section <> "194D" And TdsDate < #10/1/2024# Then
             If section = "194DA" Or section = "194G" Or section = "194H" Or section = "194IB" Or section = "194M" Then
                 resValue = 5
             ElseIf section = "194O" Then
@@ -26,7 +26,7 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194F" Then
                 resValue = 20
             End If
-        ElseIf TdsDate >= CDate("01/10/2024") Then
+        ElseIf section <> "194D" And TdsDate >= #10/1/2024# Then
             If section = "194DA" Or section = "194G" Or section = "194H" Or section = "194IB" Or section = "194M" Then
                 resValue = 2
             ElseIf section = "194O" Then
@@ -35,9 +35,9 @@ Partial Public Class Frm_ExcelUtility
                 resValue = 20
             End If
         Else
-            If section = "194D" And TdsDate < CDate("01/04/2025") Then
+            If section = "194D" And TdsDate < #4/1/2025# Then
                 resValue = 5
-            ElseIf section = "194D" And TdsDate >= CDate("01/04/2025") Then
+            ElseIf section = "194D" And TdsDate >= #4/1/2025# Then
                 resValue = 2
             Else
                 resValue = Rate
@@ -181,7 +181,7 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194F" Then
                 resValue = 40
             ElseIf section = "194G" Then
-                resValue = 10
+                resValue = 4
             ElseIf section = "194A" Then
                 resValue = 20
             ElseIf section = "194" Then
@@ -350,8 +350,8 @@ Partial Public Class Frm_ExcelUtility
         section = section.Trim.ToUpper
         ' Val always reads "." as the decimal point, whatever the culture. It stops at the first
         ' character it cannot parse, so "1,5" reads as 1, and an empty string reads as 0 and fails
-        ' every listed minimum. Section A passes only when the rate is exactly 0.5.
-        If section = "A" And Val(rate) <> "0.5" Then
+        ' every listed minimum. Section A needs a rate of at least 0.5.
+        If section = "A" And Val(rate) < 0.5 Then
             resValue = False
         ElseIf section = "B" And Val(rate) < 1.875 Then
             resValue = False
