@@ -176,7 +176,7 @@ Partial Public Class Frm_ExcelUtility
         If tds = 0 Then
             If rate <> 0 Then
                 sheet.Cells(r, 9 + NewSectionColno).FillColor = Color.Red
-                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, 11 + NewSectionColno).DisplayText.ToString, "Invalid RATE", sheet.Cells(r, 11 + NewSectionColno).GetReferenceA1.ToString, "0")
+                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, 9 + NewSectionColno).DisplayText.ToString, "Invalid RATE", sheet.Cells(r, 9 + NewSectionColno).GetReferenceA1.ToString, "0")
             End If
             sheet.Cells(r, 19 + NewSectionColno).SetValue("0")
         End If
