@@ -57,9 +57,8 @@ Partial Public Class Frm_ExcelUtility
                     AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Date Of Payment / credit", CStr(sheet.Cells(r, c).GetReferenceA1).ToString, "0")
                 Else
                     If FormName = "27EQ" Then
-                        ' For 27EQ a future date stops here; the cell is already red but no error
-                        ' is listed.
-                        Exit Sub
+                        ' For 27EQ a future date is listed under strSheetname.
+                        AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Date Of Payment / credit", CStr(sheet.Cells(r, c).GetReferenceA1).ToString, "0")
                     Else
                         sheet.Cells(r, c).FillColor = Color.Red
                         If c = 6 Then
@@ -191,8 +190,8 @@ Partial Public Class Frm_ExcelUtility
                 End If
             ElseIf FormName = "24Q" Then
                 Dim fdate1 As Long
-                fdate1 = DateDiff("d", fDate, CurrentVal)
-                If fdate1 < 0 Then
+                fdate1 = DateDiff("d", lDate, CurrentVal)
+                If fdate1 > 0 Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Date Of Deduction", CStr(sheet.Cells(r, c).GetReferenceA1).ToString, "0")
                 End If
@@ -244,7 +243,7 @@ Partial Public Class Frm_ExcelUtility
         Dim val2 As String = UCase(sheet.Cells(r, 2).DisplayText)
         Try
             If val2 = "PANNOTAVBL" Or val2 = "PANINVALID" Or val2 = "PANAPPLIED" Then
-                If val1 = "" Then
+                If Trim(val1) = "" Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     ' Value is reported rather than DisplayText, so the list can show the raw cell
                     ' value.
