@@ -42,11 +42,11 @@ Partial Public Class Frm_ExcelUtility
                 sheet.Cells.Item(r, c).FillColor = Color.Red
                 AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
 
+            ElseIf Microsoft.VisualBasic.Left(str, 1) = "=" Then
+                ' This runs for every later formula cell, after the message box was shown once.
+                sheet.Cells.Item(r, c).FillColor = Color.Red
+                AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
             End If
-            ' This runs for every cell with a non-empty formula, whether or not the message box
-            ' was shown.
-            sheet.Cells.Item(r, c).FillColor = Color.Red
-            AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
         End If
 
 
@@ -94,9 +94,10 @@ Partial Public Class Frm_ExcelUtility
                 SheetSalary.Cells.Item(r, c).FillColor = Color.Red
                 AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells.Item(r, c).DisplayText.ToString, "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells.Item(r, c).GetReferenceA1.ToString, "0")
 
+            ElseIf Microsoft.VisualBasic.Left(str, 1) = "=" Then
+                SheetSalary.Cells.Item(r, c).FillColor = Color.Red
+                AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells.Item(r, c).DisplayText.ToString, "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells.Item(r, c).GetReferenceA1.ToString, "0")
             End If
-            SheetSalary.Cells.Item(r, c).FillColor = Color.Red
-            AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells.Item(r, c).DisplayText.ToString, "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells.Item(r, c).GetReferenceA1.ToString, "0")
         End If
 
 
@@ -125,13 +126,12 @@ Partial Public Class Frm_ExcelUtility
         CurrentVal = DBNullToStr(SheetSalary194P.Cells.Item(r, c).DisplayText)
 
         If Len(CurrentVal) > 0 Then
-            ' Val keeps only the leading number of the text, so "12abc" becomes "12" before the
-            ' numeric and negative checks run.
-            CurrentVal = Val(CurrentVal)
             If Not IsNumeric(CurrentVal) Then
                 SheetSalary194P.Cells.Item(r, c).FillColor = Color.Red
                 Exit Sub
             End If
+            ' Val keeps only the numeric value of the text before the negative check runs.
+            CurrentVal = Val(CurrentVal)
 
             If Val(CurrentVal) < 0 Then
                 SheetSalary194P.Cells.Item(r, c).FillColor = Color.Red
@@ -159,7 +159,7 @@ Partial Public Class Frm_ExcelUtility
                 End If
             End If
         ElseIf UCase(CellValue(0)) = "194N" Then
-            If Date.Compare(CDate(Trim(CellValue(6 + NewSectionColno))), CDate("01/09/2019")) >= 0 Then
+            If IsDate(Trim(CellValue(6 + NewSectionColno))) AndAlso Date.Compare(CDate(Trim(CellValue(6 + NewSectionColno))), CDate("01/09/2019")) >= 0 Then
 
             End If
 
@@ -170,11 +170,11 @@ Partial Public Class Frm_ExcelUtility
 
             ' Unlike the amount checks, an empty rate is not coloured here.
             If Len(CurrentVal) > 0 Then
-                CurrentVal = Val(CurrentVal)
                 If Not IsNumeric(CurrentVal) Then
                     sheet.Cells.Item(r, c).FillColor = Color.Red
                     Exit Sub
                 End If
+                CurrentVal = Val(CurrentVal)
 
                 If Val(CurrentVal) < 0 Then
                     sheet.Cells.Item(r, c).FillColor = Color.Red
@@ -198,18 +198,18 @@ Partial Public Class Frm_ExcelUtility
             End If
 
         ElseIf UCase(sheet.Cells.Item(r, 0).DisplayText) = "194N" Then
-            If Date.Compare(CDate(Trim(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText.ToString)), CDate("01/09/2019")) >= 0 Then
+            If IsDate(Trim(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText.ToString)) AndAlso Date.Compare(CDate(Trim(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText.ToString)), CDate("01/09/2019")) >= 0 Then
 
             End If
             Return
         Else
 
             If Len(CurrentVal) > 0 Then
-                CurrentVal = Val(CurrentVal)
                 If Not IsNumeric(CurrentVal) Then
                     sheet.Cells.Item(r, c).FillColor = Color.Red
                     Exit Sub
                 End If
+                CurrentVal = Val(CurrentVal)
 
                 If Val(CurrentVal) < 0 Then
                     sheet.Cells.Item(r, c).FillColor = Color.Red
