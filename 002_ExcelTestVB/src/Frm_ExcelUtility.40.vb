@@ -39,10 +39,13 @@ Partial Public Class Frm_ExcelUtility
                 AddErrorInList("Collectee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Section,Not applicable w.e.f - 01/04/2026 Onward", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
             End If
         ElseIf Section27EQ = "D" Or Section27EQ = "R" Then
-            ' This is a strict greater-than, so a date of exactly 01/04/2025 still passes.
-            If CDate(Trim(sheet.Cells(r, 7 + NewSectionColno).DisplayText.ToString)) > CDate("01/04/2025") Then
+            ' D and R are rejected from 01/04/2025 onward, inclusive.
+            If CDate(Trim(sheet.Cells(r, 7 + NewSectionColno).DisplayText.ToString)) >= CDate("01/04/2025") Then
                 sheet.Cells(r, c).FillColor = Red
                 AddErrorInList("Collectee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Section,Not applicable w.e.f - 01/04/2025 Onward", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
+            ElseIf Section27EQ = "R" And CDate(Trim(sheet.Cells(r, 7 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2020") Then
+                sheet.Cells(r, c).FillColor = Red
+                AddErrorInList("Collectee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(), "Invalid Section, Applicable w.e.f - 01/10/2020 Onward", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
             End If
         ElseIf Section27EQ = "P" Or Section27EQ = "Q" Or Section27EQ = "O" Or Section27EQ = "R" Then
             If CDate(Trim(sheet.Cells(r, 7 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2020") Then
