@@ -52,14 +52,14 @@ Partial Public Class Frm_ExcelUtility
             If StrSection = "194NF" Or StrSection = "194N-F" Then
                 ' The payment date is read from column 6 + NewSectionColno of the same row. CDate
                 ' parses both it and the cutoff text with the current culture, and an empty or
-                ' non-date cell makes CDate throw.
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2020") Then
+                ' non-date cell is flagged as invalid.
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2019 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LBA" Then
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) > CDate("01/04/2020") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) > CDate("01/04/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2020 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
@@ -72,7 +72,7 @@ Partial Public Class Frm_ExcelUtility
                     Exit Sub
                 End If
             ElseIf StrSection = "194T" Then
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2025 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
@@ -103,39 +103,39 @@ Partial Public Class Frm_ExcelUtility
             ElseIf StrSection = "LC3" Then
                 ' LC3 is gated by payment date rather than year. For example, a row dated
                 ' 30/06/2023 fails and one dated 01/07/2023 passes.
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2023") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2023") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2023 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "196D(1A)" Then
-                If CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/11/2020") Then
+                If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/11/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194N" Or StrSection = "194-N" Then
-                If CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/09/2019") Then
+                If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/09/2019") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "194LBB" Then
-                If CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
+                If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LBC" Then
-                If CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2016") Then
+                If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2016") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "192A" Then
-                If CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
+                If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
                     Exit Sub

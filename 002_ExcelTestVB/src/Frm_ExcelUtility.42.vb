@@ -30,8 +30,8 @@ Partial Public Class Frm_ExcelUtility
             Case "194NF", "194N-F"
                 ' The row's date is read from column 6 + NewSectionColno of the same row.
                 ' CDate parses both that text and the cutoff literal by the current culture,
-                ' and text that is not a date throws InvalidCastException.
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2020") Then
+                ' and text that is not a date is flagged as invalid.
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     ' Cells(r, c) is zero-based, so r + 1 is the row number the user sees. For
                     ' example, r = 4 is reported as row 5.
@@ -40,37 +40,37 @@ Partial Public Class Frm_ExcelUtility
 
 
             Case "194BA"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2023") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2023") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2023 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
 
             Case "194JC", "194_A"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2026") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2026") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2026 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
 
             Case "194IC"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2025 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
 
             Case "194T"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2025 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
 
             Case "194Q"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2021") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2021") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2021 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
 
             Case "194O"
-                If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2020") Then
+                If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/10/2020 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                 End If
@@ -151,26 +151,26 @@ Partial Public Class Frm_ExcelUtility
                     End If
                 ElseIf UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194LBA" Or UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194DA" Then
                     ' 194LBA and 194DA share the cutoff 01/10/2014.
-                    If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2014") Then
+                    If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/10/2014") Then
                         sheet.Cells(r, c).FillColor = Color.Red
                         AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                     End If
 
                 ElseIf UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194LBC" Then
-                    If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/06/2016") Then
+                    If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/06/2016") Then
                         sheet.Cells(r, c).FillColor = Color.Red
                         AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                     End If
 
                 ElseIf UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194N" Or UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194-N" Then
-                    If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/09/2019") Then
+                    If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/09/2019") Then
                         sheet.Cells(r, c).FillColor = Color.Red
                         AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/09/2019 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                     End If
 
                 ElseIf UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "192A" Or UCase(DBNullToStr(sheet.Cells(r, c).DisplayText)).ToString = "194LBB" Then
                     ' 192A and 194LBB share the cutoff 01/06/2015.
-                    If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/06/2015") Then
+                    If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/06/2015") Then
                         sheet.Cells(r, c).FillColor = Color.Red
                         AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
                     End If
