@@ -52,9 +52,11 @@ Partial Public Class Frm_ExcelUtility
                 ' its delimiter, so each empty one still holds its position.
                 SD6 = AddDelimiter() & ""
                 SD7 = "" & row4.Item("EmpPAN") & AddDelimiter()
-                If UCase(Trim(row4.Item("EmpPAN"))) = "PANNOTAVBL" And UCase(Trim(row4.Item("EmpPAN"))) = "PANAPPLIED" And UCase(Trim(row4.Item("EmpPAN"))) = "PANINVALID" Then  '@@@@@@@@@@@@@@@@THIS EXISTING IN CHALAN DETAIL BLANK WRONG CORRECTED TDS SHORT DEDUCTION  @@@@@@@@@@@@@@@@@@@@@@@
+                If UCase(Trim(row4.Item("EmpPAN"))) = "PANNOTAVBL" Or UCase(Trim(row4.Item("EmpPAN"))) = "PANAPPLIED" Or UCase(Trim(row4.Item("EmpPAN"))) = "PANINVALID" Then  '@@@@@@@@@@@@@@@@THIS EXISTING IN CHALAN DETAIL BLANK WRONG CORRECTED TDS SHORT DEDUCTION  @@@@@@@@@@@@@@@@@@@@@@@
                     If Val(Trim(row4.Item("PANRef"))) > 0 Then
                         SD8 = AddZero(UCase(Trim(row4.Item("PANRef"))) & "", 10) & AddDelimiter()
+                    Else
+                        SD8 = AddDelimiter() & ""
                     End If
                 Else
                     SD8 = AddDelimiter() & ""
@@ -190,8 +192,8 @@ Partial Public Class Frm_ExcelUtility
                         ' filled only when it starts with Y.
                         If UCase(Strings.Left(SD59, 1)) = "Y" Then
                             SD60 = "" & row4.Item("Name_superannuationfund") & AddDelimiter()
-                            SD61 = "" & xplace(xplace(xplace(Format(Trim(row4.Item("Datefrom_Contributions")), "ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter()
-                            SD62 = "" & xplace(xplace(xplace(Format(Trim(row4.Item("Dateto_Contributions")), "ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter()
+                            SD61 = "" & xplace(xplace(xplace(CDate(Trim(row4.Item("Datefrom_Contributions"))).ToString("ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter()
+                            SD62 = "" & xplace(xplace(xplace(CDate(Trim(row4.Item("Dateto_Contributions"))).ToString("ddMMyyyy"), "/", ""), "\", ""), "-", "") & AddDelimiter()
                             SD63 = FormatNumber("" & Val(row4.Item("AmountPaid_Contributions")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                             ' The rate is kept to four decimals, so 10 becomes "10.0000", while
                             ' the amounts use two.
