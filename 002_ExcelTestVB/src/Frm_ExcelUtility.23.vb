@@ -64,7 +64,7 @@ Partial Public Class Frm_ExcelUtility
 
                     ' Two decimals, leading zero, minus sign for negatives and no digit grouping,
                     ' so 150000 becomes "150000.00".
-                    SD10 = FormatNumber("" & RW("GrossPension"), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                    SD10 = FormatNumber(Val("" & RW("GrossPension")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
                     'TOTAL DEDUCTIONS
                     Dim intDeduction As Integer = 0

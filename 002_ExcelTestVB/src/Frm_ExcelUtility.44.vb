@@ -51,7 +51,7 @@ Partial Public Class Frm_ExcelUtility
 
                 ' Two decimals, a leading zero and no digit grouping, so 150000 becomes
                 ' "150000.00" and 0.5 becomes "0.50".
-                SD10 = FormatNumber("" & row("GrossPension"), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                SD10 = FormatNumber(Val("" & row("GrossPension")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
                 ' iCount counts how many of the two section 16 deductions are positive, so it is 0
                 ' to 2.
