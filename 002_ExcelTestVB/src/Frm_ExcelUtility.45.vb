@@ -59,11 +59,13 @@ Partial Public Class Frm_ExcelUtility
                     SD6 = AddDelimiter()
                 End If
                 SD7 = SpaceReplace(dr("EmpPAN").ToUpper) + AddDelimiter()
-                If UCase(Trim(dr("EmpPAN"))) = "PANNOTAVBL" And UCase(Trim(dr("EmpPAN"))) = "PANAPPLIED" _
-                        And UCase(Trim(dr("EmpPAN"))) = "PANINVALID" Then
+                If UCase(Trim(dr("EmpPAN"))) = "PANNOTAVBL" Or UCase(Trim(dr("EmpPAN"))) = "PANAPPLIED" _
+                        Or UCase(Trim(dr("EmpPAN"))) = "PANINVALID" Then
 
                     If Val(Trim(dr("PANRef"))) > 0 Then
                         SD8 = AddZero(UCase(Trim(dr("PANRef"))) + "", 10) + AddDelimiter()
+                    Else
+                        SD8 = AddDelimiter()
                     End If
 
                 Else
@@ -387,7 +389,7 @@ Partial Public Class Frm_ExcelUtility
                     SD66 = AddDelimiter()
                     SD67 = ""
                     xO.Append(xplace(xplace(SD1 + SD2 + SD3 + SD4 + SD5 + SD6 + SD7 + SD8 + SD9 + SD10 + SD11 + SD12 + SD13 + SD14 + SD15 + SD16 + SD17 + SD18 + SD19 + SD20 + SD21 + SD22 + SD23 + SD24 + SD25 + SD26 + SD27 + SD28 + SD29 + SD30 + SD31 + SD32 + SD33 + SD34 + SD35 + SD36 + SD37 + SD38 + SD39 + SD40 + SD41 + SD42 + SD43 + SD44 + SD45 + SD46 + SD47 + SD48 + SD49 + SD50 + SD51 + SD52 + SD53 + SD54 + SD55 + SD56 + SD57 + SD58 + SD59 + SD60 + SD61 + SD62 + SD63 + SD64 + SD65 + SD66 + SD67, _
-                                vbTab, ""), vbCr, ""))
+                                vbTab, ""), vbCr, "") & System.Environment.NewLine)
                     xO.Append(set16Details_DT(iLineCount, BH3, SD4, savewhere, dr))
                     iLineCount = salaryiLineCount
                     iLineCount = setDeductionDetails_DT(iLineCount, BH3, SD4, savewhere, dr)
