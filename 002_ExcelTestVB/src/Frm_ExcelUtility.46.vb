@@ -54,7 +54,7 @@ Partial Public Class Frm_ExcelUtility
                     ' row, including 2018 and 2019 rows. The zeroing only takes effect from 2020.
                     ' When it does, the line is still written, because the outer check reads the
                     ' amount column and not the regime.
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -81,7 +81,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80CCC" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -105,7 +105,7 @@ Partial Public Class Frm_ExcelUtility
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80CCD(1)" & AddDelimiter()
 
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -125,7 +125,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80CCD(1B)" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -146,7 +146,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80D" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -166,7 +166,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80E" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -186,7 +186,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80G" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -206,7 +206,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80TTB" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -226,13 +226,13 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80DD" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
                     Else
-                        ' This block reads Deduction80DD for both the first and the third amount.
-                        l6 = FormatNumber(Val("" & DR("Deduction80DD")), 2, True, False, False) & AddDelimiter()
+                        ' This block reads Deductible80DD for the first amount and Deduction80DD for the third.
+                        l6 = FormatNumber(Val("" & DR("Deductible80DD")), 2, True, False, False) & AddDelimiter()
                         l7 = FormatNumber(Val("" & DR("Qual80DD")), 2, True, False, False) & AddDelimiter()
                         l8 = FormatNumber(Val("" & DR("Deduction80DD")), 2, True, False, False) & AddDelimiter()
                     End If
@@ -247,7 +247,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80EE" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -267,7 +267,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80EEA" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -287,7 +287,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80GG" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -307,7 +307,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80GGC" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -327,7 +327,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "80U" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
@@ -349,7 +349,7 @@ Partial Public Class Frm_ExcelUtility
                     l3 = SD4
                     l4 = iLineCount & AddDelimiter()
                     l5 = "OTHERS" & AddDelimiter()
-                    If "" & DR("Whether_Opting_Taxtion").Trim.ToUpper = "YES" And AccYear >= 2020 Then
+                    If ("" & DR("Whether_Opting_Taxtion")).Trim.ToUpper = "YES" And AccYear >= 2020 Then
                         l6 = "0.00" & AddDelimiter()
                         l7 = "0.00" & AddDelimiter()
                         l8 = "0.00" & AddDelimiter()
