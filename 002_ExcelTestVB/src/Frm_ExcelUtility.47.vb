@@ -18,7 +18,7 @@ Partial Public Class Frm_ExcelUtility
     ''' the same names.
     ''' </summary>
     Private Function setDeductionDetailsNew(ByVal iLineno As Double, ByVal BH3 As String, ByVal SD4 As String, ByVal savewhere As String, Optional ByVal Currentindex As Double = 0) As String
-        On Error Resume Next
+        On Error GoTo 0
         Dim objFso As Scripting.FileSystemObject
         Dim objFile As Scripting.TextStream
         Dim stLine As String
@@ -70,7 +70,7 @@ Partial Public Class Frm_ExcelUtility
                 ' On the new regime from 2020 the section line is still written and only its
                 ' amounts change. OTHERS and 80C write 0.00, while the other sections write empty
                 ' fields.
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "0.00" & AddDelimiter()
                     ds8 = "0.00" & AddDelimiter()
                     ds9 = "0.00" & AddDelimiter()
@@ -97,7 +97,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80C" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "0.00" & AddDelimiter()
                     ds8 = "0.00" & AddDelimiter()
                 Else
@@ -122,7 +122,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80CCC" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "" & AddDelimiter()
                     ds8 = "" & AddDelimiter()
                 Else
@@ -144,7 +144,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80CCD(1)" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "" & AddDelimiter()
                     ds8 = "" & AddDelimiter()
                 Else
@@ -166,7 +166,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80CCD(1B)" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "" & AddDelimiter()
                     ds8 = "" & AddDelimiter()
                 Else
@@ -208,7 +208,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80D" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = "" & AddDelimiter()
                     ds8 = "" & AddDelimiter()
                 Else
@@ -231,7 +231,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80E" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = AddDelimiter() & ""
                     ds8 = AddDelimiter() & ""
                 Else
@@ -253,7 +253,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80G" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = AddDelimiter() & ""
                     ds8 = AddDelimiter() & ""
                     ' For the new regime all three amount fields stay empty here, unlike OTHERS,
@@ -278,7 +278,7 @@ Partial Public Class Frm_ExcelUtility
                 ds4 = SD4
                 ds5 = jLines & AddDelimiter()
                 ds6 = "80TTA" & AddDelimiter()
-                If SalaryInf(Currentindex).Whether_Opting_Taxtion.Trim().ToUpper() = "YES" And AccYear >= 2020 Then
+                If UCase(Trim(SalaryInf(Currentindex).Whether_Opting_Taxtion)) = "YES" And AccYear >= 2020 Then
                     ds7 = AddDelimiter() & ""
                     ds8 = AddDelimiter() & ""
                     ds9 = AddDelimiter() & ""
