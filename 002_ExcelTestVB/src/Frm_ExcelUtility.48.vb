@@ -159,7 +159,7 @@ Partial Public Class Frm_ExcelUtility
                 Particulars = "16(iii)" & UtilityFunction.AddDelimiter()
                 ' Both branches format the amount the same way, so the amount is written in full
                 ' whatever the regime answer or year.
-                If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "YES" Or "" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "Y") And AccYear >= 2020 And AccYear <= 2023 Then
+                If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "YES" Or ("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "Y") And AccYear >= 2020 And AccYear <= 2023 Then
                     Amount = FormatNumber(Val("" & DR1("Deduction16iii")), 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False) & UtilityFunction.AddDelimiter()
                 Else
                     Amount = FormatNumber(Val("" & DR1("Deduction16iii")), 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False) & UtilityFunction.AddDelimiter()
@@ -179,7 +179,7 @@ Partial Public Class Frm_ExcelUtility
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
                 Particulars = "16(ia)" & UtilityFunction.AddDelimiter()
-                If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "YES" Or "" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "Y") And AccYear >= 2020 And AccYear <= 2022 Then
+                If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "YES" Or ("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "Y") And AccYear >= 2020 And AccYear <= 2022 Then
                     Amount = FormatNumber(Val("" & DR1("Deduction16ia_stddeduction")), 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False) & UtilityFunction.AddDelimiter()
                 Else
                     Amount = FormatNumber(Val("" & DR1("Deduction16ia_stddeduction")), 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False) & UtilityFunction.AddDelimiter()
@@ -238,12 +238,12 @@ Partial Public Class Frm_ExcelUtility
                     ' while 2021 with "NO" and 2023 with "YES" show the amount. Only the exact
                     ' words count after trimming and upper-casing, so "Y" or "N" always prints the
                     ' amount.
-                    If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "NO") And (AccYear >= 2023) Then
+                    If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "NO") And (AccYear >= 2023) Then
                         ' The empty amount still carries its delimiter, so the line keeps the same
                         ' number of fields as a line with a value.
                         Amount = UtilityFunction.AddDelimiter()
                     Else
-                        If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "YES") And (AccYear >= 2020 And AccYear <= 2022) Then
+                        If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "YES") And (AccYear >= 2020 And AccYear <= 2022) Then
                             Amount = UtilityFunction.AddDelimiter()
                         Else
                             ' FormatNumber gives two decimals, a leading zero, a minus sign rather
@@ -275,10 +275,10 @@ Partial Public Class Frm_ExcelUtility
                 Particulars = "16(iii)" & UtilityFunction.AddDelimiter()
                 If AccYear >= 2020 Then
 
-                    If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "NO") And (AccYear >= 2023) Then
+                    If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "NO") And (AccYear >= 2023) Then
                         Amount = UtilityFunction.AddDelimiter()
                     Else
-                        If ("" & DR1("Whether_Opting_Taxtion").Trim().ToUpper() = "YES" And (AccYear >= 2020) And (AccYear <= 2022)) Then
+                        If (("" & DR1("Whether_Opting_Taxtion")).Trim().ToUpper() = "YES" And (AccYear >= 2020) And (AccYear <= 2022)) Then
                             Amount = UtilityFunction.AddDelimiter()
                         Else
                             Amount = FormatNumber(Val("" & DR1("Deduction16iii")), 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False) & UtilityFunction.AddDelimiter()
@@ -323,7 +323,7 @@ Partial Public Class Frm_ExcelUtility
             salaryiLineCount = iLineno
             set16Details_DT = strtext.ToString
         Catch ex As Exception
-            Exit Function
+            Throw
         End Try
     End Function
 
