@@ -33,7 +33,7 @@ Partial Public Class Frm_ExcelUtility
         ' function then returns Nothing and salaryiLineCount keeps its earlier value.
         Try
             ' Zero, negative or non-numeric amounts give no line.
-            If Val(DR("Ded80CCE")) > 0 Then
+            If Val("" & DR("Ded80CCE")) > 0 Then
                 iLineno = iLineno + 1
                 line = iLineno & AddDelimiter()
                 line = line + "C6A" & AddDelimiter()
@@ -47,12 +47,12 @@ Partial Public Class Frm_ExcelUtility
                 line = line + "80CCE" & AddDelimiter()
                 ' Two decimals, a leading zero and no digit grouping, so 1500 is written as
                 ' 1500.00 and 0.5 as 0.50.
-                line = line + FormatNumber(Val(DR("Ded80CCE")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                line = line + FormatNumber(Val("" & DR("Ded80CCE")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 line = line + ""
                 sa.Append(line)
                 i = i + 1
             End If
-            If Val(DR("Ded80CCF")) > 0 Then
+            If Val("" & DR("Ded80CCF")) > 0 Then
                 iLineno = iLineno + 1
                 line = iLineno & AddDelimiter()
                 line = line + "C6A" & AddDelimiter()
@@ -60,13 +60,13 @@ Partial Public Class Frm_ExcelUtility
                 line = line + SD4
                 line = line & i & AddDelimiter()
                 line = line + "80CCF" & AddDelimiter()
-                line = line + FormatNumber(Val(DR("Ded80CCF")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                line = line + FormatNumber(Val("" & DR("Ded80CCF")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 line = line + ""
                 sa.Append(line)
                 i = i + 1
             End If
 
-            If Val(DR("OtherDeduction")) > 0 Then
+            If Val("" & DR("OtherDeduction")) > 0 Then
                 iLineno = iLineno + 1
                 line = iLineno & AddDelimiter()
                 line = line + "C6A" & AddDelimiter()
@@ -74,7 +74,7 @@ Partial Public Class Frm_ExcelUtility
                 line = line + SD4
                 line = line & i & AddDelimiter()
                 line = line + "OTHERS" & AddDelimiter()
-                line = line + FormatNumber(Val(DR("OtherDeduction")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                line = line + FormatNumber(Val("" & DR("OtherDeduction")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                 line = line + ""
                 sa.Append(line)
                 i = i + 1
