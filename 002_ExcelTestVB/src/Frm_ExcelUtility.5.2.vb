@@ -21,6 +21,7 @@ Partial Public Class Frm_ExcelUtility
         workbook = SpreadsheetControl1.Document
         ' Batches the cell writes so the control redraws once, at EndUpdate.
         workbook.BeginUpdate()
+        Dim updateOpen As Boolean = True
         Try
             Dim DT As New DataSet()
             ' When webapp.ini sits next to the executable, the state lookup uses copies of the
@@ -95,6 +96,7 @@ Partial Public Class Frm_ExcelUtility
                 End If
             Next
             workbook.EndUpdate()
+            updateOpen = False
             MessageBox.Show("File Imported Successfully." + Environment.NewLine + _
                             "Please restart revise excel application.", "Web-e-TDS", _
                             MessageBoxButtons.OK, MessageBoxIcon.Information, _
@@ -102,7 +104,8 @@ Partial Public Class Frm_ExcelUtility
             Me.Close()
             lblAssessName.Refresh()
         Catch ex As Exception
-
+            If updateOpen Then workbook.EndUpdate()
+            MessageBox.Show(ex.Message, "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
