@@ -148,11 +148,13 @@ Partial Public Class Frm_ExcelUtility
                                         sheetChallan.Cells(R, c).FillColor = System.Drawing.Color.Red
 
                                         AddErrorInList("Challan Details", R + 1, sheetChallan.Cells(R, c).DisplayText.ToString, "Invalid Challan Serial no", sheetChallan.Cells(R, c).GetReferenceA1.ToString, "0")
+                                        workbook.EndUpdate()
                                         Exit Sub
                                     Else
                                         If CurrentVal = "" Then
                                             sheetChallan.Cells(R, c).FillColor = System.Drawing.Color.Red
                                             AddErrorInList("Challan Details", R + 1, sheetChallan.Cells(R, c).DisplayText.ToString, "Invalid Challan Serial no", sheetChallan.Cells(R, c).GetReferenceA1.ToString, "0")
+                                            workbook.EndUpdate()
                                             Exit Sub
                                         End If
                                     End If

@@ -90,11 +90,13 @@ Partial Public Class Frm_ExcelUtility
                         If Val(CurrentVal) > iStartRowChallan Then
                             sheetChallan.Cells.Item(j, i).FillColor = Color.Red
                             AddErrorInList("Challan Details", j + 1, sheetChallan.Cells.Item(j, i).DisplayText.ToString(), "Invalid Challan Serial no", sheetChallan.Cells.Item(j, i).GetReferenceA1(), "0")
+                            workbook.EndUpdate()
                             Exit Sub
                         ElseIf CurrentVal = "" Then
                             sheetChallan.Cells.Item(j, i).FillColor = Color.Red
                             AddErrorInList("Challan Details", j + 1, sheetChallan.Cells.Item(j, i).DisplayText.ToString(), "Invalid Challan Serial no", sheetChallan.Cells.Item(j, i).GetReferenceA1(), "0")
 
+                            workbook.EndUpdate()
                             Exit Sub
                         End If
                     Case 1 ' section
