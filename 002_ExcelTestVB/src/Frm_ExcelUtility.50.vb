@@ -189,12 +189,13 @@ Partial Public Class Frm_ExcelUtility
                 Next
             Else
                 ' CInt(iLineCount) passes a copy, so these calls cannot advance iLineCount.
-                ' Whatever rows they append, the next challan row is numbered one above this
-                ' challan. nilCount is still 0 here.
+                ' The rows they append are counted afterwards and added to iLineCount.
+                ' nilCount is still 0 here.
                 aaNilChallan.DD1 = iLineCount & UtilityFunction.AddDelimiter()
                 aaNilChallan.DD4 = iChallanLine & UtilityFunction.AddDelimiter()
                 aaNilChallan.DD5 = nilCount & UtilityFunction.AddDelimiter()
                 ' A form name other than 26Q, 27Q or 27EQ appends no nil row.
+                Dim nilStart As Integer = sb.Length
                 If MdlMain.FormName = "26Q" Then
                     sb.Append(setNILDeducteeInfo_New(11111, "1", CInt(iLineCount), CStr(iChallanLine), bAbondon, isNilChallan))
                 ElseIf MdlMain.FormName = "27Q" Then
@@ -202,6 +203,7 @@ Partial Public Class Frm_ExcelUtility
                 ElseIf MdlMain.FormName = "27EQ" Then
                     sb.Append(setNILDeducteeInfo27EQ(11111, "1", CInt(iLineCount), CStr(iChallanLine), bAbondon, isNilChallan))
                 End If
+                iLineCount += sb.ToString(nilStart, sb.Length - nilStart).Split(New String() {Environment.NewLine}, StringSplitOptions.None).Length - 1
                 MdlMain.FinishWaiting()
             End If
             ' Each challan advances both the file line number and the challan serial by one.
