@@ -27,20 +27,28 @@ Partial Public Class Frm_ExcelUtility
                 For Each Str As DataRow In DT_DeducteeDetails.Rows
                     ' Val turns a blank or non-numeric rate into 0, so a row with a missing rate
                     ' and a filled section also counts.
-                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
-                        Return True
-                    End If
+                    Try
+                        If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
+                            Return True
+                        End If
+                    Catch ex As Exception
+                        ' A row that cannot be read is skipped and the scan goes on.
+                    End Try
                 Next
             Else
                 For Each Str As DataRow In DT_DeducteeDetails.Rows
-                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
-                        Return True
-                    End If
+                    Try
+                        If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
+                            Return True
+                        End If
+                    Catch ex As Exception
+                        ' A row that cannot be read is skipped and the scan goes on.
+                    End Try
                 Next
             End If
             Return False
         Catch ex As Exception
-            ' Any error while reading the rows reports that no such row exists.
+            ' Any other error reports that no such row exists.
             Return False
         End Try
     End Function
