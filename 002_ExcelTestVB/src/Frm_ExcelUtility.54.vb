@@ -126,9 +126,9 @@ Partial Public Class Frm_ExcelUtility
 
                         ' For PAN column
 
-                        If dr1("WhetherTdsDepositedbyBookEntry").Trim = "Y" Then
-                            ' This test is case-sensitive, so a lower-case "y" gives "C" here,
-                            ' while the UCase test below still treats it as a book entry.
+                        If UCase(dr1("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
+                            ' This test ignores case, so a lower-case "y" gives "B" here, as
+                            ' the UCase test below also treats it as a book entry.
                             sbChallanDetails.Append("B" & AddDelimiter)
                         Else
                             sbChallanDetails.Append("C" & AddDelimiter)
@@ -593,7 +593,7 @@ Partial Public Class Frm_ExcelUtility
 
                     If AccYear < 2013 Then
                         If Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "A" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "S" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "D" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "E" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "G" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "H" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "L" Or Trim(MdlMain.GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "N" Then
-                            If dr("WhetherTdsDepositedbyBookEntry").ToUpper = "Y" Then
+                            If UCase(dr("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
                                 sbChallanDetails.Append(AddDelimiter) ' challan serial no
                             Else
                                 sbChallanDetails.Append(IIf(Len(Trim(dr("TransferVoucherNo"))) > 1, Trim(dr("Cheque_DDNo")), Val(Trim(dr("Cheque_DDNo")))) & AddDelimiter)
