@@ -52,10 +52,9 @@ Partial Public Class Frm_ExcelUtility
                 ' Val reads only the leading number and gives 0 for blank or text, so such rows
                 ' count as nil. "1,500" reads as 1.
                 If Val(sheet.Cells(r, 8).DisplayText & "") <= 0 Then
-                    ' bNilStarted begins False and is set only inside this block. So with
-                    ' isNilChallan True the nil rows are never gathered, and with it False every
-                    ' nil row up to the end of data is.
-                    If Not isNilChallan Or bNilStarted Then
+                    ' bNilStarted begins False and is set only inside this block. So nil rows
+                    ' are gathered only when isNilChallan is True, up to the end of data.
+                    If isNilChallan Or bNilStarted Then
                         ' A row with both column 0 and column 4 blank marks the end of data;
                         ' nothing below it is read.
                         If ((sheet.Cells(r, 0).DisplayText.Trim = "") And (sheet.Cells(r, 4).DisplayText.Trim = "")) Then
@@ -146,7 +145,7 @@ Partial Public Class Frm_ExcelUtility
                         aNilChallan(iNilChallan).DD31 = AddDelimiter() & ""
                         aNilChallan(iNilChallan).DD32 = AddDelimiter() & ""
                         DD33 = ""
-                        aNilChallan(iNilChallan).DD44 = Trim((sheet.Cells(r, 0).DisplayText)) & ""
+                        aNilChallan(iNilChallan).DD44 = ""
 
 
                         ' From AccYear 2013 the section, remittance and country fields are filled.

@@ -60,11 +60,10 @@ Partial Public Class Frm_ExcelUtility
             iL = iLineCount
 
             For r = 2 To iLastRow
-                ' Val of a blank column 8 is 0, so empty amounts count as nil too. The second half
-                ' is True whenever isNilChallan is False. When the caller passes isNilChallan
-                ' True, that half starts False, and isNilChallanWithQ is only set inside this
-                ' block, so such a call never emits nil lines.
-                If Val(sheet.Cells(r, 8).DisplayText) <= 0 AndAlso (Not isNilChallan Or isNilChallanWithQ) Then
+                ' Val of a blank column 8 is 0, so empty amounts count as nil too. Nil lines are
+                ' emitted only when the caller passes isNilChallan True; isNilChallanWithQ is only
+                ' set inside this block.
+                If Val(sheet.Cells(r, 8).DisplayText) <= 0 AndAlso (isNilChallan Or isNilChallanWithQ) Then
 
 
                     ' A row blank in both column 0 and column 4 marks the end of the data and
@@ -172,7 +171,7 @@ Partial Public Class Frm_ExcelUtility
                     aNilChallan(iNilChallan).DD31 = AddDelimiter() & ""
                     aNilChallan(iNilChallan).DD32 = AddDelimiter() & ""
                     DD33 = ""
-                    aNilChallan(iNilChallan).DD44 = Trim(sheet.Cells(r, 0).DisplayText) & ""
+                    aNilChallan(iNilChallan).DD44 = ""
 
                     ' After AccYear 2012, DD33 to DD38 come from columns 0 and 20 to 24. The
                     ' section, remittance and country text are mapped through their lookup
