@@ -177,7 +177,7 @@ Partial Public Class Frm_ExcelUtility
             getSectionCodeFY2013 = "94G"
         ElseIf UCase(Trim(section)) = "194H" Then                           '94H
             getSectionCodeFY2013 = "94H"
-        ElseIf UCase(section) = "194-IA" Then                           '194-IA
+        ElseIf UCase(Trim(section)) = "194-IA" Then                           '194-IA
             getSectionCodeFY2013 = "9IA"
         ElseIf UCase(Trim(section)) = "194I" Or UCase(Trim(section)) = "194IA" Or UCase(Trim(section)) = "194IB" Then
             If UCase(Trim(section)) = "194IA" Then                           '4IA
@@ -198,19 +198,19 @@ Partial Public Class Frm_ExcelUtility
             getSectionCodeFY2013 = "4LB"
         ElseIf UCase(Trim(section)) = "194LC" Then                           '4LC   ---
             getSectionCodeFY2013 = "4LC"
-        ElseIf UCase(section) = "194LBA" Then                           '4BA    ---
+        ElseIf UCase(Trim(section)) = "194LBA" Then                           '4BA    ---
             getSectionCodeFY2013 = "4BA"
-        ElseIf UCase(section) = "194LBC" Then                           'LBC   ---
+        ElseIf UCase(Trim(section)) = "194LBC" Then                           'LBC   ---
             getSectionCodeFY2013 = "LBC"
             '--
-        ElseIf UCase(section) = "194DA" Then                           '4DA    ---
+        ElseIf UCase(Trim(section)) = "194DA" Then                           '4DA    ---
             getSectionCodeFY2013 = "4DA"
-        ElseIf UCase(section) = "192A" Then
+        ElseIf UCase(Trim(section)) = "192A" Then
             getSectionCodeFY2013 = "2AA"
-        ElseIf UCase(section) = "194LBB" Then                           'LBB/94LBB   ---
+        ElseIf UCase(Trim(section)) = "194LBB" Then                           'LBB/94LBB   ---
             getSectionCodeFY2013 = "LBB"
             '----
-        ElseIf UCase(section) = "194IC" Then                           '4IC   ---
+        ElseIf UCase(Trim(section)) = "194IC" Then                           '4IC   ---
             getSectionCodeFY2013 = "4IC"
         End If
     End Function
@@ -283,7 +283,7 @@ Partial Public Class Frm_ExcelUtility
             getSectionCodeFY2026 = "94G"
         ElseIf UCase(Trim(section)) = "194H" Then                           '94H
             getSectionCodeFY2026 = "94H"
-        ElseIf UCase(section) = "194-IA" Then                           '194-IA
+        ElseIf UCase(Trim(section)) = "194-IA" Then                           '194-IA
             getSectionCodeFY2026 = "9IA"
         ElseIf UCase(Trim(section)) = "194I" Or UCase(Trim(section)) = "194IA" Or UCase(Trim(section)) = "194IB" Then
             If UCase(Trim(section)) = "194IA" Then                           '4IA
@@ -304,19 +304,19 @@ Partial Public Class Frm_ExcelUtility
             getSectionCodeFY2026 = "4LB"
         ElseIf UCase(Trim(section)) = "194LC" Then                           '4LC   ---
             getSectionCodeFY2026 = "4LC"
-        ElseIf UCase(section) = "194LBA" Then                           '4BA    ---
+        ElseIf UCase(Trim(section)) = "194LBA" Then                           '4BA    ---
             getSectionCodeFY2026 = "4BA"
-        ElseIf UCase(section) = "194LBC" Then                           'LBC   ---
+        ElseIf UCase(Trim(section)) = "194LBC" Then                           'LBC   ---
             getSectionCodeFY2026 = "LBC"
             '--
-        ElseIf UCase(section) = "194DA" Then                           '4DA    ---
+        ElseIf UCase(Trim(section)) = "194DA" Then                           '4DA    ---
             getSectionCodeFY2026 = "4DA"
-        ElseIf UCase(section) = "192A" Then
+        ElseIf UCase(Trim(section)) = "192A" Then
             getSectionCodeFY2026 = "2AA"
-        ElseIf UCase(section) = "194LBB" Then                           'LBB/94LBB   ---
+        ElseIf UCase(Trim(section)) = "194LBB" Then                           'LBB/94LBB   ---
             getSectionCodeFY2026 = "LBB"
             '----
-        ElseIf UCase(section) = "194IC" Then                           '4IC   ---
+        ElseIf UCase(Trim(section)) = "194IC" Then                           '4IC   ---
             getSectionCodeFY2026 = "4IC"
         End If
 
