@@ -75,6 +75,7 @@ Partial Public Class Frm_ExcelUtility
             Dim llastrow_194P As Integer = SheetSalary194P.GetDataRange.BottomRowIndex
 
             workbook.BeginUpdate()
+            Try
             ' Indexes are zero-based, so the first two sheet rows are never read. The upper bound
             ' is the bottom row of the used range.
             For iSal As Double = 2 To llastrow_194P
@@ -208,7 +209,9 @@ Partial Public Class Frm_ExcelUtility
 
 
             Next
-            workbook.EndUpdate()
+            Finally
+                workbook.EndUpdate()
+            End Try
 
             ' AcceptChanges runs only when at least one row was read. It turns the added rows into
             ' Unchanged rows, so later RowState checks will not report them as Added.

@@ -37,8 +37,9 @@ Partial Public Class Frm_ExcelUtility
             workbook = SpreadsheetControl1.Document
             SheetSalary = workbook.Worksheets("SalaryDetailsNew")
             Dim tmprow As Integer = SheetSalary.GetDataRange.BottomRowIndex
-            ' Paired with EndUpdate after the loop, so the sheet is read as one batch.
+            ' Paired with the EndUpdate in the Finally below, so the sheet is read as one batch.
             workbook.BeginUpdate()
+            Try
             CreateLog("Filling Salary .. start", "Excel 24Q", "FillSalaryNewfromfy2018_DT")
             ' Starts at zero-based row 2, so the first two sheet rows are never read as data. The
             ' upper bound is the last used row, inclusive.
@@ -172,7 +173,9 @@ Partial Public Class Frm_ExcelUtility
                 DT_SalaryDetails.Rows.Add(dr1)
                 iDeducteeInfo += 1
             Next
-            workbook.EndUpdate()
+            Finally
+                workbook.EndUpdate()
+            End Try
             ' AcceptChanges marks every pending row in the table as unchanged, so it runs only
             ' when this fill added at least one row.
             If iDeducteeInfo > 0 Then
