@@ -49,4 +49,55 @@ Public Class VerifyTests
         End If
         Assert.False(Verified(main))
     End Sub
+
+    ' A run that meets a bad cell lists it and goes on: a 27EQ collection date after today, a 27Q
+    ' section that applies from a date on a row without its payment date.
+    <Fact>
+    Public Sub AFutureCollectionDateIsListed()
+        Dim main = MainProgramTests.Open("Regular27EQ.xlsm", "27EQ")
+        MdlMain.sheet.Cells(2, 15).Value = "15/06/2099"
+        main.VerifyData_Brasatia_ETDS()
+        Assert.Contains(Errors(main), Function(e) e.Contains("| Invalid Date On which tax deducted | P3"))
+        Assert.False(Verified(main))
+    End Sub
+
+    <Fact>
+    Public Sub ASectionWithoutItsPaymentDateIsListed()
+        Dim main = MainProgramTests.Open("Regular27Q.xlsm", "27Q")
+        MdlMain.sheet.Cells(2, 0).Value = "194T"
+        MdlMain.sheet.Cells(2, 6).Value = ""
+        Using dialogs As New Dialogs()
+            main.VerifyData_Brasatia_ETDS()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.Contains(Errors(main), Function(e) e.Contains("Applicable w.e.f - 01/04/2025 Onward"))
+    End Sub
+
+    ' A second 27Q deductee without a deduction date (nor the year-end flag) is checked like the first.
+    <Fact>
+    Public Sub ADeducteeWithoutDeductionDateDoesNotEndTheCheck()
+        Dim main = MainProgramTests.Open("Regular27Q.xlsm", "27Q")
+        For c As Integer = 0 To 40
+            MdlMain.sheet.Cells(3, c).Value = MdlMain.sheet.Cells(2, c).Value
+        Next
+        MdlMain.sheet.Cells(3, 7).Value = ""
+        MdlMain.sheet.Cells(3, 14).Value = ""
+        MdlMain.sheet.Cells(3, 24).Value = ""
+        Using dialogs As New Dialogs()
+            main.VerifyData_Brasatia_ETDS()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.Contains(Errors(main), Function(e) e.Contains("| 4 |") AndAlso e.Contains("Invalid Country"))
+    End Sub
+
+    ' 194G after 01/10/2024 at the higher rate of 5 (twice 2, at least 5) with reason U is valid.
+    <Fact>
+    Public Sub AHigherRateOfFiveFor194GIsAccepted()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheet.Cells(2, 0).Value = "194G"
+        MdlMain.sheet.Cells(2, 8).Value = 5
+        MdlMain.sheet.Cells(2, 19).Value = "U"
+        main.VerifyData_Brasatia_ETDS()
+        Assert.DoesNotContain(Errors(main), Function(e) e.Contains("Invalid Higher deduction rate"))
+    End Sub
 End Class
