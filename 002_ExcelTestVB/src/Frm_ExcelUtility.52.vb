@@ -26,29 +26,21 @@ Partial Public Class Frm_ExcelUtility
             If (FormName = "27EQ") Then
                 For Each Str As DataRow In DT_DeducteeDetails.Rows
                     ' Val turns a blank or non-numeric rate into 0, so a row with a missing rate
-                    ' and a filled section also counts.
-                    Try
-                        If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
-                            Return True
-                        End If
-                    Catch ex As Exception
-                        ' A row that cannot be read is skipped and the scan goes on.
-                    End Try
+                    ' and a filled section also counts; a null section counts as blank.
+                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (("" & Str("section")).Trim <> "") Then
+                        Return True
+                    End If
                 Next
             Else
                 For Each Str As DataRow In DT_DeducteeDetails.Rows
-                    Try
-                        If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (Str("section").Trim <> "") Then
-                            Return True
-                        End If
-                    Catch ex As Exception
-                        ' A row that cannot be read is skipped and the scan goes on.
-                    End Try
+                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (("" & Str("section")).Trim <> "") Then
+                        Return True
+                    End If
                 Next
             End If
             Return False
         Catch ex As Exception
-            ' Any other error reports that no such row exists.
+            ' Any error while reading the rows reports that no such row exists.
             Return False
         End Try
     End Function
