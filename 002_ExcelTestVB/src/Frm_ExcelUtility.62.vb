@@ -302,9 +302,10 @@ Partial Public Class Frm_ExcelUtility
             sheet = workbook.Worksheets.Item("Deductee Details")
             sheetDeductor = workbook.Worksheets.Item("Deductor Details")
 
-            ' Updates to the workbook are batched until EndUpdate below, which runs only when the
-            ' loop completes without an error.
+            ' Updates to the workbook are batched until EndUpdate below, which runs whether or not
+            ' the loop completes without an error.
             workbook.BeginUpdate()
+            Try
             '28/10/209 Add Features for 94A section
             '94IA is removed
             If Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).DisplayText))) = "A" Then
@@ -353,16 +354,16 @@ Partial Public Class Frm_ExcelUtility
                 RowItem.Item("PermanentAccountNumber") = ReplaceSplChr(sheet.Cells(i, 3).DisplayText.ToUpper)
                 RowItem.Item("NameOfDeductee") = ReplaceSplChr(sheet.Cells(i, 4).DisplayText.Trim)
                 RowItem.Item("DateOnWhichAmountPaid") = sheet.Cells(i, 5).DisplayText
-                ' The amount columns go through Val on the formatted display text, so only the
-                ' leading number counts. A cell shown as 1,250.00 is read as 1, and blank or text
-                ' cells give 0.
-                RowItem.Item("AmountofPaymentCredit") = Val(sheet.Cells(i, 6).DisplayText)
-                RowItem.Item("TDS") = Val(sheet.Cells(i, 7).DisplayText)
-                RowItem.Item("Surcharge") = Val(sheet.Cells(i, 8).DisplayText)
-                RowItem.Item("EducationCess") = Val(sheet.Cells(i, 9).DisplayText)
-                RowItem.Item("TotalAmountOfTaxDeducted") = Val(sheet.Cells(i, 10).DisplayText)
-                RowItem.Item("ChallanSerialNo") = Val(sheet.Cells(i, 11).DisplayText)
-                RowItem.Item("TotalTaxDeposited") = Val(sheet.Cells(i, 12).DisplayText)
+                ' The amount columns go through Val on the formatted display text with thousands
+                ' separators removed, so a cell shown as 1,250.00 is read as 1250, and blank or
+                ' text cells give 0.
+                RowItem.Item("AmountofPaymentCredit") = Val(sheet.Cells(i, 6).DisplayText.Replace(",", ""))
+                RowItem.Item("TDS") = Val(sheet.Cells(i, 7).DisplayText.Replace(",", ""))
+                RowItem.Item("Surcharge") = Val(sheet.Cells(i, 8).DisplayText.Replace(",", ""))
+                RowItem.Item("EducationCess") = Val(sheet.Cells(i, 9).DisplayText.Replace(",", ""))
+                RowItem.Item("TotalAmountOfTaxDeducted") = Val(sheet.Cells(i, 10).DisplayText.Replace(",", ""))
+                RowItem.Item("ChallanSerialNo") = Val(sheet.Cells(i, 11).DisplayText.Replace(",", ""))
+                RowItem.Item("TotalTaxDeposited") = Val(sheet.Cells(i, 12).DisplayText.Replace(",", ""))
                 RowItem.Item("DateOnWhicheTaxDeducted") = sheet.Cells(i, 13).DisplayText
                 RowItem.Item("DateofDepositOfTax") = sheet.Cells(i, 14).DisplayText
                 RowItem.Item("ReasonForNonDeduction") = sheet.Cells(i, 15).DisplayText
@@ -370,7 +371,9 @@ Partial Public Class Frm_ExcelUtility
                 DT_DeducteeDetails.Rows.Add(RowItem)
             Next
 
-            workbook.EndUpdate()
+            Finally
+                workbook.EndUpdate()
+            End Try
 
             ' AcceptChanges marks the loaded rows Unchanged, so change tracking starts from the
             ' sheet contents. With no rows read the table is left as created.
