@@ -151,8 +151,9 @@ Partial Public Class Frm_ExcelUtility
                     ' Tax is recomputed from amount and rate and rounded to whole units with the
                     ' default banker's rounding. For example, 50000 at rate 10 gives 5000, so
                     ' dates and challan serial are kept. Both 4 at rate 10 (0.4) and 5 at rate 10
-                    ' (0.5) round to 0, so even a positive-rate row can take the blank branch.
+                    ' (0.5) round to 0; such a positive-rate row then takes the entered TDS.
                     Dim Itax As Double = Math.Round((AmountofPayment * Rate / 100), 0)
+                    If Itax = 0 AndAlso AmountofPayment > 0 Then Itax = Val(row("TDS"))
 
                     If Itax > 0 Then
                         NewRow1("DateofDeduction") = row("DateofDeduction")
@@ -274,6 +275,7 @@ Partial Public Class Frm_ExcelUtility
                     NewRow1("CessDeducted") = Val(row("CessDeducted")) 'Education Cess deducted
 
                     Dim Itax As Double = Math.Round((AmountofPayment * Rate / 100), 0)
+                    If Itax = 0 AndAlso AmountofPayment > 0 Then Itax = Val(row("TDS"))
 
                     If Itax > 0 Then
                         NewRow1("DateofDeduction") = row("DateofDeduction")

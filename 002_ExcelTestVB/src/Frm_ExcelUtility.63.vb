@@ -30,6 +30,7 @@ Partial Public Class Frm_ExcelUtility
         CreateLog("After Creating Deductee26Q_Datatable.. Start", "Excel 26Q", "CreateDeductee26Q_Data")
         Dim strbFailedChallanNo As New Text.StringBuilder
         Dim t As Integer = 0
+        Dim bUpdating As Boolean = False
         Try
             ' iDeducteeInfo is a form field, so it is reset here. It numbers SerialNo and SrNo
             ' from 1 in insertion order, and the count carries on from the taxed rows into the
@@ -45,6 +46,7 @@ Partial Public Class Frm_ExcelUtility
             StartWaiting("Please Wait ..............")
             ' Holds back spreadsheet refreshes until EndUpdate after the loops.
             workbook.BeginUpdate()
+            bUpdating = True
 
 
             Dim e As New ManualResetEvent(False)
@@ -132,8 +134,9 @@ Partial Public Class Frm_ExcelUtility
 
                     ' Math.Round uses banker's rounding. For example, 15000 at 2 gives 300, 25 at
                     ' 2 gives 0.5 and rounds to 0, and 75 at 2 gives 1.5 and rounds to 2. A small
-                    ' payment at a positive rate can therefore fall into the zero branch.
+                    ' payment at a positive rate then takes the entered TDS instead.
                     Dim dTaxDeducted As Double = System.Math.Round(dAmtPayment * dRate / 100, 0)
+                    If dTaxDeducted = 0 AndAlso dAmtPayment > 0 Then dTaxDeducted = Val(dRow("TDS"))
                     If dTaxDeducted > 0 Then
                         dRow26Q("DateofDeduction") = dRow("DateofDeduction")
                         dRow26Q("DateOnWhicheTaxDeducted") = dRow("DateOnWhicheTaxDeducted")
@@ -245,6 +248,7 @@ Partial Public Class Frm_ExcelUtility
                     dRow26Q("CessDeducted") = Val(dRow("CessDeducted"))
 
                     Dim dTaxDeducted As Double = System.Math.Round(dAmtPayment * dRate / 100, 0)
+                    If dTaxDeducted = 0 AndAlso dAmtPayment > 0 Then dTaxDeducted = Val(dRow("TDS"))
                     If dTaxDeducted > 0 Then
                         dRow26Q("DateofDeduction") = dRow("DateofDeduction")
                         dRow26Q("DateOnWhicheTaxDeducted") = dRow("DateOnWhicheTaxDeducted")
@@ -400,6 +404,7 @@ Partial Public Class Frm_ExcelUtility
             End If
 
             workbook.EndUpdate()
+            bUpdating = False
             FinishWaiting()
             If dlTotalNoDeductee < 1 Then
                 MsgBox(" Their should be atleast one Deductee ", MsgBoxStyle.Information, " No Data Available ")
@@ -407,6 +412,7 @@ Partial Public Class Frm_ExcelUtility
         Catch ex As Exception
             ' The exception is logged and shown but not rethrown, so the caller carries on with
             ' the rows added before the failure, which have not been through AcceptChanges.
+            If bUpdating Then workbook.EndUpdate()
             FinishWaiting()
             CreateLog(ex, Name, "FillDeductee26Q_Data")
             MsgBox(ex.Message.ToString)

@@ -379,9 +379,10 @@ Partial Public Class Frm_ExcelUtility
     ''' on a nil-challan return (ReturnNilChallan) the zero-rate rows follow them. Serials are
     ''' renumbered from 1 in that order, and every row gets the quarter's closing date. Each row
     ''' is copied whole, so the 27Q fields (remittance, country, address, TDSCODE ...) come
-    ''' along. When the rounded tax (amount × rate / 100) is not positive, the deduction and
-    ''' deposit dates are blanked and the challan serial becomes 0, except that a zero-payment
-    ''' row with a bank challan number takes the serial of that challan.
+    ''' along. When the rounded tax (amount × rate / 100), or for a positive payment whose
+    ''' rounded tax is 0 the entered TDS, is not positive, the deduction and deposit dates are
+    ''' blanked and the challan serial becomes 0, except that a zero-payment row with a bank
+    ''' challan number takes the serial of that challan.
     ''' </summary>
     Private Sub FillDeductee27QV_ViewReturn()
         Dim dtAllDeductees As DataTable = DT_DeducteeDetails.Copy
@@ -408,6 +409,7 @@ Partial Public Class Frm_ExcelUtility
                 NewRow1("QuarterDate") = QuarterDate
 
                 Dim Itax As Double = Math.Round(Val(row("AmountofPayment")) * Val(row("Rate")) / 100, 0)
+                If Itax = 0 AndAlso Val(row("AmountofPayment")) > 0 Then Itax = Val(row("TDS"))
                 If Itax <= 0 Then
                     NewRow1("DateofDeduction") = DBNull.Value
                     NewRow1("DateOnWhicheTaxDeducted") = ""
