@@ -147,7 +147,7 @@ Partial Public Class Frm_ExcelUtility
                         FileTotripct = FileTotripct & iDeducteeInfo & strDelimiter
                         ' Only the new layout adds the two new-act section columns to the record.
                         ' Records therefore have more fields for assessment years from 2026.
-                        If MdlMain.AccYear >= 2026 Then
+                        If Val(MdlMain.AccYear) >= 2026 Then
                             FileTotripct = FileTotripct + arr2(1) & strDelimiter
                             FileTotripct = FileTotripct + arr2(2) & strDelimiter
                         End If
@@ -362,7 +362,7 @@ Partial Public Class Frm_ExcelUtility
                     ' In the new layout, column 25 holds Form121. With offset 2 this is the same
                     ' cell as 23 + offset, which the old layout reads as the 1-crore cash
                     ' withdrawal (see below).
-                    If MdlMain.AccYear >= 2026 Then
+                    If Val(MdlMain.AccYear) >= 2026 Then
                         D1("SectionNewITAct") = arr(1)
                         D1("CodeNewITAct") = arr(2)
                         D1("Form121") = arr(25)
@@ -471,7 +471,7 @@ Partial Public Class Frm_ExcelUtility
                     D1("AmountCash_Withdrawal_20Lac") = Val(arr(22 + iColumnefectcount))
                     ' The 1-crore cash withdrawal column exists only in the old layout. In the new
                     ' layout that position holds Form121.
-                    If MdlMain.AccYear < 2026 Then
+                    If Val(MdlMain.AccYear) < 2026 Then
                         D1("AmountCash_Withdrawal_1Crore") = Val(arr(23 + iColumnefectcount))
                     End If
 

@@ -41,6 +41,7 @@ Partial Public Class Frm_ExcelUtility
         Dim TotalDeduction As Double
         Dim TotalAmountOfPayment As Double
         Dim tmpRowCount As Double
+        Dim isWorkbookUpdating As Boolean = False
         Try
             iDeducteeInfo = 0
             workbook = SpreadsheetControl1.Document
@@ -75,6 +76,7 @@ Partial Public Class Frm_ExcelUtility
             ' BeginUpdate suspends workbook updates while cells are read. EndUpdate below resumes
             ' them.
             workbook.BeginUpdate()
+            isWorkbookUpdating = True
             ' The CSV path is taken when the last used row index exceeds 149900.
             If Totrow > 150000 Then
                 Dim tmpCSvArray() As String
@@ -128,7 +130,7 @@ Partial Public Class Frm_ExcelUtility
                         tmpCSvString = tmpCSvString & tmpCSvArray(0).Replace(",", " ") & tmpSeperator
                         tmpCSvString = tmpCSvString & tmpCSvArray(0).Replace(",", " ") & tmpSeperator
                         tmpCSvString = tmpCSvString & iDeducteeInfo & tmpSeperator
-                        If CType(AccYear(), Double) >= 2026 Then
+                        If Val(AccYear) >= 2026 Then
                             tmpCSvString = tmpCSvString & tmpCSvArray(1) & tmpSeperator
                             tmpCSvString = tmpCSvString & tmpCSvArray(2) & tmpSeperator
                         End If
@@ -148,9 +150,13 @@ Partial Public Class Frm_ExcelUtility
 
                         If tmpCSvArray(6 + SectionColno) <> "" Then
                             tmpDeductionDate1 = CType(tmpCSvArray(6 + SectionColno), DateTime)
+                            tmpCSvString = tmpCSvString & CType(tmpDeductionDate1, DateTime) & tmpSeperator
+                            tmpCSvString = tmpCSvString & CType(tmpDeductionDate1, DateTime) & tmpSeperator
+                        Else
+                            tmpDeductionDate1 = ""
+                            tmpCSvString = tmpCSvString & tmpDeductionDate1 & tmpSeperator
+                            tmpCSvString = tmpCSvString & tmpDeductionDate1 & tmpSeperator
                         End If
-                        tmpCSvString = tmpCSvString & CType(tmpDeductionDate1, DateTime) & tmpSeperator
-                        tmpCSvString = tmpCSvString & CType(tmpDeductionDate1, DateTime) & tmpSeperator
 
                         tmpCSvString = tmpCSvString & tmpCSvArray(7 + SectionColno) & tmpSeperator
                         tmpCSvString = tmpCSvString & tmpCSvArray(7 + SectionColno) & tmpSeperator
@@ -183,6 +189,7 @@ Partial Public Class Frm_ExcelUtility
                             tmpCSvString = tmpCSvString & CType(tmpDateOfDeposit1, DateTime) & tmpSeperator
                         Else
                             tmpDateOfDeposit1 = ""
+                            tmpCSvString = tmpCSvString & tmpDateOfDeposit1 & tmpSeperator
                             tmpCSvString = tmpCSvString & tmpDateOfDeposit1 & tmpSeperator
                             tmpCSvString = tmpCSvString & tmpDateOfDeposit1 & tmpSeperator
                         End If
@@ -287,6 +294,7 @@ Partial Public Class Frm_ExcelUtility
                 tmpSelectedData = From P In DT_DeducteeDetails Where P.Field(Of Decimal)("ChallanSerialNo") = 1 Order By P.Field(Of Int32)("SerialNo") Select P
                 Dim Tmpcount As Integer = DT_DeducteeDetails.Rows.Count
                 CreateLog("DT_DeducteeDetails.Row count -" & tmpSelectedData.Count & " of Excel Row -" & Totrow - 100, "Excel 26Q", "FillDeductee26Q_Data")
+                DT_DeducteeDetails.EndLoadData()
             Else
                 CreateLog("Filling in Deductee26Q_Datatable.. Start", "Excel 26Q", "FillDeductee26Q_Data")
 
@@ -311,7 +319,7 @@ Partial Public Class Frm_ExcelUtility
                     DTrow.Item("section") = tmpCSvArray(0)
                     DTrow.Item("SectionCode") = tmpCSvArray(0)
                     DTrow.Item("SrNo") = iDeducteeInfo
-                    If CType(AccYear(), Double) >= 2026 Then
+                    If Val(AccYear) >= 2026 Then
                         DTrow.Item("SectionNewITAct") = tmpCSvArray(1)
                         DTrow.Item("CodeNewITAct") = tmpCSvArray(2)
                     End If
@@ -399,8 +407,8 @@ Partial Public Class Frm_ExcelUtility
                     End If
                     DT_DeducteeDetails.Rows.Add(DTrow)
                 Next j
+                DT_DeducteeDetails.EndLoadData()
                 If iDeducteeInfo > 0 Then
-                    DT_DeducteeDetails.EndLoadData()
                     ' AcceptChanges marks the loaded rows as unchanged, so later change tracking
                     ' starts from the imported state.
                     DT_DeducteeDetails.AcceptChanges()
@@ -408,6 +416,7 @@ Partial Public Class Frm_ExcelUtility
             End If
 
             workbook.EndUpdate()
+            isWorkbookUpdating = False
             FinishWaiting()
             If dlTotalNoDeductee < 1 Then
                 MsgBox(" Their should be atleast one Deductee ", MsgBoxStyle.Information, " No Data Available ")
@@ -417,6 +426,10 @@ Partial Public Class Frm_ExcelUtility
             GC.WaitForPendingFinalizers() 'Required for Garbage collection
             GC.Collect()
         Catch ex As Exception
+            If isWorkbookUpdating Then
+                isWorkbookUpdating = False
+                workbook.EndUpdate()
+            End If
             FinishWaiting()
             ' The log records the row and column being read when the failure occurred.
             CreateLog(ex, Name, "FillDeductee26Q_Data -R:" & j & ",C" & i)
