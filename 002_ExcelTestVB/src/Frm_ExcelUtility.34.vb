@@ -204,9 +204,9 @@ Partial Public Class Frm_ExcelUtility
                     Newrow("TDSDeducted") = If(Double.TryParse(L_StringSplitLineData(26), L_Val), L_Val, 0)
                     Newrow("SurchargeDeducted") = If(Double.TryParse(L_StringSplitLineData(27), L_Val), L_Val, 0)
                     Newrow("CessDeducted") = If(Double.TryParse(L_StringSplitLineData(28), L_Val), L_Val, 0)
-                    ' Form121 is read from field 43, so a line in this layout needs at least 44
-                    ' fields. A shorter line throws here and ends the load through the catch.
-                    Newrow("Form121") = L_StringSplitLineData(43)
+                    ' Form121 is read from field 43 when the line has it; a shorter line stores an
+                    ' empty string.
+                    Newrow("Form121") = If(L_StringSplitLineData.Length > 43, L_StringSplitLineData(43), "")
 
                     If L_StringSplitLineData(29).Trim <> "" Then
                         Newrow("DateofDeduction") = L_StringSplitLineData(29)
@@ -227,7 +227,7 @@ Partial Public Class Frm_ExcelUtility
                     ' to a number and becomes 0 when blank.
                     Newrow("ChallanNoGivenByBank") = L_StringSplitLineData(35)
                     Newrow("ChallanSerialNo") = If(Double.TryParse(L_StringSplitLineData(36), L_Val), L_Val, 0)
-                    If L_StringSplitLineData.Length > 35 Then
+                    If L_StringSplitLineData.Length > 40 Then
                         Newrow("ReasonForNonDeduction") = L_StringSplitLineData(37)
                         Newrow("Reason") = L_StringSplitLineData(38)
                         Newrow("NonLowerDeduction") = L_StringSplitLineData(39)
@@ -242,7 +242,7 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             Newrow("CertificateNo") = ""
                         End If
-                        If L_StringSplitLineData.Length > 38 Then
+                        If L_StringSplitLineData.Length > 43 Then
                             ' The three cash withdrawal amounts use the same TryParse fallback to
                             ' 0.
                             Newrow("AmountCash_Withdrawal") = If(Double.TryParse(L_StringSplitLineData(41), L_Val), L_Val, 0)
@@ -370,9 +370,8 @@ Partial Public Class Frm_ExcelUtility
             ' the first pass.
             CreateLog("Step 1", "CSVToDataTable", "DT.Count-" & L_dt_CSV.Rows.Count)
             ' AcceptChanges marks every row Unchanged, so later change tracking starts from the
-            ' loaded state. A table with exactly one row skips this step and keeps that row in the
-            ' Added state.
-            If L_dt_CSV.Rows.Count > 1 Then
+            ' loaded state. It is skipped only when no row was loaded.
+            If L_dt_CSV.Rows.Count > 0 Then
                 L_dt_CSV.EndLoadData()
                 L_dt_CSV.AcceptChanges()
             End If

@@ -174,7 +174,7 @@ Partial Public Class Frm_ExcelUtility
                     dr.Item("TDSDeducted") = If(Double.TryParse(LineValues(26), amt), amt, 0)
                     dr.Item("SurchargeDeducted") = If(Double.TryParse(LineValues(27), amt), amt, 0)
                     dr.Item("CessDeducted") = If(Double.TryParse(LineValues(28), amt), amt, 0)
-                    If LineValues(27).Trim() <> "" Then
+                    If LineValues(29).Trim() <> "" Then
                         dr.Item("DateofDeduction") = LineValues(29)
                         dr.Item("DateOnWhicheTaxDeducted") = LineValues(30)
                         dr.Item("DateofDepositOfTax") = LineValues(31)
@@ -190,7 +190,7 @@ Partial Public Class Frm_ExcelUtility
                     dr.Item("BSRCode") = LineValues(34)
                     dr.Item("ChallanNoGivenByBank") = LineValues(35)
                     dr.Item("ChallanSerialNo") = If(Double.TryParse(LineValues(36), amt), amt, 0)
-                    If LineValues.Length > 35 Then
+                    If LineValues.Length > 40 Then
                         dr.Item("ReasonForNonDeduction") = LineValues(37)
                         dr.Item("Reason") = LineValues(38)
                         dr.Item("NonLowerDeduction") = LineValues(39)
@@ -205,7 +205,7 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             dr.Item("CertificateNo") = ""
                         End If
-                        If LineValues.Length > 38 Then
+                        If LineValues.Length > 43 Then
                             dr.Item("AmountCash_Withdrawal") = If(Double.TryParse(LineValues(41), amt), amt, 0)
                             dr.Item("AmountCash_Withdrawal_20Lac") = If(Double.TryParse(LineValues(42), amt), amt, 0)
                             dr.Item("AmountCash_Withdrawal_1Crore") = If(Double.TryParse(LineValues(43), amt), amt, 0)
@@ -271,9 +271,9 @@ Partial Public Class Frm_ExcelUtility
                     dr.Item("BSRCode") = LineValues(32)
                     dr.Item("ChallanNoGivenByBank") = LineValues(33)
                     dr.Item("ChallanSerialNo") = If(Double.TryParse(LineValues(34), amt), amt, 0)
-                    ' Lines with 35 or fewer fields get empty reason and certificate values and
+                    ' Lines with 38 or fewer fields get empty reason and certificate values and
                     ' zero cash-withdrawal amounts.
-                    If LineValues.Length > 35 Then
+                    If LineValues.Length > 38 Then
                         dr.Item("ReasonForNonDeduction") = LineValues(35)
                         dr.Item("Reason") = LineValues(36)
                         dr.Item("NonLowerDeduction") = LineValues(36)
@@ -289,7 +289,7 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             dr.Item("CertificateNo") = ""
                         End If
-                        If LineValues.Length > 38 Then
+                        If LineValues.Length > 41 Then
                             dr.Item("AmountCash_Withdrawal") = If(Double.TryParse(LineValues(39), amt), amt, 0)
                             dr.Item("AmountCash_Withdrawal_20Lac") = If(Double.TryParse(LineValues(40), amt), amt, 0)
                             dr.Item("AmountCash_Withdrawal_1Crore") = If(Double.TryParse(LineValues(41), amt), amt, 0)
@@ -317,7 +317,7 @@ Partial Public Class Frm_ExcelUtility
             DT.EndLoadData()
             ' The logged count includes every row added, before any change state is accepted.
             CreateLog("Step 1", "CSVToDataTable", "DT.Count-" & DT.Rows.Count)
-            If DT.Rows.Count > 1 Then
+            If DT.Rows.Count > 0 Then
                 DT.EndLoadData()
                 ' AcceptChanges marks the loaded rows as Unchanged. Later change tracking then
                 ' shows only edits made after the load.
@@ -341,12 +341,11 @@ Partial Public Class Frm_ExcelUtility
     ''' earlier calls stay in it. Only the older column layout is read here.
     ''' </summary>
     Private Function CSVToDataTable_old(ByVal path As String) As DataTable
+        Dim sr As StreamReader = Nothing
 
         Try
             ' ReadAllLines loads the whole file just to count its lines before the second read.
             Dim totalLines As Double = IO.File.ReadAllLines(path).Length
-            Dim sr As New StreamReader(path)
-
             sr = New StreamReader(path)
             ' Loop through each line in the file
 
@@ -406,16 +405,16 @@ Partial Public Class Frm_ExcelUtility
                 dr.Item("BSRCode") = LineValues(32).ToString
                 dr.Item("ChallanNoGivenByBank") = LineValues(33).ToString
                 dr.Item("ChallanSerialNo") = Val(LineValues(34).ToString & "")
-                If LineValues(35).ToString <> "" Then
+                If LineValues.Length > 35 AndAlso LineValues(35).ToString <> "" Then
                     LineValues(35).ToString()
                 End If
-                If LineValues(37).ToString <> "" Then
+                If LineValues.Length > 37 AndAlso LineValues(37).ToString <> "" Then
                     LineValues(37).ToString()
                 End If
-                If LineValues(38).ToString <> "" Then
+                If LineValues.Length > 38 AndAlso LineValues(38).ToString <> "" Then
                     LineValues(38).ToString()
                 End If
-                If LineValues.Length > 35 Then
+                If LineValues.Length > 38 Then
                     dr.Item("ReasonForNonDeduction") = LineValues(35).ToString
                     dr.Item("Reason") = LineValues(36).ToString
                     dr.Item("NonLowerDeduction") = LineValues(36).ToString
@@ -428,7 +427,7 @@ Partial Public Class Frm_ExcelUtility
                     Else
                         dr.Item("CertificateNo") = ""
                     End If
-                    If LineValues.Length > 38 Then
+                    If LineValues.Length > 41 Then
                         dr.Item("AmountCash_Withdrawal") = Val(LineValues(39).ToString)
                         dr.Item("AmountCash_Withdrawal_20Lac") = Val(LineValues(40).ToString)
                         dr.Item("AmountCash_Withdrawal_1Crore") = Val(LineValues(41).ToString)
@@ -464,6 +463,8 @@ Partial Public Class Frm_ExcelUtility
 
             End If
             Return DT_DeducteeDetails
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
 
 
@@ -509,7 +510,8 @@ Partial Public Class Frm_ExcelUtility
             End If
             Return SerialNum
         Catch ex As Exception
-
+            CreateLog(ex, Me.Name, "GetChallanSrNo")
+            Return SerialNum
         End Try
 
     End Function
