@@ -50,11 +50,12 @@ Partial Public Class Frm_ExcelUtility
                 sheet.Cells(r, c).FillColor = Color.Red
                 AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(),
                                "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
+            Else
+                ' This runs for every other non-empty formula, when the prompt above was not shown.
+                sheet.Cells(r, c).FillColor = Color.Red
+                AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(),
+                               "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
             End If
-            ' This runs for every non-empty formula, whether or not the prompt above was shown.
-            sheet.Cells(r, c).FillColor = Color.Red
-            AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString(),
-                           "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1().ToString(), "0")
         End If
         If Len(CurrentVal) > 0 Then
             If Not IsNumeric(CurrentVal) Then
@@ -94,10 +95,11 @@ Partial Public Class Frm_ExcelUtility
                 SheetSalary.Cells(r, c).FillColor = Color.Red
                 AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells(r, c).DisplayText.ToString(),
                                "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells(r, c).GetReferenceA1().ToString(), "0")
+            Else
+                SheetSalary.Cells(r, c).FillColor = Color.Red
+                AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells(r, c).DisplayText.ToString(),
+                               "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells(r, c).GetReferenceA1().ToString(), "0")
             End If
-            SheetSalary.Cells(r, c).FillColor = Color.Red
-            AddErrorInList("SalaryDetailsNew", r + 1, SheetSalary.Cells(r, c).DisplayText.ToString(),
-                           "Invalid Salary Amount , Formula is not allowed", SheetSalary.Cells(r, c).GetReferenceA1().ToString(), "0")
         End If
         If Len(CurrentVal) > 0 Then
             If Not IsNumeric(CurrentVal) Then
@@ -124,13 +126,13 @@ Partial Public Class Frm_ExcelUtility
         CurrentVal = DBNullToStr(SheetSalary194P.Cells(r, c).DisplayText)
 
         If Len(CurrentVal) > 0 Then
-            ' Val keeps only the leading number, so "-5x" becomes -5 and still fails the negative
-            ' check below.
-            CurrentVal = Val(CurrentVal)
             If Not IsNumeric(CurrentVal) Then
                 SheetSalary194P.Cells(r, c).FillColor = Color.Red
                 Exit Sub
             End If
+            ' Only numeric text reaches here, and Val turns it into the number for the negative
+            ' check below.
+            CurrentVal = Val(CurrentVal)
             If Val(CurrentVal) < 0 Then SheetSalary194P.Cells(r, c).FillColor = Color.Red
         Else
             SheetSalary194P.Cells(r, c).FillColor = Color.Red
@@ -154,15 +156,15 @@ Partial Public Class Frm_ExcelUtility
                 End If
             End If
         ElseIf UCase(CellValue(0)) = "194N" Then
-            If CDate(Trim(CellValue(6 + NewSectionColno))) >= CDate("01/09/2019") Then
+            If IsDate(Trim(CellValue(6 + NewSectionColno))) AndAlso CDate(Trim(CellValue(6 + NewSectionColno))) >= CDate("01/09/2019") Then
             End If
         Else
             If Len(CurrentVal) > 0 Then
-                CurrentVal = Val(CurrentVal)
                 If Not IsNumeric(CurrentVal) Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     Exit Sub
                 End If
+                CurrentVal = Val(CurrentVal)
                 If Val(CurrentVal) < 0 Then
                     sheet.Cells(r, c).FillColor = Color.Red
                 End If
@@ -185,16 +187,16 @@ Partial Public Class Frm_ExcelUtility
             End If
         ElseIf UCase(sheet.Cells(r, 0).DisplayText) = "194N" Then
             ' A 194N row dated on or after the cut-off gets no rate check.
-            If CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString())) >= CDate("01/09/2019") Then
+            If IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText)) AndAlso CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString())) >= CDate("01/09/2019") Then
                 Exit Sub
             End If
         Else
             If Len(CurrentVal) > 0 Then
-                CurrentVal = Val(CurrentVal)
                 If Not IsNumeric(CurrentVal) Then
                     sheet.Cells(r, c).FillColor = Color.Red
                     Exit Sub
                 End If
+                CurrentVal = Val(CurrentVal)
                 If Val(CurrentVal) < 0 Then
                     sheet.Cells(r, c).FillColor = Color.Red
                 End If
