@@ -110,11 +110,13 @@ Partial Public Class Frm_ExcelUtility
                                 ' Cells are zero-based, so 1 is added to log the row number the
                                 ' user sees in the sheet.
                                 AddErrorInList("Challan Details", iChallan + 1, sheetChallan.Cells(iChallan, jChallan).DisplayText.ToString, "Invalid Challan Serial no", sheetChallan.Cells(iChallan, jChallan).GetReferenceA1.ToString, "0")
+                                workbook.EndUpdate()
                                 Exit Sub
                             End If
                             If CurrentVal = "" Then
                                 sheetChallan.Cells(iChallan, jChallan).FillColor = Color.Red
                                 AddErrorInList("Challan Details", iChallan + 1, sheetChallan.Cells(iChallan, jChallan).DisplayText.ToString, "Invalid Challan Serial no", sheetChallan.Cells(iChallan, jChallan).GetReferenceA1.ToString, "0")
+                                workbook.EndUpdate()
                                 Exit Sub
                             End If
                         Case 1
