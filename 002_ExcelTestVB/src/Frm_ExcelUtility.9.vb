@@ -255,12 +255,12 @@ Partial Public Class Frm_ExcelUtility
                     End With
                 Case "196D(1A)"
                     With sheet
-                        If .Cells(R, 1).DisplayText.Trim.ToUpper <> "393(2) [Table: Sl. No.15]".ToUpper Then
+                        If .Cells(R, 1).DisplayText.Trim.ToUpper <> "393(2) [Table: Sl. No.16]".ToUpper Then
                             .Cells(R, 1).SetValue("393(2) [Table: Sl. No.16]")
                             .Cells(R, 2).SetValue("1056")
 
                         Else
-                            If .Cells(R, 2).DisplayText.Trim.ToUpper <> "1055" Then
+                            If .Cells(R, 2).DisplayText.Trim.ToUpper <> "1056" Then
                                 .Cells(R, 1).SetValue("393(2) [Table: Sl. No.16]")
                                 .Cells(R, 2).SetValue("1056")
 
