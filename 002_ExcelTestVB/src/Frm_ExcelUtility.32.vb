@@ -317,8 +317,9 @@ Partial Public Class Frm_ExcelUtility
 
                 Catch ex As Exception
                     ' Any error while building or merging the CSV is logged with the number of
-                    ' rows read so far. Processing then continues to the count log below.
+                    ' rows read so far, then passed on to the message below.
                     CreateLog(ex, Me.Name, "FillDeductee26Q_Data - CSV file Error -" & iDeducteeInfo)
+                    Throw
                 End Try
                 ' Counts the loaded rows whose ChallanSerialNo is 1 and logs that count next to
                 ' the sheet's row count. This allows a quick comparison after the import.

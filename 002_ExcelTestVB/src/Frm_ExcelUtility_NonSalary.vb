@@ -27,6 +27,7 @@ Partial Public Class Frm_ExcelUtility
         Dim tmpRow As DataRow
 
         Dim lExptAmount As Double
+        Dim bUpdating As Boolean = False
         Try
             ' The count is a form field, so it has to be reset on every load.
             iDeducteeInfo = 0
@@ -57,6 +58,7 @@ Partial Public Class Frm_ExcelUtility
 
             tmpExptDeducteeSrNo = 0
             workbook.BeginUpdate()
+            bUpdating = True
             ' Above 150000 rows the data goes through a CSV file that is loaded in one pass.
             ' Smaller sheets fill the DataTable row by row.
             If intLast > 150000 Then
@@ -161,14 +163,16 @@ Partial Public Class Frm_ExcelUtility
                             strExptDate = CDate(Format(CDate(sheet.Cells(i, 6 + C).DisplayText.ToString), ""))
 
 
+                        Else
+                            strExptDate = ""
                         End If
 
                         'It should be date not datetime 
                         'Although there are row with blank deductee date, surely there will be Book Transfer date.
-                        strTmp = strTmp & CDate(strExptDate) & strSeperator
-                        ' strExptDate is not cleared per row, so a blank payment date takes the
-                        ' value from the last row that had one.
-                        strTmp = strTmp & CDate(strExptDate) & strSeperator
+                        strTmp = strTmp & If(strExptDate = "", "", CStr(CDate(strExptDate))) & strSeperator
+                        ' strExptDate is cleared per row, so a blank payment date leaves both
+                        ' fields empty.
+                        strTmp = strTmp & If(strExptDate = "", "", CStr(CDate(strExptDate))) & strSeperator
 
                         'Paid By Cheque /Book
                         strTmp = strTmp & sheet.Cells(i, 7 + C).DisplayText & strSeperator
@@ -207,13 +211,14 @@ Partial Public Class Frm_ExcelUtility
                         'Date Of Deduction
                         If sheet.Cells(i, 14 + C).DisplayText.Trim() <> "" Then
                             ' With a deduction date, three date fields are appended. A blank date
-                            ' appends two empty fields.
+                            ' appends three empty fields.
                             strExptDateOfBook = CDate(Format(CDate(sheet.Cells(i, 14 + C).DisplayText.ToString()), ""))
                             strTmp = strTmp & CDate(strExptDateOfBook) & strSeperator
                             strTmp = strTmp & CDate(strExptDateOfBook) & strSeperator
                             strTmp = strTmp & CDate(strExptDateOfBook) & strSeperator
                         Else
                             strExptDateOfBook = ""
+                            strTmp = strTmp & strExptDateOfBook & strSeperator
                             strTmp = strTmp & strExptDateOfBook & strSeperator
                             strTmp = strTmp & strExptDateOfBook & strSeperator
                         End If
@@ -291,14 +296,15 @@ Partial Public Class Frm_ExcelUtility
                     sw.Dispose()
                     CreateLog("Completed Deductee CSV file", "Excel 26Q", "FillDeductee26Q_Data")
                 Catch ex As Exception
-                    ' The rows gathered before a failure are still written, so the load below
-                    ' works on whatever was read.
+                    ' The rows gathered before a failure are still written to the file, and
+                    ' the error is then passed on so no partial data is loaded.
                     Dim sw As New StreamWriter(Application.StartupPath & "\TmpCSVExcel.csv", False)
 
                     sw.Write(csv)
                     sw.Close()
                     sw.Dispose()
                     CreateLog(ex, Me.Name, "FillDeductee26Q_Data - CSV file Error")
+                    Throw
                 End Try
 
 
@@ -510,6 +516,7 @@ Partial Public Class Frm_ExcelUtility
 
             ' Pairs with BeginUpdate before the loops.
             workbook.EndUpdate()
+            bUpdating = False
 
             FinishWaiting()
             ' The warning appears only after loading has finished and the wait indicator is
@@ -525,6 +532,10 @@ Partial Public Class Frm_ExcelUtility
             System.GC.WaitForPendingFinalizers()
             System.GC.Collect()
         Catch ex As Exception
+            If bUpdating Then
+                bUpdating = False
+                workbook.EndUpdate()
+            End If
             FinishWaiting()
             CreateLog(ex, Me.Name, "FillDeductee26Q_Data")
             ' i is the zero-based sheet row reached when the failure happened.

@@ -147,14 +147,16 @@ Partial Public Class Frm_ExcelUtility
                             clsTmpVal = Val(sheet.Cells(RowCtr, 5 + ColCtrNew).DisplayText)
 
 
-                            ' tmpDeductionDate is declared outside the loop, so a row with a blank
-                            ' date column writes the date kept from the previous row.
+                            ' tmpDeductionDate is cleared for a row with a blank date column, so
+                            ' both date fields of that row stay empty.
                             If sheet.Cells(RowCtr, 6 + ColCtrNew).DisplayText <> "" Then
                                 tmpDeductionDate = CDate(Format(CDate(sheet.Cells(RowCtr, 6 + ColCtrNew).DisplayText.ToString), ""))
+                            Else
+                                tmpDeductionDate = ""
                             End If
 
-                            tmp_newRow = tmp_newRow & CDate(tmpDeductionDate) & delimiter_Comma
-                            tmp_newRow = tmp_newRow & CDate(tmpDeductionDate) & delimiter_Comma
+                            tmp_newRow = tmp_newRow & If(tmpDeductionDate = "", "", CStr(CDate(tmpDeductionDate))) & delimiter_Comma
+                            tmp_newRow = tmp_newRow & If(tmpDeductionDate = "", "", CStr(CDate(tmpDeductionDate))) & delimiter_Comma
 
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 7 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 7 + ColCtrNew).DisplayText & delimiter_Comma
