@@ -325,7 +325,7 @@ Public Class Frm_ChallanDetails
             remainder = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         Else
             str_Renamed = xplace(str_Renamed, ".", "")
-            remainder = Mid(xplace(str_Renamed, ".", ""), 1, num)
+            str_Renamed = Mid(xplace(str_Renamed, ".", ""), 1, num)
             remainder = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         End If
         Return remainder

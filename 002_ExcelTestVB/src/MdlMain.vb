@@ -507,7 +507,7 @@ err:
             AddZero = IIf(Len(str) = num, str, xplace(mainstr, " ", "0"))
         Else
             str = xplace(str, ".", "")
-            mainstr = Mid(xplace(str, ".", ""), 1, num)
+            str = Mid(xplace(str, ".", ""), 1, num)
             mainstr = Space(num - Len(str)) & str
             AddZero = IIf(Len(str) = num, str, xplace(mainstr, " ", "0"))
         End If
