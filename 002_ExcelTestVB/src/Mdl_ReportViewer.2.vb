@@ -114,7 +114,7 @@ Partial Module Mdl_ReportViewer
                     DT_DeducteeDetails.Columns.Add("Latefee", GetType(Double))
                     DT_DeducteeDetails.Columns.Add("TotalTAX", GetType(Double))
                     DT_DeducteeDetails.Columns.Add("BSRCodeChallan", GetType(String))
-                    DT_DeducteeDetails.Columns.Add("DateoftaxdepositedChallan", GetType(Double))
+                    DT_DeducteeDetails.Columns.Add("DateoftaxdepositedChallan", GetType(Date))
                     DT_DeducteeDetails.Columns.Add("ChallanInterest", GetType(Double))
 
                     For Each Dr As DataRow In DT_ChallanDetails.Rows
@@ -188,8 +188,9 @@ Partial Module Mdl_ReportViewer
                 Dim mainFile As String = ""
                 ' Each template is copied over a working file under RTFReporting, replacing the
                 ' previous run's copy, and the copy is loaded. The template under Reports\27Q is
-                ' only read. A failed copy or load is swallowed, and the bookmark loop runs on the
-                ' tree as it stands.
+                ' only read. A failed copy or load of the main schedule ends the method with a
+                ' message; for the other templates it is swallowed, and the bookmark loop runs on
+                ' the tree as it stands.
                 Try
                     If (Directory.Exists(Application.StartupPath & "\RTFReporting") = False) Then
                         Directory.CreateDirectory(Application.StartupPath & "\RTFReporting")
@@ -199,7 +200,8 @@ Partial Module Mdl_ReportViewer
                     IO.File.Copy(Application.StartupPath & "\Reports\27Q\ScheduleMain27.rtf", mainFile, True)
                     objMainTree.LoadRtfFile(mainFile)
                 Catch ex As Exception
-
+                    MessageBox.Show("Please put the templates in the target folder.")
+                    Exit Sub
                 End Try
 
 
@@ -239,7 +241,7 @@ Partial Module Mdl_ReportViewer
                                 ' qtrend reads the deductor column Q.
                                 SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(DS.Tables(2).Rows(0).Item("Q")))
                             ElseIf _bkmk(0).ToString.ToLower = "cstm_isrevised" Then
-                                SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), "No")
+                                SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(isrevised))
                             ElseIf _bkmk(0).ToString.ToLower = "cstm_receiptno" Then
                                 SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(Receipt_No))
                             ElseIf _bkmk(0).ToString.ToLower = "cstm_strstatus" Then
@@ -272,7 +274,7 @@ Partial Module Mdl_ReportViewer
                                 If mdl_Qtr = "q1".ToUpper Then
                                     filingdate = "30 June"
                                 ElseIf mdl_Qtr = "q2".ToUpper Then
-                                    filingdate = "30 Sepetember"
+                                    filingdate = "30 September"
                                 ElseIf mdl_Qtr = "q3".ToUpper Then
                                     filingdate = "31 December"
                                 ElseIf mdl_Qtr = "q4".ToUpper Then
@@ -732,8 +734,8 @@ Partial Module Mdl_ReportViewer
                                         ' finds its deductee. Within one row, cstm_dedref and
                                         ' cstm_section must therefore come before
                                         ' cstm_totaltaxdeducted1 to describe the same deductee.
-                                        ' Both index rows returned by Select without a sort, not
-                                        ' in the name, section, rate order that i follows. A
+                                        ' Both index rows of this challan's deductee table, in
+                                        ' the name, section, rate order that i follows. A
                                         ' reference number is printed only for the PAN
                                         ' placeholders PANNOTAVBL, PANAPPLIED and PANINVALID, from
                                         ' SerialNo through AddZero with width 10. A real PAN
@@ -778,7 +780,7 @@ Partial Module Mdl_ReportViewer
                                         ' Strsection keeps this value for the amount bookmarks
                                         ' that follow, so they must come after cstm_section within
                                         ' the row.
-                                        Strsection = getSectionCode27(DS.Tables("Report26Deductee").Select("ChallanSerialNo=" & drChallanheader("serialno"))(Intrownumber).Item("Section"))
+                                        Strsection = getSectionCode27(dsreportchallanheading.Tables("Report26Deductee").Select("ChallanSerialNo=" & drChallanheader("serialno"))(Intrownumber).Item("Section"))
                                         SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(Strsection))
 
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_totaltaxdeducted1" Then

@@ -260,7 +260,7 @@ Partial Module Mdl_ReportViewer
                             ElseIf ar(0).ToString.ToLower = "qtrend" Then
                                 SetbkmkValue(ar(1), NullCheckString(DS.Tables(2).Rows(0).Item("Q")))
                             ElseIf ar(0).ToString.ToLower = "cstm_isrevised" Then
-                                SetbkmkValue(ar(1), "No")
+                                SetbkmkValue(ar(1), NullCheckString(isrevised))
                             ElseIf ar(0).ToString.ToLower = "cstm_receiptno" Then
                                 SetbkmkValue(ar(1), NullCheckString(Receipt_No))
                             ElseIf ar(0).ToString.ToLower = "cstm_strstatus" Then

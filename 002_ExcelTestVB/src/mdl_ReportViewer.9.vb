@@ -260,7 +260,7 @@ Partial Module Mdl_ReportViewer
 
                             SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(DS.Tables(2).Rows(0).Item("Q")))
                         ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_isrevised" Then
-                            SetbkmkValue(arrBkmkValue.Item(1), "No")
+                            SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(isrevised))
                         ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_receiptno" Then
                             SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(Receipt_No))
                         ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_strstatus" Then

@@ -299,7 +299,7 @@ Partial Module Mdl_ReportViewer
                     ElseIf a(0).ToString().ToLower() = "qtrend" Then
                         SetbkmkValue(a(1), NullCheckString(mdl_ReportViewer.DS.Tables(2).Rows(0).Item("Q")))
                     ElseIf a(0).ToString().ToLower() = "cstm_isrevised" Then
-                        SetbkmkValue(a(1), "No")
+                        SetbkmkValue(a(1), NullCheckString(isrevised))
                     ElseIf a(0).ToString().ToLower() = "cstm_receiptno" Then
                         SetbkmkValue(a(1), NullCheckString(Receipt_No))
                     ElseIf a(0).ToString().ToLower() = "cstm_strstatus" Then
@@ -328,7 +328,7 @@ Partial Module Mdl_ReportViewer
                         If mdl_Qtr = "q1".ToUpper() Then
                             strdateof = "30 June"
                         ElseIf mdl_Qtr = "q2".ToUpper() Then
-                            strdateof = "30 Sepetember"
+                            strdateof = "30 September"
                         ElseIf mdl_Qtr = "q3".ToUpper() Then
                             strdateof = "31 December"
                         ElseIf mdl_Qtr = "q4".ToUpper() Then
