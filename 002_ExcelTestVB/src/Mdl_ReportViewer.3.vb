@@ -64,7 +64,7 @@ Module Mdl_ReportViewer
         ' use the plain pattern, so -1234.5 gives "-1234.50". The group and decimal symbols follow
         ' the current culture.
         If lValue > 0 Then
-            FormatValue = NullCheckString(lValue.ToString("0,00.00"))
+            FormatValue = NullCheckString(lValue.ToString("#,##0.00"))
         Else
             FormatValue = NullCheckString(lValue.ToString("0.00"))
         End If
@@ -91,11 +91,11 @@ Module Mdl_ReportViewer
             str_Renamed = Replace(str_Renamed, ".", "")
             ' Left-pads with zeros by building spaces and replacing them, which leaves no spaces
             ' from the value itself.
-            AddZero = IIf(Len(str_Renamed) = num, str_Renamed, Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
+            AddZero = If(Len(str_Renamed) >= num, Mid(str_Renamed, 1, num), Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         Else
             str_Renamed = Replace(str_Renamed, ".", "")
             AddZero = Mid(Replace(str_Renamed, ".", ""), 1, num)
-            AddZero = IIf(Len(str_Renamed) = num, str_Renamed, Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
+            AddZero = If(Len(str_Renamed) >= num, Mid(str_Renamed, 1, num), Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         End If
     End Function
 
