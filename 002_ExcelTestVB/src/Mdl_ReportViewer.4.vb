@@ -160,8 +160,9 @@ Partial Module Mdl_ReportViewer
                         Dim RowCount = -1
                         ' Counts how many times each bookmark name has been seen in this part. The
                         ' first occurrence gets index 0 and each repeat the next index, so the nth
-                        ' bookmark of a name reads row n. The table is recreated per part, so the
-                        ' index restarts at 0 in every part.
+                        ' bookmark of a name reads row n of this part. The table is recreated per
+                        ' part, so the index restarts at 0 in every part; the part's offset in DS12
+                        ' is added below.
                         If Not hshKeyCounter(arrBkmk(0)) Is Nothing Then
                             RowCount = hshKeyCounter(arrBkmk(0))
                             hshKeyCounter(arrBkmk(0)) = RowCount + 1
@@ -171,6 +172,7 @@ Partial Module Mdl_ReportViewer
                             hshKeyCounter.Add(arrBkmk(0), 0)
                             RowCount = hshKeyCounter(arrBkmk(0))
                         End If
+                        RowCount = RowCount + number * rowsPerFile
                         ' challaincount is not reset between parts, so the serial numbers
                         ' continue. With 1000-row batches the second part starts at 1001.
                         If arrBkmk(0).ToString.ToLower = "deducteecode" Then
@@ -311,7 +313,7 @@ Partial Module Mdl_ReportViewer
             If File.Exists(strPath) Then
                 File.Delete(strPath)
             End If
-            Dim files = Directory.GetFiles(Application.StartupPath + "\TDS_Report\24Q\Report24Q_Return\")
+            Dim files = Enumerable.Range(1, filecount).Select(Function(i) Application.StartupPath + "\TDS_Report\24Q\Report24Q_Return\DeductePart_" & i & ".rtf").ToArray()
 
             ' Ordering by write time keeps the parts in save order, because each part is written
             ' after the one before it. A name sort would put DeductePart_10 before DeductePart_2.
