@@ -163,7 +163,7 @@ Partial Module Mdl_ReportViewer
                             Next
                             SetbkmkValue(bkmkValues(1), totaldeposit)
                         ElseIf bkmkValues(0).ToString().ToLower() = "challaninterest" Then
-                            SetbkmkValue(bkmkValues(1), NullCheckString(ds.Tables(0).Rows(hashCounter).Item("ChallanInterest").ToString))
+                            SetbkmkValue(bkmkValues(1), NullCheckString(ds.Tables(i).Rows(hashCounter).Item("ChallanInterest").ToString))
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_strcompname" Then
                             SetbkmkValue(bkmkValues(1), NullCheckString(strOrgnaisation))
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_strtan" Then
@@ -293,8 +293,8 @@ Partial Module Mdl_ReportViewer
                             End If
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_dateofdeposite" Then
                             ' A stored "0" is treated as having no deposit date.
-                            If NullCheckString(DS12.Tables("Report26Deductee").Rows(hashCounter).Item("DateoftaxdepositedChallan")) <> "0" Then
-                                SetbkmkValue(bkmkValues(1), NullCheckString(DS12.Tables("Report26Deductee").Rows(hashCounter).Item("DateoftaxdepositedChallan")))
+                            If NullCheckString(ds.Tables(i).Rows(hashCounter).Item("DateoftaxdepositedChallan")) <> "0" Then
+                                SetbkmkValue(bkmkValues(1), NullCheckString(ds.Tables(i).Rows(hashCounter).Item("DateoftaxdepositedChallan")))
                             Else
                                 SetbkmkValue(bkmkValues(1), "")
                             End If
