@@ -182,11 +182,9 @@ Partial Module Mdl_ReportViewer
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_section" Then
                             Dim strNature As String = ""
                             If ds.Tables(i).Rows(hashCounter).Item("SectionCode").ToString.Trim = "194J" AndAlso Global_FYear >= 2020 Then
-                                ' In VB, And binds tighter than Or, so Reason "D" alone selects
-                                ' call centre whatever SecRate is. Together with the Else branch,
-                                ' call centre results whenever SecRate is 2 or 1.5, or Reason is
-                                ' "D".
-                                If (Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 2 OrElse Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 1.5) AndAlso ds.Tables(i).Rows(hashCounter).Item("Reason").ToString.Trim.ToUpper = "B" Or ds.Tables(i).Rows(hashCounter).Item("Reason").ToString.Trim.ToUpper = "D" Then
+                                ' Together with the Else branch, call centre results whenever
+                                ' SecRate is 2 or 1.5, whatever the reason.
+                                If (Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 2 OrElse Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 1.5) AndAlso (ds.Tables(i).Rows(hashCounter).Item("Reason").ToString.Trim.ToUpper = "B" Or ds.Tables(i).Rows(hashCounter).Item("Reason").ToString.Trim.ToUpper = "D") Then
                                     strNature = "Business of operation of call centre"
                                 Else
                                     If Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 2 Or Val(ds.Tables(i).Rows(hashCounter).Item("SecRate")) = 1.5 Then

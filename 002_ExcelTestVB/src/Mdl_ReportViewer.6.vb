@@ -72,7 +72,7 @@ Partial Module Mdl_ReportViewer
 
         Dim lsv_2 As String = Application.StartupPath & "\TDS_Report\Report_26Q_Return_2"
 
-        If Directory.EnumerateFiles(lsv).Count > 0 Then
+        If Directory.EnumerateFiles(lsv_2).Count > 0 Then
             Dim filePaths As String() = Directory.GetFiles(lsv_2)
             For Each fi As String In filePaths
                 File.Delete(fi)
@@ -81,7 +81,7 @@ Partial Module Mdl_ReportViewer
 
         Dim lsv_3 As String = Application.StartupPath & "\TDS_Report\FinalReport"
 
-        If Directory.EnumerateFiles(lsv).Count > 0 Then
+        If Directory.EnumerateFiles(lsv_3).Count > 0 Then
             Dim filePaths As String() = Directory.GetFiles(lsv_3)
             For Each fi As String In filePaths
                 File.Delete(fi)
@@ -221,8 +221,8 @@ Partial Module Mdl_ReportViewer
             Dim tdsqah As String = ""
 
             ' The template is copied into RTFReporting with overwrite and loaded from the copy. If
-            ' the copy or load fails, the error is swallowed, the tree stays empty and the loop
-            ' below finds no bookmarks.
+            ' the copy or load fails, a message is shown and the method returns before anything
+            ' is written.
             Try
                 If Directory.Exists(Application.StartupPath & "\RTFReporting") = False Then
                     Directory.CreateDirectory(Application.StartupPath & "\RTFReporting")
@@ -232,7 +232,8 @@ Partial Module Mdl_ReportViewer
 
                 tdsmain26Obj.LoadRtfFile(tdsmain26)
             Catch ex As Exception
-
+                MessageBox.Show("Please put the templates in the target folder.")
+                Exit Sub
             End Try
 
             ' Each bookmark is filled inside its own Try, so a bad value leaves just that bookmark
@@ -292,7 +293,7 @@ Partial Module Mdl_ReportViewer
                                 If mdl_Qtr = "q1".ToUpper Then
                                     strDate = "30 June"
                                 ElseIf mdl_Qtr = "q2".ToUpper Then
-                                    strDate = "30 Sepetember"
+                                    strDate = "30 September"
                                 ElseIf mdl_Qtr = "q3".ToUpper Then
                                     strDate = "31 December"
                                 ElseIf mdl_Qtr = "q4".ToUpper Then
@@ -621,7 +622,7 @@ Partial Module Mdl_ReportViewer
                                         ' or technical fees. For 194I, a rate up to 2 means
                                         ' machinery, and anything higher means land and building.
                                         If sd1.Tables("Report26Deductee").Rows(nRow).Item("SectionCode").ToString.Trim = "194J" AndAlso Val(mdlregistrationcheck.Global_FYear) >= 2020 Then
-                                            If (Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 2 OrElse Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 1.5) AndAlso sd1.Tables("Report26Deductee").Rows(nRow).Item("Reason").ToString.Trim.ToUpper = "B" Or sd1.Tables("Report26Deductee").Rows(nRow).Item("Reason").ToString.Trim.ToUpper = "D" Then
+                                            If (Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 2 OrElse Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 1.5) AndAlso (sd1.Tables("Report26Deductee").Rows(nRow).Item("Reason").ToString.Trim.ToUpper = "B" Or sd1.Tables("Report26Deductee").Rows(nRow).Item("Reason").ToString.Trim.ToUpper = "D") Then
                                                 rsn = "Business of operation of call centre"
                                             ElseIf Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 2 Or Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SecRate")) = 1.5 Then
                                                 rsn = "Business of operation of call centre"
@@ -680,7 +681,7 @@ Partial Module Mdl_ReportViewer
                                         sum = Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("TDSDeducted")) + Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("SurchargeDeducted")) + Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("CessDeducted"))
                                         SetbkmkValue(ar(1), NullCheckString(sum))
                                     ElseIf ar(0).ToString.ToLower = "cstm_rate1" Then
-                                        If sd1.Tables("Report26Deductee").Rows(nRow).Item("SectionCode") = "192A" And (sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANNOTAVBL") And (sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANINVALID") And (sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANAPPLIED") Then
+                                        If sd1.Tables("Report26Deductee").Rows(nRow).Item("SectionCode") = "192A" And ((sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANNOTAVBL") Or (sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANINVALID") Or (sd1.Tables("Report26Deductee").Rows(nRow).Item("PAN").ToString.ToUpper.Trim = "PANAPPLIED")) Then
                                             SetbkmkValue(ar(1), NullCheckString("34.6080"))
                                         Else
                                             ' Rate is printed with two decimals, for example 7.5

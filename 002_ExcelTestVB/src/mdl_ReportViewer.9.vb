@@ -656,11 +656,11 @@ Partial Module Mdl_ReportViewer
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_section" Then
                                     Dim DeducteeReasonForFillInFORM As String = ""
                                     ' For 194J from FY 2020, the call-centre text is chosen when
-                                    ' Reason is "D" or SecRate is 2 or 1.5; any other rate gets
+                                    ' SecRate is 2 or 1.5, whatever the reason; any other rate gets
                                     ' the professional or technical services text. This text is
                                     ' passed to getSectionCode to pick the sub-section.
                                     If DR1.Tables("Report26Deductee").Rows(currentRow).Item("SectionCode").ToString.Trim = "194J" AndAlso Global_FYear >= 2020 Then
-                                        If ((Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 2 OrElse Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 1.5) AndAlso DR1.Tables("Report26Deductee").Rows(currentRow).Item("Reason").ToString.Trim.ToUpper = "B") Or DR1.Tables("Report26Deductee").Rows(currentRow).Item("Reason").ToString.Trim.ToUpper = "D" Then '194J(ba)
+                                        If (Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 2 OrElse Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 1.5) AndAlso (DR1.Tables("Report26Deductee").Rows(currentRow).Item("Reason").ToString.Trim.ToUpper = "B" Or DR1.Tables("Report26Deductee").Rows(currentRow).Item("Reason").ToString.Trim.ToUpper = "D") Then '194J(ba)
                                             DeducteeReasonForFillInFORM = "Business of operation of call centre"
 
                                         ElseIf Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 2 Or Val(DR1.Tables("Report26Deductee").Rows(currentRow).Item("SecRate")) = 1.5 Then  '194J(ba)

@@ -707,10 +707,10 @@ Partial Module Mdl_ReportViewer
                                 ElseIf a(0).ToString().ToLower() = "cstm_section" Then
                                     Dim secondval As String = ""
                                     If ds12.Tables("Report26Deductee").Rows(intCount).Item("SectionCode").ToString().Trim() = "194J" AndAlso global_fyear >= 2020 Then
-                                        ' From FY 2020, section 194J with SecRate 2 or 1.5, or
-                                        ' with Reason D, gives the call-centre description;
+                                        ' From FY 2020, section 194J with SecRate 2 or 1.5 gives
+                                        ' the call-centre description, whatever the reason;
                                         ' anything else gives professional or technical services.
-                                        If (Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 2 OrElse Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 1.5) AndAlso ds12.Tables("Report26Deductee").Rows(intCount).Item("Reason").ToString().Trim().ToUpper() = "B" Or ds12.Tables("Report26Deductee").Rows(intCount).Item("Reason").ToString().Trim().ToUpper() = "D" Then
+                                        If (Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 2 OrElse Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 1.5) AndAlso (ds12.Tables("Report26Deductee").Rows(intCount).Item("Reason").ToString().Trim().ToUpper() = "B" Or ds12.Tables("Report26Deductee").Rows(intCount).Item("Reason").ToString().Trim().ToUpper() = "D") Then
                                             secondval = "Business of operation of call centre"
                                         ElseIf Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 2 Or Val(ds12.Tables("Report26Deductee").Rows(intCount).Item("SecRate")) = 1.5 Then
                                             secondval = "Business of operation of call centre"
