@@ -94,6 +94,7 @@ Partial Module Mdl_ReportViewer
                             filecountaftersplit = True
                         End If
                     End If
+                    serverDoc.Dispose()
                     serverDoc = Nothing
 
                 Next
@@ -142,9 +143,10 @@ Partial Module Mdl_ReportViewer
     End Function
 
     Public Sub Merge(filesToMerge As String(), outputFilename As String)
+        Dim serverDoc As DevExpress.XtraRichEdit.RichEditDocumentServer = Nothing
         Try
 
-            Dim serverDoc As DevExpress.XtraRichEdit.RichEditDocumentServer = New DevExpress.XtraRichEdit.RichEditDocumentServer()
+            serverDoc = New DevExpress.XtraRichEdit.RichEditDocumentServer()
 
             For file As Integer = 0 To filesToMerge.Length - 1 Step 1
 
@@ -156,11 +158,14 @@ Partial Module Mdl_ReportViewer
                 Application.DoEvents()
 
             Next
+            serverDoc.Dispose()
             serverDoc = Nothing
         Catch ex As Exception
             CreateLog("Exception = " & ex.Message, "mdl_ReportViwer", "Merge")
 
 
+        Finally
+            If serverDoc IsNot Nothing Then serverDoc.Dispose()
         End Try
 
     End Sub
@@ -360,7 +365,7 @@ Partial Module Mdl_ReportViewer
 
                 ' Font-table text nodes are replaced so that every font in the document renders as
                 ' Times New Roman.
-                Dim newNode As New RtfTreeNode(RtfNodeType.Text, "Times New Roman", False, 0)
+                Dim newNode As New RtfTreeNode(RtfNodeType.Text, If(nd.NodeKey IsNot Nothing AndAlso nd.NodeKey.EndsWith(";"), "Times New Roman;", "Times New Roman"), False, 0)
 
                 ' Inserting at the old index before removing keeps the replacement in the same
                 ' position.
@@ -399,8 +404,9 @@ Partial Module Mdl_ReportViewer
                 For Each cl As RtfTreeNode In nd.ChildNodes
 
 
-                    ' Numeric text nodes are skipped, so only font-name text is collected.
-                    If cl.NodeType = RtfNodeType.Text AndAlso Not IsNumeric(cl.NodeKey) Then
+                    ' Numeric text nodes are skipped, so only font-name text is collected. A
+                    ' lone ";" (an entry's terminator after a {\*\falt} group) is kept as it is.
+                    If cl.NodeType = RtfNodeType.Text AndAlso Not IsNumeric(cl.NodeKey) AndAlso cl.NodeKey.Trim() <> ";" Then
                         ar.Add(cl)
 
                     End If
@@ -458,7 +464,7 @@ Partial Module Mdl_ReportViewer
     ''' </summary>
     Public Function RowReturn(table As DataTable, colname As String, rowvalue As String) As DataRow
         For Each dr As DataRow In table.Rows
-            If dr.Item(colname) = rowvalue Then
+            If Not IsDBNull(dr.Item(colname)) AndAlso dr.Item(colname) = rowvalue Then
                 Return dr
             End If
         Next

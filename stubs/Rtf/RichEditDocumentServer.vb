@@ -9,6 +9,7 @@ Namespace DevExpress.XtraRichEdit
     End Enum
 
     Public Class RichEditDocumentServer
+        Implements IDisposable
         Private ReadOnly doc As New API.Native.Document()
 
         Public ReadOnly Property Document As API.Native.Document
@@ -23,6 +24,11 @@ Namespace DevExpress.XtraRichEdit
             Else
                 doc.Tree.SaveRtf(fileName)
             End If
+        End Sub
+
+        ' Lets go of the joined document.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            doc.Tree = Nothing
         End Sub
     End Class
 
