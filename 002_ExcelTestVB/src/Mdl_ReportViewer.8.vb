@@ -101,6 +101,7 @@ Partial Module Mdl_ReportViewer
                 MessageBox.Show(ex.Message.ToString)
             End Try
         Catch exxx As Exception
+            MessageBox.Show(exxx.Message.ToString)
 
         Finally
             If oApp IsNot Nothing Then
