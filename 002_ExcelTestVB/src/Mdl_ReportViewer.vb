@@ -477,7 +477,7 @@ Partial Module Mdl_ReportViewer
             Next
 
             ' Add Thousands. '
-            sNum = sNum.PadLeft(lNum + Len(sNum), "M"c)
+            sNum = sNum.PadLeft(lNum + Len(sNum), "m"c)
 
             ' Format numbers. '
             If n < 0 Then sNum = "-" & sNum
