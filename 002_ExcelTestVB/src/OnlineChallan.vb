@@ -87,6 +87,7 @@ Public Class OnlineChallan
             Application.DoEvents()
             CreateLog("Step 3 Start GetResponse", "OnlineChallan", "LoadCaptcha")
             Me.webResponse = DirectCast(webRequest.GetResponse, HttpWebResponse)
+            Me.webResponse.Close()
             CreateLog("Step 4 End GetResponse", "OnlineChallan", "LoadCaptcha")
             Application.DoEvents()
             Thread.Sleep(500)
@@ -108,7 +109,13 @@ Public Class OnlineChallan
             Me.webResponse = DirectCast(webRequest.GetResponse(), HttpWebResponse)
             CreateLog("Step 6 Start GetResponse", "OnlineChallan", "LoadCaptcha")
             Thread.Sleep(1000)
-            IM = Image.FromStream(Me.webResponse.GetResponseStream())
+            Dim captchaStream As New MemoryStream()
+            Using responseStream As Stream = Me.webResponse.GetResponseStream()
+                CopyStream(responseStream, captchaStream)
+            End Using
+            Me.webResponse.Close()
+            captchaStream.Position = 0
+            IM = Image.FromStream(captchaStream)
             CreateLog("Step 7 Start GetResponse", "OnlineChallan", "LoadCaptcha")
 
             status = ""
@@ -217,6 +224,8 @@ Public Class OnlineChallan
                 webResponse = DirectCast(webRequest.GetResponse(), HttpWebResponse)
                 Dim reader As StreamReader = New StreamReader(webResponse.GetResponseStream())
                 Dim pageText As String = reader.ReadToEnd()
+                reader.Close()
+                webResponse.Close()
                 Me.responseText = pageText
             End If
             Application.DoEvents()
@@ -250,6 +259,8 @@ Public Class OnlineChallan
             webResponse = DirectCast(webRequest.GetResponse(), HttpWebResponse)
             Dim fileReader As StreamReader = New StreamReader(webResponse.GetResponseStream())
             Dim fileText As String = fileReader.ReadToEnd()
+            fileReader.Close()
+            webResponse.Close()
             ' AppendAllText adds to an existing file, so the old file is deleted first. If the
             ' delete fails, the error is ignored and the new text is appended to the old content.
             Try
@@ -258,8 +269,9 @@ Public Class OnlineChallan
 
             End Try
             System.IO.File.AppendAllText(localpath, fileText)
-            ' This check sets isvalid. It is not reset at the start of this method, so it keeps
-            ' its last value in this instance when the check does not set it.
+            ' This check sets isvalid. It is reset just before the check, so it stays False
+            ' when the check does not set it.
+            isvalid = False
             CheckValidCSIFile1(localpath, str_TANNo)
             webRequest.Abort()
             webRequest = Nothing
@@ -386,6 +398,8 @@ Public Class OnlineChallan
             webResponse = DirectCast(webRequest.GetResponse(), HttpWebResponse)
             Dim detailsReader As StreamReader = New StreamReader(webResponse.GetResponseStream())
             Dim detailsText As String = detailsReader.ReadToEnd()
+            detailsReader.Close()
+            webResponse.Close()
             Try
                 System.IO.File.Delete(System.Windows.Forms.Application.StartupPath + "\challan.html")
             Catch ex As Exception
@@ -423,7 +437,7 @@ Public Class OnlineChallan
 
     Public Shared Sub CheckValidCSIFile(ByVal str_filepath As String)
         If File.Exists(str_filepath) Then
-            Dim str_content As String = New StreamReader(str_filepath).ReadToEnd().ToString()
+            Dim str_content As String = File.ReadAllText(str_filepath)
             ' The match is case-sensitive, so only an upper-case <HTML> marks the file as invalid.
             If str_content.Contains("<HTML>") Then
                 IsCSINeeded = False
