@@ -246,6 +246,7 @@ Public Class FrmReceiptno
                         OptYes.Checked = True
                         txtReceipt.Text = ReceiptNo
                         sheetDeductor.Cells(50, 1).Value = txtReceipt.Text
+                        sheetDeductor.Cells(49, 1).SetValue("Yes")
                         Exit Sub
                     End If
                 ElseIf strReceiptform = "26" Then
@@ -258,6 +259,7 @@ Public Class FrmReceiptno
                         OptYes.Checked = True
                         txtReceipt.Text = ReceiptNo
                         sheetDeductor.Cells(48, 1).Value = txtReceipt.Text
+                        sheetDeductor.Cells(47, 1).SetValue("Yes")
                         Exit Sub
                     End If
                 ElseIf strReceiptform = "27" Then
@@ -269,7 +271,8 @@ Public Class FrmReceiptno
                     Else
                         OptYes.Checked = True
                         txtReceipt.Text = ReceiptNo
-                        sheetDeductor.Cells(49, 2).Value = txtReceipt.Text
+                        sheetDeductor.Cells(48, 1).Value = txtReceipt.Text
+                        sheetDeductor.Cells(47, 1).SetValue("Yes")
                         Exit Sub
                     End If
                 Else
@@ -281,7 +284,8 @@ Public Class FrmReceiptno
                     Else
                         OptYes.Checked = True
                         txtReceipt.Text = ReceiptNo
-                        sheetDeductor.Cells(49, 2).Value = txtReceipt.Text
+                        sheetDeductor.Cells(48, 1).Value = txtReceipt.Text
+                        sheetDeductor.Cells(47, 1).SetValue("Yes")
                         Exit Sub
                     End If
                 End If
@@ -510,6 +514,7 @@ GETNEWPASS:
             GoTo GETTOKEN
         Catch ex As Exception
             CreateLog("Exception = " & ex.Message, Me.Name, "btnReceiptNo_Click")
+            MsgBox("Unable to get Receipt No, Error : " & ex.Message, MsgBoxStyle.Information)
         End Try
 
 
@@ -588,7 +593,8 @@ GETNEWPASS:
                 i = i + 1
             End While
         Catch ex As Exception
-
+            CreateLog("Exception = " & ex.Message, Me.Name, "GetReciptNo")
+            MsgBox("Unable to read Receipt No, Error : " & ex.Message, MsgBoxStyle.Information)
         End Try
 
         Return strreturn
