@@ -241,6 +241,16 @@ Partial Public Class Frm_ExcelUtility
                                 End If
 
 
+                            Else
+                                aNilChallan(iNilChallan).DD39 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD40 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD41 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD42 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD43 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD44 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD45 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD46 = AddDelimiter() & ""
+                                aNilChallan(iNilChallan).DD47 = AddDelimiter() & ""
                             End If
                         End If
 
@@ -292,11 +302,11 @@ Partial Public Class Frm_ExcelUtility
                         End If
                         ' The field order here fixes the column order of the line. Each field
                         ' carries its own trailing delimiter, and an empty field is just the
-                        ' delimiter; DD4 relies on CD4 for its delimiter. On this path only DD13
-                        ' is cleaned of tabs and line breaks.
+                        ' delimiter; DD4 relies on CD4 for its delimiter. Tabs and line breaks are
+                        ' removed from the whole line before the newline is added.
                         str_Arr = aNilChallan(iNilChallan).DD1 & aNilChallan(iNilChallan).DD2 & aNilChallan(iNilChallan).DD3 & aNilChallan(iNilChallan).DD4 & aNilChallan(iNilChallan).DD5 & aNilChallan(iNilChallan).DD6 & aNilChallan(iNilChallan).DD7 & aNilChallan(iNilChallan).DD8 & aNilChallan(iNilChallan).DD9 & aNilChallan(iNilChallan).DD10 & aNilChallan(iNilChallan).DD11 & aNilChallan(iNilChallan).DD12 & aNilChallan(iNilChallan).DD13 & aNilChallan(iNilChallan).DD14 & aNilChallan(iNilChallan).DD15
                         str_Arr = str_Arr & aNilChallan(iNilChallan).DD16 & aNilChallan(iNilChallan).DD17 & aNilChallan(iNilChallan).DD18 & aNilChallan(iNilChallan).DD19 & aNilChallan(iNilChallan).DD20 & aNilChallan(iNilChallan).DD21 & aNilChallan(iNilChallan).DD22 & aNilChallan(iNilChallan).DD23 & aNilChallan(iNilChallan).DD24 & aNilChallan(iNilChallan).DD25 & aNilChallan(iNilChallan).DD26 & aNilChallan(iNilChallan).DD27 & aNilChallan(iNilChallan).DD28 & aNilChallan(iNilChallan).DD29 & aNilChallan(iNilChallan).DD30
-                        str_Arr = str_Arr & aNilChallan(iNilChallan).DD31 & aNilChallan(iNilChallan).DD32 & aNilChallan(iNilChallan).DD33 & aNilChallan(iNilChallan).DD34 & aNilChallan(iNilChallan).DD35 & aNilChallan(iNilChallan).DD36 & aNilChallan(iNilChallan).DD37 & aNilChallan(iNilChallan).DD38 & aNilChallan(iNilChallan).DD39 & aNilChallan(iNilChallan).DD40 & aNilChallan(iNilChallan).DD41 & aNilChallan(iNilChallan).DD42 & aNilChallan(iNilChallan).DD43 & aNilChallan(iNilChallan).DD44 & aNilChallan(iNilChallan).DD45 & aNilChallan(iNilChallan).DD46 & aNilChallan(iNilChallan).DD47 & Environment.NewLine
+                        str_Arr = xplace(xplace(xplace(str_Arr & aNilChallan(iNilChallan).DD31 & aNilChallan(iNilChallan).DD32 & aNilChallan(iNilChallan).DD33 & aNilChallan(iNilChallan).DD34 & aNilChallan(iNilChallan).DD35 & aNilChallan(iNilChallan).DD36 & aNilChallan(iNilChallan).DD37 & aNilChallan(iNilChallan).DD38 & aNilChallan(iNilChallan).DD39 & aNilChallan(iNilChallan).DD40 & aNilChallan(iNilChallan).DD41 & aNilChallan(iNilChallan).DD42 & aNilChallan(iNilChallan).DD43 & aNilChallan(iNilChallan).DD44 & aNilChallan(iNilChallan).DD45 & aNilChallan(iNilChallan).DD46 & aNilChallan(iNilChallan).DD47, vbTab, ""), vbLf, ""), vbCr, "") & Environment.NewLine
 
                         ' The nil line also goes into the returned text, so nil rows appear both
                         ' in aNilChallan and in this call's output.

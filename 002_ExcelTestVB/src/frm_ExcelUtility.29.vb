@@ -186,8 +186,8 @@ Partial Public Class Frm_ExcelUtility
 ChIndividual:
 
 
-                        ' Only from AccYear 2016 are DD39 to DD47 filled in this branch; for 2013
-                        ' to 2015 nothing here writes them.
+                        ' Only from AccYear 2016 are DD39 to DD47 filled from the sheet in this
+                        ' branch; for 2013 to 2015 they are written empty.
                         If AccYear >= 2016 Then
 
                             Dim ChallanID As String
@@ -273,6 +273,16 @@ ChIndividual:
                                 aNilChallan(iNilChallan).DD46 = AddDelimiter() & ""
                                 aNilChallan(iNilChallan).DD47 = AddDelimiter() & ""
                             End If
+                        Else
+                            aNilChallan(iNilChallan).DD39 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD40 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD41 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD42 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD43 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD44 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD45 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD46 = AddDelimiter() & ""
+                            aNilChallan(iNilChallan).DD47 = AddDelimiter() & ""
                         End If
                     End If
 
@@ -321,12 +331,12 @@ ChIndividual:
                         aNilChallan(iNilChallan).DD46 = AddDelimiter() & ""
                         aNilChallan(iNilChallan).DD47 = AddDelimiter() & ""
                     End If
-                    ' The nil line is joined from the stored element. Unlike the matched line
-                    ' below, only the name has tabs and line breaks removed; other cells are
-                    ' written as displayed.
+                    ' The nil line is joined from the stored element. As with the matched line
+                    ' below, tabs and line breaks are removed from the whole line before the
+                    ' newline is added.
                     sData = aNilChallan(iNilChallan).DD1 & aNilChallan(iNilChallan).DD2 & aNilChallan(iNilChallan).DD3 & aNilChallan(iNilChallan).DD4 & aNilChallan(iNilChallan).DD5 & aNilChallan(iNilChallan).DD6 & aNilChallan(iNilChallan).DD7 & aNilChallan(iNilChallan).DD8 & aNilChallan(iNilChallan).DD9 & aNilChallan(iNilChallan).DD10 & aNilChallan(iNilChallan).DD11 & aNilChallan(iNilChallan).DD12 & aNilChallan(iNilChallan).DD13 & aNilChallan(iNilChallan).DD14 & aNilChallan(iNilChallan).DD15
                     sData = sData & aNilChallan(iNilChallan).DD16 & aNilChallan(iNilChallan).DD17 & aNilChallan(iNilChallan).DD18 & aNilChallan(iNilChallan).DD19 & aNilChallan(iNilChallan).DD20 & aNilChallan(iNilChallan).DD21 & aNilChallan(iNilChallan).DD22 & aNilChallan(iNilChallan).DD23 & aNilChallan(iNilChallan).DD24 & aNilChallan(iNilChallan).DD25 & aNilChallan(iNilChallan).DD26 & aNilChallan(iNilChallan).DD27 & aNilChallan(iNilChallan).DD28 & aNilChallan(iNilChallan).DD29 & aNilChallan(iNilChallan).DD30
-                    sData = sData & aNilChallan(iNilChallan).DD31 & aNilChallan(iNilChallan).DD32 & aNilChallan(iNilChallan).DD33 & aNilChallan(iNilChallan).DD34 & aNilChallan(iNilChallan).DD35 & aNilChallan(iNilChallan).DD36 & aNilChallan(iNilChallan).DD37 & aNilChallan(iNilChallan).DD38 & aNilChallan(iNilChallan).DD39 & aNilChallan(iNilChallan).DD40 & aNilChallan(iNilChallan).DD41 & aNilChallan(iNilChallan).DD42 & aNilChallan(iNilChallan).DD43 & aNilChallan(iNilChallan).DD44 & aNilChallan(iNilChallan).DD45 & aNilChallan(iNilChallan).DD46 & aNilChallan(iNilChallan).DD47 & Environment.NewLine
+                    sData = xplace(xplace(xplace(sData & aNilChallan(iNilChallan).DD31 & aNilChallan(iNilChallan).DD32 & aNilChallan(iNilChallan).DD33 & aNilChallan(iNilChallan).DD34 & aNilChallan(iNilChallan).DD35 & aNilChallan(iNilChallan).DD36 & aNilChallan(iNilChallan).DD37 & aNilChallan(iNilChallan).DD38 & aNilChallan(iNilChallan).DD39 & aNilChallan(iNilChallan).DD40 & aNilChallan(iNilChallan).DD41 & aNilChallan(iNilChallan).DD42 & aNilChallan(iNilChallan).DD43 & aNilChallan(iNilChallan).DD44 & aNilChallan(iNilChallan).DD45 & aNilChallan(iNilChallan).DD46 & aNilChallan(iNilChallan).DD47, vbTab, ""), vbLf, ""), vbCr, "") & Environment.NewLine
                     sLen.Append(sData)
 
                     ' Both counters are shared with the matched branch, so the next line of either
@@ -453,7 +463,7 @@ ChIndividual:
 Ch1:
 
 
-                        ' As in the nil branch, AccYear 2013 to 2015 skips this block, so DD39 to
+                        ' Unlike the nil branch, AccYear 2013 to 2015 skips this block, so DD39 to
                         ' DD47 keep whatever the previous row or call left in them.
                         If AccYear >= 2016 Then
 
