@@ -37,6 +37,7 @@ Partial Public Class Frm_ExcelUtility
         Dim tmpAmtPaid As Double
 
         Dim datCtr As Double = 0
+        Dim isUpdating As Boolean = False
 
         Try
             ' Counter restarts at zero so serial numbers from an earlier load do not carry over.
@@ -67,6 +68,7 @@ Partial Public Class Frm_ExcelUtility
             ' Paired with EndUpdate after both paths so the control does not refresh while
             ' thousands of cells are read.
             workbook.BeginUpdate()
+            isUpdating = True
 
             ' Rows above this count go through a text buffer and a file instead of being added to
             ' the table one by one.
@@ -187,6 +189,7 @@ Partial Public Class Frm_ExcelUtility
                                 ChallanDepositionDate = ""
                                 tmp_newRow = tmp_newRow & ChallanDepositionDate & delimiter_Comma
                                 tmp_newRow = tmp_newRow & ChallanDepositionDate & delimiter_Comma
+                                tmp_newRow = tmp_newRow & ChallanDepositionDate & delimiter_Comma
                             End If
                             tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 15 + ColCtrNew).DisplayText).ToString("0.00") & delimiter_Comma
 
@@ -244,6 +247,7 @@ Partial Public Class Frm_ExcelUtility
                     CSVStream.Close()
                     CSVStream.Dispose()
                     CreateLog(tmpex, Me.Name, "FillDeductee26Q_Data - CSV file Error")
+                    Throw
                 End Try
 
                 FileName = Application.StartupPath & "\TmpCSVExcel.csv"
@@ -387,6 +391,7 @@ Partial Public Class Frm_ExcelUtility
             End If
             ' FinishWaiting closes the progress message, which only the CSV path opens.
             workbook.EndUpdate()
+            isUpdating = False
             FinishWaiting()
             ' The warning depends on dlTotalNoDeductee and not on the iDeducteeInfo count kept in
             ' this method.
@@ -401,6 +406,7 @@ Partial Public Class Frm_ExcelUtility
         Catch ex As Exception
             ' The progress message is closed and the error is logged. The sheet row index reached
             ' is shown so the user can find the failing row.
+            If isUpdating Then workbook.EndUpdate()
             FinishWaiting()
             CreateLog(ex, Me.Name, "FillDeductee26Q_Data")
             MsgBox("R:" & RowCtr & ",C" & ColCtr)
