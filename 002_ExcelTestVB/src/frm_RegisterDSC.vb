@@ -54,7 +54,7 @@ Public Class frm_RegisterDSC
                 FillCertificate(objParams(1).ToString(), objParams(2).ToString())
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -84,6 +84,8 @@ Public Class frm_RegisterDSC
 
         Catch ex As Exception
             CreateLog("", "", "Fill Certificate: " + ex.Message)
+        Finally
+            store.Close()
         End Try
     End Sub
 
@@ -246,6 +248,9 @@ Public Class frm_RegisterDSC
                     Exit Sub
                 End If
                 Call RegisterDSC()
+                If Not DSCRegister Then
+                    Exit Sub
+                End If
             End If
             If DSCSign = True And DSCRegister = True Then
                 Dim Digitalsign As String = ""
@@ -389,7 +394,7 @@ Public Class frm_RegisterDSC
                 End Try
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
@@ -553,7 +558,7 @@ Public Class frm_RegisterDSC
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         lpr.Close()
     End Sub
