@@ -12,6 +12,7 @@ Public Class frm_SearchDeductee
             FinishWaiting()
         Catch ex As Exception
             FinishWaiting()
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
