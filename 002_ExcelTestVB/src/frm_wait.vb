@@ -2,6 +2,7 @@ Public Class frm_wait
     Public IsDisposed As Boolean = True
 
     Public Sub New()
+        InitializeComponent()
     End Sub
 
 #Region "Show and Disply Waiting Form"
