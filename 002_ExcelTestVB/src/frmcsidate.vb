@@ -7,6 +7,7 @@ Public Class frmcsidate
     Dim csiReturn As Boolean
     Dim glb_OpenFor As String = ""
     Dim glb_Qtr As String = ""
+    Dim captchaRetrying As Boolean = False
     Private Declare Unicode Function keybd_event Lib "user32.dll" (ByVal bVk As Integer, ByVal bScan As Integer, ByVal dwFlags As Integer, ByVal dwExtraInfo As Integer) As Boolean
     <DllImport("user32.dll", EntryPoint:="GetKeyState", CharSet:=CharSet.Unicode, SetLastError:=True)>
     Private Shared Function GetKeyState(ByVal nVirtKey As Integer) As Integer
@@ -47,7 +48,7 @@ Public Class frmcsidate
             DTPicker2.Value = Now
             InvalidCSIDwnldCounter = 0
             If Convert.ToDouble(AccYear) >= 2026 Then
-                CSIfromdate = "01/04/2026"
+                CSIfromdate = New Date(2026, 4, 1)
             Else
                 CSIfromdate = DateAdd(DateInterval.Month, -23, DTPicker2.Value)
             End If
@@ -150,7 +151,7 @@ Public Class frmcsidate
 
     Private Sub DTPicker2_ValueChanged(sender As Object, e As EventArgs) Handles DTPicker2.ValueChanged
         If Convert.ToDouble(AccYear) >= 2026 Then
-            CSIfromdate = "01/04/2026"
+            CSIfromdate = New Date(2026, 4, 1)
         Else
             CSIfromdate = DateAdd(DateInterval.Month, -23, DTPicker2.Value)
         End If
@@ -312,6 +313,7 @@ Public Class frmcsidate
                             FinishWaiting()
                             Dim ErrMsg As String = args5(5).ToString()
                             CreateLog("Step 3 -B", Me.Name, "SignIn : " & isSignin)
+                            MessageBox.Show("Unable to download csi, Error : " & ErrMsg)
                             Exit Sub
                         End If
                     End If
@@ -404,7 +406,7 @@ Public Class frmcsidate
                 End If
 
                 If Convert.ToDouble(AccYear) >= 2026 Then
-                    CSIfromdate = "01/04/2026"
+                    CSIfromdate = New Date(2026, 4, 1)
                 Else
                     CSIfromdate = DateAdd(DateInterval.Month, -23, DTPicker2.Value)
 
@@ -433,13 +435,14 @@ Public Class frmcsidate
         Catch ex As Exception
             CreateLog("Exception = " & ex.Message.ToString(), "frmcsidate", "OKButton_Click")
             FinishWaiting()
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         If Convert.ToDouble(AccYear) >= 2026 Then
-            CSIfromdate = "01/04/2026"
+            CSIfromdate = New Date(2026, 4, 1)
         Else
             CSIfromdate = DateAdd(DateInterval.Month, -23, DTPicker2.Value)
         End If
@@ -466,12 +469,16 @@ Public Class frmcsidate
     Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles btnRefresh.Click
         Dim strErrMsg As String = ""
         obj_OC = New OnlineChallan
+        Dim oldIM As Drawing.Image = IM
         IM = obj_OC.LoadCaptcha(strErrMsg)
         pictureBox1.Image = IM
+        If oldIM IsNot Nothing AndAlso oldIM IsNot IM Then oldIM.Dispose()
         If strErrMsg <> "" Then
             IsCSINeeded = False
-            If strErrMsg.Contains("Parameter is not valid.") Then
+            If strErrMsg.Contains("Parameter is not valid.") AndAlso Not captchaRetrying Then
+                captchaRetrying = True
                 btnRefresh.PerformClick()
+                captchaRetrying = False
                 Exit Sub
             Else
                 MessageBox.Show(strErrMsg, "Captcha", MessageBoxButtons.OK, MessageBoxIcon.Information)
