@@ -368,7 +368,7 @@ Module mdlData
     Public Sub Insertintoarray(ByVal strtowrite As String)
         ' completeinfo must already be dimensioned, because UBound raises an error on an
         ' unallocated array.
-        ReDim Preserve completeinfo(UBound(completeinfo))
+        ReDim Preserve completeinfo(UBound(completeinfo) + 1)
         completeinfo(UBound(completeinfo)) = strtowrite
     End Sub
     ''' <summary>
@@ -441,6 +441,17 @@ Module mdlData
             ' Callers must check for Nothing before using the result.
             Return ds
         Catch ex As Exception
+            If (Glb_TDSType = "MULTIUSER") Then
+                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
+                    connmysql.Close()
+                End If
+                connmysql = Nothing
+            Else
+                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
+                    connoledb.Close()
+                End If
+                connoledb = Nothing
+            End If
             CreateLog(ex, "mdldata", "GetDataSet")
         End Try
 
@@ -496,14 +507,14 @@ Module mdlData
             CheckTableExist = False
             If (Glb_TDSType = "MULTIUSER") Then
 
-                If connmysql.State = ConnectionState.Open Then
+                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
                     connmysql.Close()
                 End If
                 connmysql = Nothing
 
             Else
 
-                If connoledb.State = ConnectionState.Open Then
+                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
                     connoledb.Close()
                 End If
                 connoledb = Nothing
@@ -532,6 +543,7 @@ Module mdlData
         Dim cmdsql As New MySql.Data.MySqlClient.MySqlCommand
         Dim sqlAdp As MySql.Data.MySqlClient.MySqlDataAdapter
         Dim resinsert As Boolean
+        Dim connmysql As MySql.Data.MySqlClient.MySqlConnection = Nothing
 
 
         Try
@@ -542,7 +554,7 @@ Module mdlData
                   ";Password=" & strPassword & _
                    ";max pool size = 100;"
 
-            Dim connmysql As New MySql.Data.MySqlClient.MySqlConnection(strConnection)
+            connmysql = New MySql.Data.MySqlClient.MySqlConnection(strConnection)
             If connmysql.State = ConnectionState.Closed Then
                 connmysql.Open()
             End If
@@ -560,6 +572,10 @@ Module mdlData
         Catch ex As Exception
 
             CreateDatabaseMysql = False
+            If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
+                connmysql.Close()
+            End If
+            connmysql = Nothing
 
             CreateLog(ex, "mdldata", "CreateDatabaseMysql")
         End Try
@@ -587,6 +603,10 @@ Module mdlData
             ' user tables and leaves out views and system tables.
             ds.Tables.Add(connoledb.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"}))
             GetTablesName = ds
+            If connoledb.State = ConnectionState.Open Then
+                connoledb.Close()
+            End If
+            connoledb = Nothing
 
 
         Catch ex As Exception
@@ -859,6 +879,17 @@ Module mdlData
             End If
             Return res
         Catch ex As Exception
+            If (Glb_TDSType = "MULTIUSER") Then
+                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
+                    connmysql.Close()
+                End If
+                connmysql = Nothing
+            Else
+                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
+                    connoledb.Close()
+                End If
+                connoledb = Nothing
+            End If
             ' On an exception the function returns False, the same value as a statement that
             ' touched no rows.
             CreateLog(ex, "mdldata", "GetDataSet")
@@ -896,7 +927,7 @@ Module mdlData
         Return BlnRes
     End Function
     Public Function CheckSectionRemittnce(ByVal Sectioncode As Integer, ByVal NatureRemittance As String) As String
-        Dim Remittance As String = getRemittanceCode(NatureRemittance)
+        Dim Remittance As String = If(getRemittanceCode(NatureRemittance), "")
         Dim returnValue As String = "NoSection"
         Try
 
