@@ -80,31 +80,37 @@ Module MdlServerActive
             ' through OleDb with the same connection string.
             If Glb_TDSType = "MULTIUSER" Then
                 Dim con As New MySqlConnection(Glb_ConStr)
-                If con.State = ConnectionState.Closed Then
-                    con.Open()
-                End If
-                Dim da As New MySqlDataAdapter(strQuery, con)
-                Dim ds As New DataSet
-                ' Fill returns the number of rows added; with Option Strict Off that count is used
-                ' as a Boolean, so zero rows skips the assignment and the function returns
-                ' Nothing.
-                If da.Fill(ds) Then
-                    ExecuteScalar = ds.Tables(0).Rows(0)(0).ToString
-                End If
+                Try
+                    If con.State = ConnectionState.Closed Then
+                        con.Open()
+                    End If
+                    Dim da As New MySqlDataAdapter(strQuery, con)
+                    Dim ds As New DataSet
+                    ' Fill returns the number of rows added; with Option Strict Off that count is used
+                    ' as a Boolean, so zero rows skips the assignment and the function returns
+                    ' Nothing.
+                    If da.Fill(ds) Then
+                        ExecuteScalar = ds.Tables(0).Rows(0)(0).ToString
+                    End If
 
-                If con.State = ConnectionState.Open Then con.Close()
+                Finally
+                    If con.State = ConnectionState.Open Then con.Close()
+                End Try
                 con = Nothing
             Else
                 ' connoledb is replaced on every call and, on the normal path, closed and left as
                 ' Nothing afterwards.
                 connoledb = New OleDb.OleDbConnection(Glb_ConStr)
-                If (connoledb.State = ConnectionState.Closed) Then connoledb.Open()
-                Dim da As New OleDb.OleDbDataAdapter(strQuery, connoledb)
-                Dim ds As New DataSet
-                If da.Fill(ds) Then
-                    ExecuteScalar = ds.Tables(0).Rows(0)(0).ToString
-                End If
-                If connoledb.State = ConnectionState.Open Then connoledb.Close()
+                Try
+                    If (connoledb.State = ConnectionState.Closed) Then connoledb.Open()
+                    Dim da As New OleDb.OleDbDataAdapter(strQuery, connoledb)
+                    Dim ds As New DataSet
+                    If da.Fill(ds) Then
+                        ExecuteScalar = ds.Tables(0).Rows(0)(0).ToString
+                    End If
+                Finally
+                    If connoledb.State = ConnectionState.Open Then connoledb.Close()
+                End Try
                 connoledb = Nothing
             End If
 
