@@ -176,7 +176,7 @@ Partial Module Mdl_ReportViewer
         End If
         DS.Tables.Add(DT_DeducteeDetails.Copy)
 
-        EntryRecordCount = DT_DeducteeDetails.Rows.Count
+        EntryRecordCount = DT_DeducteeDetails.Select().Length
         Dim LastRowOfDataTDS, LastRowOfdataInterest, LastRowOfdataOthers, LastRowOfdataTotal, LastRowOfdataTotalTax, LastRowOfdataTDSDeducted, LastRowOfdataSurchargeDeducted, LastRowOfdataCessDeducted, LastRowOfdataSurchargeDeposited, SectionAmount As Double
         DS.Tables.Add(DT_DeductorDetails.Copy)
 
@@ -205,6 +205,7 @@ Partial Module Mdl_ReportViewer
 
         Catch ex As Exception
             MessageBox.Show("Please put the templates in the target folder.")
+            FinishWaiting()
             GoTo SkipTDS_26Q
         End Try
 
@@ -220,12 +221,12 @@ Partial Module Mdl_ReportViewer
                 End If
                 objTDSReportMainPath = Application.StartupPath + "\RTFReporting\TDS Main 26Q.rtf"
                 ' The template is copied into RTFReporting on each run, overwriting the old copy,
-                ' and loaded from that copy. A failure here is swallowed.
+                ' and loaded from that copy. A failure here ends the report with an error message.
                 File.Copy(Application.StartupPath + "\Reports\26Q\TDS Main 26Q.rtf", objTDSReportMainPath, True)
 
                 objTDSReportMain.LoadRtfFile(objTDSReportMainPath)
             Catch ex As Exception
-
+                Throw
             End Try
 
 
@@ -475,8 +476,7 @@ Partial Module Mdl_ReportViewer
             AppendSchedule(objTDSReport, objTDSReportMain2)
             AddPageBreak(objTDSReport)
 
-            ' The challan summary is page file 0.rtf. It is written before the annexures so its
-            ' write time sorts first.
+            ' The challan summary is page file 0.rtf, so its number sorts first.
             objTDSReport.SaveRtf(Application.StartupPath + "\TDS_Report\Report_26Q_Return\0.rtf")
 
             'Deductee Details Foriegn Loop using Challan Table Query
@@ -782,7 +782,7 @@ Partial Module Mdl_ReportViewer
                                     ' deductees. A reference (the ID passed through AddZero with
                                     ' 10) is printed only for the three placeholder PANs. Going
                                     ' past the last row throws and leaves the bookmark unfilled.
-                                    Dim drSelectt As DataRow = CType(DS.Tables("Report26Deductee").Select("ChallanSerialNo=" & drs1.Item("serialno")), DataRow())(test12)
+                                    Dim drSelectt As DataRow = DR1.Tables("Report26Deductee").Rows(test12)
 
                                     If drSelectt("PAN").ToString.ToUpper = "PANNOTAVBL".ToUpper Or drSelectt("PAN").ToString.ToUpper = "PANAPPLIED".ToUpper Or drSelectt("PAN").ToString.ToUpper = "PANINVALID".ToUpper Then
                                         SetbkmkValue(arrBkmkValue.Item(1), AddZero(drSelectt("ID"), 10))
@@ -901,7 +901,7 @@ Partial Module Mdl_ReportViewer
             FormatRtf(objTDSMainRtf)
             ' The verification page is the last file; with 3 annexures it is 4.rtf.
             objTDSMainRtf.SaveRtf(Application.StartupPath + "\TDS_Report\Report_26Q_Return\" & FileCount1 + 1 & ".rtf")
-            RemoveNilbkmk(objTDSReport)
+            RemoveNilbkmk(objTDSMainRtf)
             objTDSMainRtf.SaveRtf(Application.StartupPath + "\TDS_Report\Report_26Q_Return\" & FileCount1 + 1 & ".rtf")
 
 
@@ -924,11 +924,10 @@ Partial Module Mdl_ReportViewer
                     End If
 
                     Dim fileEntries As String() = Directory.GetFiles(Application.StartupPath + "\TDS_Report\Report_26Q_Return")
-                    ' Pages are merged in last-write-time order, not by name, so the order in
-                    ' which the files were saved above is the page order: 0.rtf, then one file per
-                    ' challan, then the verification page. Sorting by name would put 10.rtf before
-                    ' 2.rtf.
-                    Merge(fileEntries.OrderBy(Function(d) New IO.FileInfo(d).LastWriteTime).ToArray(), objresult)
+                    ' Pages are merged in the numeric order of their file names, so the page
+                    ' order is 0.rtf, then one file per challan, then the verification page.
+                    ' Sorting by plain name would put 10.rtf before 2.rtf.
+                    Merge(fileEntries.OrderBy(Function(d) Val(Path.GetFileNameWithoutExtension(d))).ToArray(), objresult)
 
                     FinishWaiting()
                     ' Opens the merged file with the program associated with .rtf.

@@ -247,6 +247,7 @@ Partial Module Mdl_ReportViewer
             objUnCheck.LoadRtfFile(Application.StartupPath & "\UnCheck.rtf")
             objPgBrk.LoadRtfFile(Application.StartupPath + "\PgBreak.rtf")
         Catch ex As Exception
+            FinishWaiting()
             MessageBox.Show("Please put the templates in the target folder.")
             Exit Sub
         End Try
@@ -265,13 +266,13 @@ Partial Module Mdl_ReportViewer
                 End If
 
                 ' The template is copied and then loaded from the copy, so the file under Reports
-                ' is never written. If the copy or load fails, the tree stays empty and no
-                ' bookmarks on this page get filled.
+                ' is never written. If the copy or load fails, the report ends with an error
+                ' message.
                 strPrefil = Application.StartupPath + "\RTFReporting\TDS Main 26Q.rtf"
                 File.Copy(Application.StartupPath + "\Reports\26Q\TDS Main 26Q.rtf", strPrefil, True)
                 objSchvi.LoadRtfFile(strPrefil)
             Catch ex As Exception
-
+                Throw
             End Try
 
             For Each bkmkst In objSchvi.RootNode.SelectNodes("bkmkstart")
@@ -493,7 +494,7 @@ Partial Module Mdl_ReportViewer
             AppendSchedule(objtoppg, objSchTT)
             AddPageBreak(objtoppg)
 
-            ' Page 0 must be written first so it is earliest in the write-time merge order.
+            ' Page 0 is numbered first, so it opens the merged report.
             objtoppg.SaveRtf(Application.StartupPath + "\TDS_Report\Report_26Q_Return\" + "0" + ".rtf")
 
             Dim filearray1 As New ArrayList
@@ -951,7 +952,7 @@ Partial Module Mdl_ReportViewer
             ' The verification page takes the next number after the last challan file and is
             ' written last.
             objSchFinal.SaveRtf(Application.StartupPath & "\TDS_Report\Report_26Q_Return\" + CStr(filecount + 1) & ".rtf")
-            RemoveNilbkmk(objtoppg)
+            RemoveNilbkmk(objSchFinal)
             objSchFinal.SaveRtf(Application.StartupPath & "\TDS_Report\Report_26Q_Return\" + CStr(filecount + 1) & ".rtf")
             Try
                 If Not Directory.Exists(Application.StartupPath & "\TDS_Report") Then
@@ -973,12 +974,11 @@ Partial Module Mdl_ReportViewer
                     Dim unauthoriseinput1() As String = Directory.GetFiles(Application.StartupPath & "\TDS_Report\Report_26Q_Return")
 
 
-                    ' Files are merged in last-write order, not by name. Pages 0.rtf, 1.rtf …
-                    ' 10.rtf keep the order they were written in, whereas a name sort would put
-                    ' 10.rtf before 2.rtf. Nothing may rewrite these files between saving and
-                    ' merging. GetFiles does not recurse, so files in the DeducteeFiles subfolder
-                    ' are not part of this merge.
-                    Merge(unauthoriseinput1.OrderBy(Function(d) New FileInfo(d).LastWriteTime).ToArray, PrtPath)
+                    ' Files are merged in the numeric order of their names: pages 0.rtf, 1.rtf …
+                    ' 10.rtf, whereas a plain name sort would put 10.rtf before 2.rtf. GetFiles
+                    ' does not recurse, so files in the DeducteeFiles subfolder are not part of
+                    ' this merge.
+                    Merge(unauthoriseinput1.OrderBy(Function(d) Val(Path.GetFileNameWithoutExtension(d))).ToArray, PrtPath)
                     Obj_Frm_ExcelUtility.Label7.Visible = False
 
                     ' The destination folder is only set when a challan was split. The merged
