@@ -484,7 +484,6 @@ Partial Module mdlregistrationcheck
             dt_List.Columns.Add("Pincode")
             dt_List.Columns.Add("TANNo")
             dt_List.Columns.Add("PANNo")
-            dt_List.Columns.Add("State")
             client = New HttpClient
             client.BaseAddress = New Uri(str_Url)
             ' Add an Accept header for JSON format.
@@ -497,7 +496,7 @@ Partial Module mdlregistrationcheck
                 Dim json = responseMessage.Content.ReadAsStringAsync().Result
                 Dim SubscriptionList As List(Of Companymaster) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of Companymaster))(json)
                 For Each row As Companymaster In SubscriptionList
-                    dt_List.Rows.Add(row.CompanyName, row.CompanyCode, row.CompanyType, row.Company_Flat_Door, row.Company_Building, row.Company_PostOffice, row.Company_SubDivi, row.Pincode, row.Company_TANNo, row.Comapny_PAN, row.Company_State)
+                    dt_List.Rows.Add(row.CompanyName, row.CompanyCode, row.CompanyType, row.Company_Flat_Door, row.Company_Building, row.Company_PostOffice, row.Company_SubDivi, row.Company_Town_City, row.Company_State, row.Pincode, row.Company_TANNo, row.Comapny_PAN)
 
                 Next
                 Return dt_List
