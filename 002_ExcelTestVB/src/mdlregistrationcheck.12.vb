@@ -47,30 +47,31 @@ Partial Module mdlregistrationcheck
             challanListDT.Columns.Add("UpdateTime")
             challanListDT.Columns.Add("SecCode")
             challanListDT.Columns.Add("UnconsumedAmt")
-            ' client is replaced on every call, so it always holds the instance from the most
-            ' recent request.
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim response As HttpResponseMessage = client.GetAsync(String.Format("Home/GetDowloadedChallanDTUnconsumed?tanno={0}&finYear={1}&todaydate={2}", tanno, finYear, todaydate)).Result
-            If response.IsSuccessStatusCode Then
+            ' Each call uses its own client, which is released when the call ends.
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Using response As HttpResponseMessage = client.GetAsync(String.Format("Home/GetDowloadedChallanDTUnconsumed?tanno={0}&finYear={1}&todaydate={2}", tanno, finYear, todaydate)).Result
+                    If response.IsSuccessStatusCode Then
 
-                Dim data = response.Content.ReadAsStringAsync().Result
-                ' A body of "null" gives Nothing here, so the For Each throws and the method
-                ' returns Nothing. An empty JSON array gives a table with all columns and no rows.
-                Dim AuthorizationTokenList = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(data)
+                        Dim data = response.Content.ReadAsStringAsync().Result
+                        ' A body of "null" gives Nothing here, so the For Each throws and the method
+                        ' returns Nothing. An empty JSON array gives a table with all columns and no rows.
+                        Dim AuthorizationTokenList = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(data)
 
-                For Each DwdCallanList As DowloadedChallanDto In AuthorizationTokenList
-                    ' The argument order must match the column order added above, because Rows.Add
-                    ' fills columns by position. A new column needs its value at the same index
-                    ' here.
-                    challanListDT.Rows.Add(DwdCallanList.Serial_No, DwdCallanList.TAN_No, DwdCallanList.Financial_Year, DwdCallanList.CIN, DwdCallanList.BankReference_Number, DwdCallanList.Payment_Date, DwdCallanList.Tender_Date, DwdCallanList.Bank_Name, DwdCallanList.BSR_Code, DwdCallanList.Challan_Number, DwdCallanList.Amount, DwdCallanList.CreateDate, DwdCallanList.UpdateDate, DwdCallanList.CreateTime, DwdCallanList.UpdateTime, DwdCallanList.SecCode, DwdCallanList.Unconsumed_Amount)
-                Next
-                Return challanListDT
-            Else
-                Return Nothing
-            End If
+                        For Each DwdCallanList As DowloadedChallanDto In AuthorizationTokenList
+                            ' The argument order must match the column order added above, because Rows.Add
+                            ' fills columns by position. A new column needs its value at the same index
+                            ' here.
+                            challanListDT.Rows.Add(DwdCallanList.Serial_No, DwdCallanList.TAN_No, DwdCallanList.Financial_Year, DwdCallanList.CIN, DwdCallanList.BankReference_Number, DwdCallanList.Payment_Date, DwdCallanList.Tender_Date, DwdCallanList.Bank_Name, DwdCallanList.BSR_Code, DwdCallanList.Challan_Number, DwdCallanList.Amount, DwdCallanList.CreateDate, DwdCallanList.UpdateDate, DwdCallanList.CreateTime, DwdCallanList.UpdateTime, DwdCallanList.SecCode, DwdCallanList.Unconsumed_Amount)
+                        Next
+                        Return challanListDT
+                    Else
+                        Return Nothing
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
 
         End Try
@@ -103,24 +104,26 @@ Partial Module mdlregistrationcheck
             challanListDT.Columns.Add("SecCode")
             challanListDT.Columns.Add("UnconsumedAmt")
 
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            ' String.Format writes the Boolean as "True" or "False" in the query string.
-            Dim response As HttpResponseMessage = client.GetAsync(String.Format("Home/GetDowloadedChallanListData?tanno={0}&Finyear={1}&dtpfrom={2}&dtpTo={3}&PremUnconsumedAmt={4}", Tan_no, Finyear, dtpfrom, dtpTo, PremUnconsumedAmt)).Result
-            If response.IsSuccessStatusCode Then
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                ' String.Format writes the Boolean as "True" or "False" in the query string.
+                Using response As HttpResponseMessage = client.GetAsync(String.Format("Home/GetDowloadedChallanListData?tanno={0}&Finyear={1}&dtpfrom={2}&dtpTo={3}&PremUnconsumedAmt={4}", Tan_no, Finyear, dtpfrom, dtpTo, PremUnconsumedAmt)).Result
+                    If response.IsSuccessStatusCode Then
 
-                Dim data = response.Content.ReadAsStringAsync().Result
-                Dim AuthorizationTokenList = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(data)
+                        Dim data = response.Content.ReadAsStringAsync().Result
+                        Dim AuthorizationTokenList = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(data)
 
-                For Each DwdCallanList As DowloadedChallanDto In AuthorizationTokenList
-                    challanListDT.Rows.Add(DwdCallanList.Serial_No, DwdCallanList.TAN_No, DwdCallanList.Financial_Year, DwdCallanList.CIN, DwdCallanList.BankReference_Number, DwdCallanList.Payment_Date, DwdCallanList.Tender_Date, DwdCallanList.Bank_Name, DwdCallanList.BSR_Code, DwdCallanList.Challan_Number, DwdCallanList.Amount, DwdCallanList.CreateDate, DwdCallanList.UpdateDate, DwdCallanList.CreateTime, DwdCallanList.UpdateTime, DwdCallanList.SecCode, DwdCallanList.Unconsumed_Amount)
-                Next
-                Return challanListDT
-            Else
-                Return Nothing
-            End If
+                        For Each DwdCallanList As DowloadedChallanDto In AuthorizationTokenList
+                            challanListDT.Rows.Add(DwdCallanList.Serial_No, DwdCallanList.TAN_No, DwdCallanList.Financial_Year, DwdCallanList.CIN, DwdCallanList.BankReference_Number, DwdCallanList.Payment_Date, DwdCallanList.Tender_Date, DwdCallanList.Bank_Name, DwdCallanList.BSR_Code, DwdCallanList.Challan_Number, DwdCallanList.Amount, DwdCallanList.CreateDate, DwdCallanList.UpdateDate, DwdCallanList.CreateTime, DwdCallanList.UpdateTime, DwdCallanList.SecCode, DwdCallanList.Unconsumed_Amount)
+                        Next
+                        Return challanListDT
+                    Else
+                        Return Nothing
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
 
         End Try
@@ -133,21 +136,24 @@ Partial Module mdlregistrationcheck
     Public Async Function UpdateDowloadedChallanLisT(str_Url As String, userName As String, password As String, Tan_no As String, Finyear As String, updateList As List(Of ChallanUpdate)) As Task(Of Boolean)
         Try
 
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim stringPayload As String = JsonConvert.SerializeObject(updateList)
-            Dim httpContent As New StringContent(stringPayload, System.Text.Encoding.UTF8, "application/json")
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Dim stringPayload As String = JsonConvert.SerializeObject(updateList)
+                Using httpContent As New StringContent(stringPayload, System.Text.Encoding.UTF8, "application/json")
 
-            Dim response As HttpResponseMessage = Await client.PostAsync(String.Format("Home/UpdateDowloadedChallanLisTData?tanno={0}&Finyear={1}", Tan_no, Finyear), httpContent)
-            If response.IsSuccessStatusCode Then
+                    Using response As HttpResponseMessage = Await client.PostAsync(String.Format("Home/UpdateDowloadedChallanLisTData?tanno={0}&Finyear={1}", Tan_no, Finyear), httpContent)
+                        If response.IsSuccessStatusCode Then
 
-                Dim data = response.Content.ReadAsStringAsync().Result
-                Return True
-            Else
-                Return False
-            End If
+                            Dim data = response.Content.ReadAsStringAsync().Result
+                            Return True
+                        Else
+                            Return False
+                        End If
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
 
         End Try
@@ -226,17 +232,19 @@ Partial Module mdlregistrationcheck
 
         Dim MaxNo As Integer
         Try
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim response As HttpResponseMessage = client.GetAsync("Home/GetDowloadedChallanMaxNo").Result
-            ' AndAlso skips reading the body when the status is not a success.
-            If response.IsSuccessStatusCode AndAlso Integer.TryParse(response.Content.ReadAsStringAsync().Result, MaxNo) Then
-                Return MaxNo
-            Else
-                Return 0
-            End If
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Using response As HttpResponseMessage = client.GetAsync("Home/GetDowloadedChallanMaxNo").Result
+                    ' AndAlso skips reading the body when the status is not a success.
+                    If response.IsSuccessStatusCode AndAlso Integer.TryParse(response.Content.ReadAsStringAsync().Result, MaxNo) Then
+                        Return MaxNo
+                    Else
+                        Return 0
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
 
         End Try
