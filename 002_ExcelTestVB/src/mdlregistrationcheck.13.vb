@@ -35,31 +35,32 @@ Partial Module mdlregistrationcheck
             DowloadedDatatable.Columns.Add("UpdateTimeUnconsumed")
             DowloadedDatatable.Columns.Add("MajorHead")
 
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim response As HttpResponseMessage = client.GetAsync($"Home/GetDowloadedChallanAlldata?tanno={Tan_no}&Finyear={Finyear}").Result
-            If response.IsSuccessStatusCode Then
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Dim response As HttpResponseMessage = client.GetAsync($"Home/GetDowloadedChallanAlldata?tanno={Tan_no}&Finyear={Finyear}").Result
+                If response.IsSuccessStatusCode Then
 
-                Dim todos As List(Of DowloadedChallanDto) = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(response.Content.ReadAsStringAsync().Result)
-                For Each todo As DowloadedChallanDto In todos
-                    If UpdateDtUnconsumedval = True Then
-                        If todo.UpdateDtUnconsumed <> Date.MinValue Then
+                    Dim todos As List(Of DowloadedChallanDto) = JsonConvert.DeserializeObject(Of List(Of DowloadedChallanDto))(response.Content.ReadAsStringAsync().Result)
+                    For Each todo As DowloadedChallanDto In todos
+                        If UpdateDtUnconsumedval = True Then
+                            If todo.UpdateDtUnconsumed <> Date.MinValue Then
+                                DowloadedDatatable.Rows.Add(todo.Serial_No, todo.TAN_No, todo.Financial_Year, todo.CIN, todo.BankReference_Number, todo.Payment_Date, todo.Tender_Date, todo.Bank_Name, todo.BSR_Code, todo.Challan_Number, todo.Amount, todo.CreateDate, todo.UpdateDate, todo.CreateTime, todo.UpdateTime, todo.SecCode, todo.Unconsumed_Amount, todo.UpdateDtUnconsumed, todo.UpdateTimeUnconsumed, todo.MajorHead)
+                            End If
+                        Else
                             DowloadedDatatable.Rows.Add(todo.Serial_No, todo.TAN_No, todo.Financial_Year, todo.CIN, todo.BankReference_Number, todo.Payment_Date, todo.Tender_Date, todo.Bank_Name, todo.BSR_Code, todo.Challan_Number, todo.Amount, todo.CreateDate, todo.UpdateDate, todo.CreateTime, todo.UpdateTime, todo.SecCode, todo.Unconsumed_Amount, todo.UpdateDtUnconsumed, todo.UpdateTimeUnconsumed, todo.MajorHead)
                         End If
-                    Else
-                        DowloadedDatatable.Rows.Add(todo.Serial_No, todo.TAN_No, todo.Financial_Year, todo.CIN, todo.BankReference_Number, todo.Payment_Date, todo.Tender_Date, todo.Bank_Name, todo.BSR_Code, todo.Challan_Number, todo.Amount, todo.CreateDate, todo.UpdateDate, todo.CreateTime, todo.UpdateTime, todo.SecCode, todo.Unconsumed_Amount, todo.UpdateDtUnconsumed, todo.UpdateTimeUnconsumed, todo.MajorHead)
-                    End If
-                Next
-                Return DowloadedDatatable
-            Else
-                Return Nothing
-            End If
+                    Next
+                    Return DowloadedDatatable
+                Else
+                    Return Nothing
+                End If
+            End Using
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -71,25 +72,26 @@ Partial Module mdlregistrationcheck
             Tanregcheck.Columns.Add("TANNo")
 
 
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim response As HttpResponseMessage = client.GetAsync($"Home/GetCompanyListData").Result
-            If response.IsSuccessStatusCode Then
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Dim response As HttpResponseMessage = client.GetAsync($"Home/GetCompanyListData").Result
+                If response.IsSuccessStatusCode Then
 
-                Dim todos As List(Of Companymaster) = JsonConvert.DeserializeObject(Of List(Of Companymaster))(response.Content.ReadAsStringAsync().Result)
-                For Each todo As Companymaster In todos
-                    If todo.Company_TANNo = tanNo Then
-                        Tanregcheck.Rows.Add(todo.ITDPassword, todo.Company_TANNo)
-                    End If
-                Next
-                Return Tanregcheck
-            Else
-                Return Nothing
-            End If
+                    Dim todos As List(Of Companymaster) = JsonConvert.DeserializeObject(Of List(Of Companymaster))(response.Content.ReadAsStringAsync().Result)
+                    For Each todo As Companymaster In todos
+                        If todo.Company_TANNo = tanNo Then
+                            Tanregcheck.Rows.Add(todo.ITDPassword, todo.Company_TANNo)
+                        End If
+                    Next
+                    Return Tanregcheck
+                Else
+                    Return Nothing
+                End If
+            End Using
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -213,7 +215,7 @@ Partial Module mdlregistrationcheck
                 Return Nothing
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -221,23 +223,24 @@ Partial Module mdlregistrationcheck
         Dim responses As Integer
 
         Try
-            client = New HttpClient()
-            client.BaseAddress = New Uri(str_Url)
-            client.DefaultRequestHeaders.Accept.Clear()
-            client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-            Dim content = New System.Net.Http.FormUrlEncodedContent(New Dictionary(Of String, String) From
-            {
-            {"tanno", tanNo},
-            {"ITDPassword", ITDPassword}
-         })
-            Dim response As HttpResponseMessage = client.PostAsync("Home/UpdateITDPassword", content).Result
-            If response.IsSuccessStatusCode Then
+            Using client As New HttpClient()
+                client.BaseAddress = New Uri(str_Url)
+                client.DefaultRequestHeaders.Accept.Clear()
+                client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                Dim content = New System.Net.Http.FormUrlEncodedContent(New Dictionary(Of String, String) From
+                {
+                {"tanno", tanNo},
+                {"ITDPassword", ITDPassword}
+             })
+                Dim response As HttpResponseMessage = client.PostAsync("Home/UpdateITDPassword", content).Result
+                If response.IsSuccessStatusCode Then
 
-                responses = 1
-            Else
-                responses = 0
-            End If
-            Return responses
+                    responses = 1
+                Else
+                    responses = 0
+                End If
+                Return responses
+            End Using
         Catch ex As Exception
 
         End Try
