@@ -42,11 +42,11 @@ Public Class waitThreadSubPart
             frm.id = fid
             fobject.Add(frmobj)
             AddHandler frm.Disposed, AddressOf formDisposed
-            ' The new thread shows whichever entry is last in fobject, so the entry must be added
-            ' above before Start is called.
+            ' The new thread is handed the message together with this entry's wait window.
             Dim t = New Thread(New ParameterizedThreadStart(AddressOf showForm))
+            waitThreadSubPart.t.RemoveAll(Function(x) Not x.IsAlive)
             waitThreadSubPart.t.Add(t)
-            t.Start(message)
+            t.Start(New Object() {message, frm})
         Catch ex As Exception
 
         End Try
@@ -89,8 +89,9 @@ Public Class waitThreadSubPart
     Private Shared Sub formDisposed(Sender As Object, e As EventArgs)
         Try
             Dim pro() As Process = Process.GetProcessesByName(My.Application.Info.AssemblyName)
-            ' This acts only when exactly one process with this assembly name is running.
-            If pro.Length = 1 Then
+            ' This acts only when exactly one process with this assembly name is running and it has
+            ' a main window.
+            If pro.Length = 1 AndAlso pro(0).MainWindowHandle <> IntPtr.Zero Then
 
                 Dim id As Integer = If(pro(0).MainWindowHandle = 0, 1, 0)
 
@@ -141,8 +142,9 @@ Public Class waitThreadSubPart
             Dim meFormObject As formObject = Nothing
             If fobject.Count > 0 Then
                 If id = -1 Then
-                    For Each meFormObject In fobject
+                    For Each meFormObject In fobject.ToArray()
                         If meFormObject IsNot Nothing Then
+                            If meFormObject.meForm IsNot Nothing Then RemoveHandler meFormObject.meForm.Activated, AddressOf formActivated
                             If meFormObject.frmwait IsNot Nothing Then
                                 Try
                                     meFormObject.frmwait.TIMERON = False
@@ -158,6 +160,7 @@ Public Class waitThreadSubPart
                     Dim frmob As formObject = getForm(id)
                     If frmob IsNot Nothing Then
                         If frmob.meForm IsNot Nothing Then
+                            RemoveHandler frmob.meForm.Activated, AddressOf formActivated
                             frmob.meForm.WindowState = FormWindowState.Maximized
                             frmob.meForm.Visible = True
                         End If
@@ -179,16 +182,18 @@ Public Class waitThreadSubPart
     End Function
     Private Shared Sub showForm(ByVal msg As Object)
 
-        Dim mensaje As String = msg
+        Dim args As Object() = DirectCast(msg, Object())
+        Dim mensaje As String = args(0)
+        Dim frmwait As frmProcess = DirectCast(args(1), frmProcess)
         Try
             If mensaje IsNot Nothing Then
-                If fobject.Count > 0 Then
+                If frmwait IsNot Nothing Then
                     ' ShowDialog blocks this thread until the wait window closes, so the calls
                     ' after it run only once the window is gone.
-                    fobject(fobject.Count - 1).frmwait.ShowDialog(mensaje)
-                    fobject(fobject.Count - 1).frmwait.Refresh()
-                    fobject(fobject.Count - 1).frmwait.Invalidate()
-                    fobject(fobject.Count - 1).frmwait.Update()
+                    frmwait.ShowDialog(mensaje)
+                    frmwait.Refresh()
+                    frmwait.Invalidate()
+                    frmwait.Update()
                 End If
             End If
         Catch ex As Exception
