@@ -1209,8 +1209,6 @@ Public Class Frm_ChallanDetails
                             tDate = CDate(NullCheckString(dr1("Tender Date")).Trim).ToString("dd/MMM/yyyy")
                         End If
 
-                        SerialNumber = SerialNumber + 1
-
                         BankBranchCode1 = NullCheckString(dr1("brnNum")).Trim.Replace("'", "''")
                         bsr = Val(NullCheckString(dr1("BSR code")).Trim)
                         Challan = Val(NullCheckString(dr1("Challan Number")).Trim)

@@ -197,7 +197,6 @@ Partial Public Class Frm_ExcelUtility
 
                         End If
 
-                        challanMaxSerialno = challanMaxSerialno + 1
                         ReferenceNo = NullCheckString(rw("brnNum")).Trim()
                         BSRCode = Val(NullCheckString(rw("BSR code")).Trim())
 

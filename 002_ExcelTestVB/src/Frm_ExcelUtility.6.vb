@@ -157,7 +157,6 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             str_TenderDate = CDate(NullCheckString(DRow("Tender Date")).Trim()).ToString("dd/MMM/yyyy")
                         End If
-                        MaxNo = MaxNo + 1
                         Str_brnNum = NullCheckString(DRow("brnNum")).Trim()
                         BsrCode = Val(NullCheckString(DRow("BSR code")).Trim())
                         Str_ChlNo = Val(NullCheckString(DRow("Challan Number")).Trim())
