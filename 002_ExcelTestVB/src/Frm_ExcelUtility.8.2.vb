@@ -48,6 +48,7 @@ Partial Public Class Frm_ExcelUtility
             For iCnt As Integer = 1 To 5
                 sheetChallan.Cells.Item(4, iCnt).FillColor = Color.Red
             Next
+            workbook.EndUpdate()
             Exit Sub
         End If
 
@@ -225,7 +226,7 @@ Partial Public Class Frm_ExcelUtility
                                 Else
 
                                     sheetChallan.Cells.Item(j, i).FillColor = Color.Red
-                                    AddErrorInList("Challan Details", j + 1, sheet.Cells.Item(j, i).Value.ToString(), "Invalid Section.", sheetChallan.Cells.Item(j, i).GetReferenceA1(), "0")
+                                    AddErrorInList("Challan Details", j + 1, sheetChallan.Cells.Item(j, i).Value.ToString(), "Invalid Section.", sheetChallan.Cells.Item(j, i).GetReferenceA1(), "0")
 
                                 End If
                             End If
