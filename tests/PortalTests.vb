@@ -131,6 +131,25 @@ Public Class PortalTests
         End Using
     End Sub
 
+    ' Choosing "No" (no statement filed earlier) and then not confirming it puts the option back at
+    ' "Yes" and leaves the 27Q workbook's earlier receipt number in the cell that is read for it.
+    <Fact>
+    Public Sub NotConfirmingNoKeepsTheEarlierReceiptNumber()
+        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular27Q.xlsm", "27Q")
+        MdlMain.sheetDeductor.Cells(48, 1).SetValue("123456789012345")
+        Using answers As New Dialogs(), receipt As New FrmReceiptno()
+            answers.MessageAnswer = DialogResult.No
+            answers.Answer("FrmReceiptno", Sub(f)
+                                               DatabaseTests.Find(Of RadioButton)(f, "OptNo").PerformClick()
+                                               DatabaseTests.Find(Of Button)(f, "BtnProceed").PerformClick()
+                                               f.Close()
+                                           End Sub)
+            receipt.ShowDialog()
+        End Using
+        Assert.Equal({"Yes", "123456789012345"}, {47, 48}.Select(Function(r) MdlMain.sheetDeductor.Cells(r, 1).DisplayText))
+        main.Dispose()
+    End Sub
+
     ' frm_RegisterDSC asks the plug-in for the token list as it loads; without a token it says so.
     <Fact>
     Public Sub DscRegistrationSaysThereIsNoToken()

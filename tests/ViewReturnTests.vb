@@ -55,6 +55,19 @@ Public Class ViewReturnTests
         AssertHoldsTheWorkbook(rtf, 1)
     End Sub
 
+    ' A small payment whose tax at its rate rounds to nothing (50 at 1%), on which a TDS of 1 was
+    ' deducted and deposited, stays with its challan in the report.
+    <Fact>
+    Public Sub ASmallPaymentWithTaxDeductedStaysWithItsChallan()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        For Each c As Integer In {10, 13, 15}
+            MdlMain.sheet.Cells(2, c).SetValue(999)
+            MdlMain.sheet.Cells(3, c).SetValue(1)
+        Next
+        MdlMain.sheet.Cells(3, 5).SetValue(50)
+        AssertHoldsTheWorkbook(ViewReturn(main, "Report_26Q_Return.rtf"), 2)
+    End Sub
+
     ' Above 6000 deductees the 26Q report is written challan by challan into numbered pages under
     ' TDS_Report\Report_26Q_Return (0 the main page and the challans, then one per challan, then
     ' the verification) and merged. Here the sample's challan and first deductee are repeated:
