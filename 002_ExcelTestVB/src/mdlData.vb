@@ -441,17 +441,7 @@ Module mdlData
             ' Callers must check for Nothing before using the result.
             Return ds
         Catch ex As Exception
-            If (Glb_TDSType = "MULTIUSER") Then
-                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
-                    connmysql.Close()
-                End If
-                connmysql = Nothing
-            Else
-                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
-                    connoledb.Close()
-                End If
-                connoledb = Nothing
-            End If
+            CloseConnection()
             CreateLog(ex, "mdldata", "GetDataSet")
         End Try
 
@@ -505,25 +495,28 @@ Module mdlData
 
         Catch ex As Exception
             CheckTableExist = False
-            If (Glb_TDSType = "MULTIUSER") Then
-
-                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
-                    connmysql.Close()
-                End If
-                connmysql = Nothing
-
-            Else
-
-                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
-                    connoledb.Close()
-                End If
-                connoledb = Nothing
-            End If
+            CloseConnection()
             CreateLog(ex, "mdldata -Excel", "GetDataSet")
         End Try
 
 
     End Function
+
+    ' Closes the module's connection of the current mode, when one is open, and lets it go; the
+    ' Catch blocks call it so that a failed statement leaves no connection open.
+    Private Sub CloseConnection()
+        If (Glb_TDSType = "MULTIUSER") Then
+            If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
+                connmysql.Close()
+            End If
+            connmysql = Nothing
+        Else
+            If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
+                connoledb.Close()
+            End If
+            connoledb = Nothing
+        End If
+    End Sub
 
 
     'This function is for create database when we run TDS for the first time.
@@ -879,17 +872,7 @@ Module mdlData
             End If
             Return res
         Catch ex As Exception
-            If (Glb_TDSType = "MULTIUSER") Then
-                If connmysql IsNot Nothing AndAlso connmysql.State = ConnectionState.Open Then
-                    connmysql.Close()
-                End If
-                connmysql = Nothing
-            Else
-                If connoledb IsNot Nothing AndAlso connoledb.State = ConnectionState.Open Then
-                    connoledb.Close()
-                End If
-                connoledb = Nothing
-            End If
+            CloseConnection()
             ' On an exception the function returns False, the same value as a statement that
             ' touched no rows.
             CreateLog(ex, "mdldata", "GetDataSet")
