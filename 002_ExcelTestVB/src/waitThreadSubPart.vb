@@ -93,13 +93,11 @@ Public Class waitThreadSubPart
             ' a main window.
             If pro.Length = 1 AndAlso pro(0).MainWindowHandle <> IntPtr.Zero Then
 
-                Dim id As Integer = If(pro(0).MainWindowHandle = 0, 1, 0)
-
-                SetForegroundWindow(pro(id).MainWindowHandle)
+                SetForegroundWindow(pro(0).MainWindowHandle)
 
                 ' 8 is SW_SHOWNA, which shows the window in its current state without activating
                 ' it.
-                ShowWindow(pro(id).MainWindowHandle, 8)
+                ShowWindow(pro(0).MainWindowHandle, 8)
 
             End If
         Catch ex As Exception
