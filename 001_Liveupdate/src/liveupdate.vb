@@ -109,7 +109,7 @@ Here:
     End Sub
 
     Public Function GetCommandOutputNew(ByVal FileName As String, ByVal Parameters As String) As String
-        Dim strMac As String = String.Empty
+        Dim strLastOutputLine As String = String.Empty
         Try
 
             Dim strline As String = String.Empty
@@ -132,12 +132,12 @@ Here:
 
                 strline = s.ReadLine().Trim()
                 If strline.Length > 0 Then
-                    strMac = strline
+                    strLastOutputLine = strline
                 End If
             End While
 
-            If strMac.Trim.Length > 2 Then
-                strMac = strMac.Trim.Substring(0, 3)
+            If strLastOutputLine.Trim.Length > 2 Then
+                strLastOutputLine = strLastOutputLine.Trim.Substring(0, 3)
             Else
                 Dim werfaultProcList() As Process = Process.GetProcessesByName("WerFault")
                 For Each werfaultProc As Process In werfaultProcList
@@ -151,7 +151,7 @@ Here:
 
         Catch ex As Exception
         End Try
-        Return strMac
+        Return strLastOutputLine
     End Function
 
     Public Function GetFrameworkInstalled() As String
@@ -1771,11 +1771,11 @@ Download:
     End Sub
 
     Private Sub MoveProcToOther()
-        Dim xmldologin As New XmlDocument
+        Dim xmlProcedures As New XmlDocument
         Dim xmlother As New XmlDocument
         Try
-            xmldologin.Load(Application.StartupPath & "\config\Procedures.xml")
-            Dim xnodeCrePro As XmlNodeList = xmldologin.SelectNodes("CrePro/strSQL")
+            xmlProcedures.Load(Application.StartupPath & "\config\Procedures.xml")
+            Dim xnodeCrePro As XmlNodeList = xmlProcedures.SelectNodes("CrePro/strSQL")
             For Each xn As XmlNode In xnodeCrePro
                 xmlother.Load(Application.StartupPath & "\config\OtherProce.xml")
                 Dim xnodeCrePromulti As XmlNodeList = xmlother.SelectNodes("CrePro")
@@ -1942,7 +1942,7 @@ Download:
 
         End Try
     End Sub
-    Private Delegate Sub BarInvoker(ByVal KbCount As Integer)
+    Private Delegate Sub BarInvoker(ByVal byteCount As Integer)
 
     Private Sub liveupdate_GiveFeedback(ByVal sender As Object, ByVal e As System.Windows.Forms.GiveFeedbackEventArgs) Handles Me.GiveFeedback
 
