@@ -270,14 +270,12 @@ Here:
 
     Function ReadServerName() As String
 
-        Dim sxmlfile As String
         Dim sxmlDoc As New XmlDocument
         Try
             sxmlDoc.Load(Application.StartupPath & "\Config\Config.xml")
             Dim xNode As XmlNode
             xNode = sxmlDoc.GetElementsByTagName("ServerName").Item(0)
-            sxmlfile = xNode.InnerText
-            Return (sxmlfile)
+            Return xNode.InnerText
         Catch
             Return ("")
         End Try
@@ -340,7 +338,7 @@ Here:
                 If Uid <> "" And Pwd <> "" Then
                 Else
                 End If
-                WriteLog("proxy = " & proxy.ToString & vbCrLf & "port = " & port.ToString & vbCrLf & "Uid = " & Uid & vbCrLf & "Pwd = ****")
+                WriteLog("proxy = " & proxy & vbCrLf & "port = " & port.ToString & vbCrLf & "Uid = " & Uid & vbCrLf & "Pwd = ****")
                 proxyset.setProxy(proxy, port, Uid, Pwd)
             Else
                 proxyset.ResetProxy()
@@ -1013,7 +1011,7 @@ CompareVersions:
                     File.Copy(Application.StartupPath & "\Temp\WebeTDSExcel.xml", Application.StartupPath & "\Config\WebeTDSExcel.xml", True)
                 End If
             Catch ex As Exception
-                WriteLog("Copy XML File Exception = " & ex.Message.ToString)
+                WriteLog("Copy XML File Exception = " & ex.Message)
             End Try
         Else
             Try
@@ -1551,7 +1549,7 @@ Download:
             getproxySetting(Application.StartupPath, proxy, port, Uid, Pwd)
             Dim proxyset As New ProxyLAN
             If proxy.Length > 0 And port > 0 Then
-                WriteLog("proxy = " & proxy.ToString & vbCrLf & "port = " & port.ToString & vbCrLf & "Uid = " & Uid & vbCrLf & "Pwd = ****")
+                WriteLog("proxy = " & proxy & vbCrLf & "port = " & port.ToString & vbCrLf & "Uid = " & Uid & vbCrLf & "Pwd = ****")
                 proxyset.setProxy(proxy, port, Uid, Pwd)
             Else
                 proxyset.ResetProxy()
@@ -1611,9 +1609,9 @@ Download:
                     GoTo Download
                 End If
             End If
-            WriteLog(sUrl.ToString.Substring(sUrl.LastIndexOf("/") + 1).ToString & " Download Complete")
+            WriteLog(sUrl.Substring(sUrl.LastIndexOf("/") + 1) & " Download Complete")
         Catch ex As Exception
-            WriteLog(ex.Message.ToString & ":Download")
+            WriteLog(ex.Message & ":Download")
             Throw
         End Try
     End Sub
