@@ -335,9 +335,6 @@ Here:
             getproxySetting(Application.StartupPath, proxy, port, Uid, Pwd)
             Dim proxyset As New ProxyLAN
             If proxy.Length > 0 And port > 0 Then
-                If Uid <> "" And Pwd <> "" Then
-                Else
-                End If
                 WriteLog("proxy = " & proxy & vbCrLf & "port = " & port.ToString & vbCrLf & "Uid = " & Uid & vbCrLf & "Pwd = ****")
                 proxyset.setProxy(proxy, port, Uid, Pwd)
             Else
@@ -417,11 +414,9 @@ CompareVersions:
         End Try
 
         Dim sxmlfile As String
-        sxmlfile = String.Empty
         sxmlfile = Application.StartupPath & "\Config\WebeTDSExcel.xml"
 
         Dim sxmlfileserver As String
-        sxmlfileserver = String.Empty
         sxmlfileserver = Application.StartupPath & "\Temp\WebeTDSExcel.xml"
 
 
@@ -1738,7 +1733,6 @@ Download:
         For Each FlInfo In DtrInfo.GetFiles()
             If Path.GetExtension(FlInfo.Name) = ".xml" Then
             ElseIf FlInfo.Name = "RegExcelSheet.zip" Then
-                tmp = ""
                 tmp = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & "Regular Excel Update Ver." & RegularExcelVersion
                 If Not Directory.Exists(tmp) Then
                     Try
@@ -1750,7 +1744,6 @@ Download:
                 unpack(FlInfo.FullName, tmp)
                 MsgBox("Regular Excel sheet downloaded at " & tmp)
             ElseIf FlInfo.Name = "RevExcelSheet.zip" Then
-                tmp = ""
                 tmp = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & "Revise Excel Update Ver." & ReviseExcelVersion
                 If Not Directory.Exists(tmp) Then
                     Try
