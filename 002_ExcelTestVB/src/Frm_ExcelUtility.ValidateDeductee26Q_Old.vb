@@ -300,7 +300,7 @@ Partial Public Class Frm_ExcelUtility
                             ' repeats in the amount, date, rate, tax and deposit columns.
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -331,7 +331,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -355,7 +355,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -463,7 +463,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -492,7 +492,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -517,7 +517,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -540,7 +540,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -580,7 +580,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -644,7 +644,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else
@@ -669,7 +669,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If Strings.Left(sheet.Cells.Item(i, n).Formula.ToString(), 1) = "=" And (Not IsFormulaAlert) Then
                                 Dim res = MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" + CStr(i + 1) + ",Column no : " + CStr(n + 1) + ", Deductee name: " + Trim(sheet.Cells.Item(i, 4 + NewSectionColno).DisplayText) + " , PAN No : " + Trim(sheet.Cells.Item(i, 2 + NewSectionColno).DisplayText) + " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
-                                If res = "7" Then
+                                If res = DialogResult.No Then
                                     IsFormulaAlert = False
                                     Exit For
                                 Else

@@ -363,7 +363,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ", Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -396,7 +396,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -424,7 +424,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -451,7 +451,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -556,7 +556,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -602,7 +602,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -629,7 +629,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -655,7 +655,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -698,7 +698,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -768,7 +768,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -801,7 +801,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If
@@ -1166,7 +1166,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Strings.Left(ccv, 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
                                         ",Column no : " & (c + 1) & ",  Deductee name: " & Trim(sheet.Cells.Item(r, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, _
-                                        MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         remarkblank = False
                                         Exit For
                                     End If

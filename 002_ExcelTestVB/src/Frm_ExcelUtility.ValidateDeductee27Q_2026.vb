@@ -202,7 +202,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -225,7 +225,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -247,7 +247,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -265,7 +265,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -339,7 +339,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -372,7 +372,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -392,7 +392,7 @@ Partial Public Class Frm_ExcelUtility
                                 drow.Item("Surcharge") = DBNullTodecimal(sheet.Cells(i, j).DisplayText)
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -411,7 +411,7 @@ Partial Public Class Frm_ExcelUtility
                                 drow.Item("EducationCess") = DBNullTodecimal(sheet.Cells(i, j).DisplayText)
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -439,7 +439,7 @@ Partial Public Class Frm_ExcelUtility
                                 drow.Item("TotalTaxDeducted") = DBNullTodecimal(sheet.Cells(i, j).DisplayText)
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -483,7 +483,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -505,7 +505,7 @@ Partial Public Class Frm_ExcelUtility
                                 drow.Item("TotalTaxDeposited") = DBNullTodecimal(sheet.Cells(i, j).DisplayText)
                                 If Strings.Left(sheet.Cells(i, j).Formula.ToString(), 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
@@ -663,7 +663,7 @@ Partial Public Class Frm_ExcelUtility
                                 SValueFormula = sheet.Cells(i, j).Formula.ToString
                                 If Strings.Left(SValueFormula, 1) = "=" And IsExist = False Then
 
-                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                    If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & j + 1 & ", Deductee name: " & Trim(sheet.Cells(i, 6).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 4).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                         IsExist = False
                                         GoTo PassblankPAN
                                     End If
