@@ -887,7 +887,6 @@ Partial Public Class Frm_ExcelUtility
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Amount", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
-                                    'point 4-13 case 4
                                     If (DBNullToStr(sheet.Cells(i, 40).DisplayText) <> "") And (DBNullToStr(sheet.Cells(i, 41).DisplayText) <> "") And DBNullToStr(sheet.Cells(i, 0).DisplayText) = "194NF" Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Amount , Please fill amount either in column (AM) or (AN) for respective section", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -899,7 +898,7 @@ Partial Public Class Frm_ExcelUtility
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Amount can't be blank, Please fill amount either in column (AM) or (AN) for respective section", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
-                                    If (DBNullToStr(sheet.Cells(i, 40).DisplayText) <> "") And (DBNullToStr(sheet.Cells(i, 41).DisplayText) = "") And DBNullToStr(sheet.Cells(i, 0).DisplayText) = "194NF" AndAlso (DBNullTodouble(sheet.Cells(i, j).DisplayText) <> DBNullTodouble(sheet.Cells(i, 7).DisplayText)) Then  ' point 4-13
+                                    If (DBNullToStr(sheet.Cells(i, 40).DisplayText) <> "") And (DBNullToStr(sheet.Cells(i, 41).DisplayText) = "") And DBNullToStr(sheet.Cells(i, 0).DisplayText) = "194NF" AndAlso (DBNullTodouble(sheet.Cells(i, j).DisplayText) <> DBNullTodouble(sheet.Cells(i, 7).DisplayText)) Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Amount of cash withdrawal between 20 lakh upto 1 crore should be same to amount of payment/ credit", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
