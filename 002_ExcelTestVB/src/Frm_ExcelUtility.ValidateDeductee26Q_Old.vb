@@ -596,13 +596,13 @@ Partial Public Class Frm_ExcelUtility
                             ' reset to white, which clears red left from earlier runs. Otherwise a
                             ' zero rate with a positive total, or a positive rate with a zero
                             ' total, is listed.
-                            If Val(valueof) = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) = 0 Then
+                            If valueof = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) = 0 Then
                                 sheet.Cells.Item(i, n).FillColor = Color.White
                             Else
-                                If Val(BalamceDeposit) = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
+                                If BalamceDeposit = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total Amount of tax deducted", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
-                                ElseIf Val(BalamceDeposit) > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
+                                ElseIf BalamceDeposit > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total Amount of tax deducted", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                 Else
@@ -683,13 +683,13 @@ Partial Public Class Frm_ExcelUtility
                             ' Same tolerance rule as the total tax, but it uses Value_Rate
                             ' directly. With payment 10000 at rate 10 (valueof 999), a deposit of
                             ' 996 gives 997 < 999 and is listed; 998 passes.
-                            If Val(valueof) = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) = 0 Then
+                            If valueof = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) = 0 Then
                                 sheet.Cells.Item(i, n).FillColor = Color.White
                             Else
-                                If Val(Value_Rate) = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
+                                If Value_Rate = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total tax deposited", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
-                                ElseIf Val(Value_Rate) > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
+                                ElseIf Value_Rate > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total tax deposited", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                 Else
@@ -762,7 +762,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 End If
                                 ' If Lower Tax Deducted then Required for 194N section
-                                If DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) = 0 And Val(DBNullTodouble(sheet.Cells.Item(i, 18 + NewSectionColno).DisplayText)) = 0 And Trim(sheet.Cells.Item(i, 14 + NewSectionColno).DisplayText.ToString) = "" And ValueOfSectionCol = "194N" Then
+                                If DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(i, 18 + NewSectionColno).DisplayText) = 0 And Trim(sheet.Cells.Item(i, 14 + NewSectionColno).DisplayText.ToString) = "" And ValueOfSectionCol = "194N" Then
                                     If CurrentVal = "N" And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) < "01/09/2019" Then
                                         sheet.Cells.Item(i, n).FillColor = Color.Red
                                         AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
@@ -772,7 +772,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 End If
                                 ' If Lower Tax Deducted then Required for 194NF section
-                                If DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) = 0 And Val(DBNullTodouble(sheet.Cells.Item(i, 18 + NewSectionColno).DisplayText)) = 0 And Trim(sheet.Cells.Item(i, 14 + NewSectionColno).DisplayText.ToString) = "" And ValueOfSectionCol = "194NF" Then
+                                If DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(i, 18 + NewSectionColno).DisplayText) = 0 And Trim(sheet.Cells.Item(i, 14 + NewSectionColno).DisplayText.ToString) = "" And ValueOfSectionCol = "194NF" Then
                                     If CurrentVal = "M" And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) < "01/07/2020" Then
                                         sheet.Cells.Item(i, n).FillColor = Color.Red
                                         AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
@@ -821,7 +821,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' From AccYear 2020, 194NF with a positive rate must have no
                                     ' code at all.
                                     If AccYear >= 2020 Then
-                                        If ValueOfSectionCol = "194NF" And Val(Value_Rate) > 0 Then
+                                        If ValueOfSectionCol = "194NF" And Value_Rate > 0 Then
                                             If CurrentVal <> "" Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
@@ -832,32 +832,32 @@ Partial Public Class Frm_ExcelUtility
                                         ' band that matches. A 194JA row at rate 0 with its
                                         ' certificate filled skips the first branch and reaches
                                         ' the below-1.5 branch, which only needs some code.
-                                        If ValueOfSectionCol = "194JA" And Val(Value_Rate) = 0 And StrHigherRate = "" Then
+                                        If ValueOfSectionCol = "194JA" And Value_Rate = 0 And StrHigherRate = "" Then
                                             If Not (CurrentVal = "A" Or CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U" Or CurrentVal = "P") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
-                                        ElseIf (ValueOfSectionCol = "194LBA-A" Or ValueOfSectionCol = "194LBA-B") And Val(Value_Rate) < 7.5 Then
+                                        ElseIf (ValueOfSectionCol = "194LBA-A" Or ValueOfSectionCol = "194LBA-B") And Value_Rate < 7.5 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "E" Or CurrentVal = "U") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
-                                        ElseIf ValueOfSectionCol = "194JA" And Val(Value_Rate) < 1.5 Then
+                                        ElseIf ValueOfSectionCol = "194JA" And Value_Rate < 1.5 Then
                                             If (CurrentVal = "") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
-                                        ElseIf ValueOfSectionCol = "194JB" And Val(Value_Rate) = 0 Then
+                                        ElseIf ValueOfSectionCol = "194JB" And Value_Rate = 0 Then
                                             If Not (CurrentVal = "A" Or CurrentVal = "B" Or CurrentVal = "E" Or CurrentVal = "S" Or CurrentVal = "Y" Or CurrentVal = "U") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
-                                        ElseIf ValueOfSectionCol = "194JB" And Val(Value_Rate) < 7.5 Then
+                                        ElseIf ValueOfSectionCol = "194JB" And Value_Rate < 7.5 Then
                                             If (CurrentVal = "") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                             End If
-                                        ElseIf ValueOfSectionCol = "194JB" And Val(Value_Rate) >= 7.5 And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) >= "14/05/2020" And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) <= "31/03/2021" Then
+                                        ElseIf ValueOfSectionCol = "194JB" And Value_Rate >= 7.5 And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) >= "14/05/2020" And CDate(DBNullToStr(sheet.Cells.Item(i, 6 + NewSectionColno).DisplayText)) <= "31/03/2021" Then
                                             If CurrentVal <> "" AndAlso (CurrentVal <> "U" And CurrentVal <> "A" And CurrentVal <> "B" And CurrentVal <> "S") Then
                                                 sheet.Cells.Item(i, n).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
@@ -1152,7 +1152,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 ' When this column is filled, the rate must be at least 1.5 unless
                                 ' the code is M.
-                                If (sheet.Cells.Item(i, 22 + NewSectionColno).DisplayText <> "" And Val(DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText)) < 1.5) And sheet.Cells.Item(i, 0).DisplayText = "194NF" And CurrentVal <> "M" Then
+                                If (sheet.Cells.Item(i, 22 + NewSectionColno).DisplayText <> "" And DBNullTodouble(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText) < 1.5) And sheet.Cells.Item(i, 0).DisplayText = "194NF" And CurrentVal <> "M" Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Rate", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                 End If

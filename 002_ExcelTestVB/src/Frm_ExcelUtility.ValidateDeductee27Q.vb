@@ -243,7 +243,7 @@ Partial Public Class Frm_ExcelUtility
                                 If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                     sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
 
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Section.", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Section.", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 Else
 
                                     CheckSectionDeductee27Q(r, c)
@@ -265,7 +265,7 @@ Partial Public Class Frm_ExcelUtility
                                     Dim isValid As Boolean = GetNewSection2025_Form27Q(r, sheet.Cells.Item(r, 0).DisplayText)
                                     If (isValid = False) Then
                                         sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid " & sheet.Cells.Item(0, c).DisplayText.ToString(), CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid " & sheet.Cells.Item(0, c).DisplayText.ToString(), sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
 
                                     ' The PAN is upper-cased on reading because the PAN column
@@ -327,14 +327,14 @@ Partial Public Class Frm_ExcelUtility
 
                                 If Len(UCase(sheet.Cells.Item(r, c).DisplayText)) > 10 Then
                                     sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN - PAN is more than 10 digit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN - PAN is more than 10 digit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
 
                                 ' IsValidPAN receives the upper-cased text, so a lower-case
                                 ' PAN is judged in the form it is saved in just below.
                                 If IsValidPAN(UCase(DBNullToStr(sheet.Cells.Item(r, c).DisplayText))) = False Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
 
                                 ' The PAN is stored back as trimmed upper case. The reason and
@@ -349,7 +349,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' characters is reported, and a blank value passes.
                                 If DBNullToStr(sheet.Cells.Item(r, c).DisplayText).Length > 10 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN Ref", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid PAN Ref", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                             Case 4 + NewSectionColno
                                 ' The deductee name must not be blank. Its formula check is
@@ -358,7 +358,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' name and PAN, and is then painted red and listed.
                                 If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Name", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Name", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
                                     If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & r + 1 & _
@@ -370,7 +370,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Name, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Name, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                             Case 5 + NewSectionColno
                                 ' For the payment amount, a blank cell is reported here.
@@ -378,7 +378,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' a second time.
                                 If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 ' Only non-negative amounts are added to dlDeducteeTotal. A
                                 ' negative amount is left out of the total, and since its Val
@@ -388,7 +388,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If Val(DBNullToStr(sheet.Cells.Item(r, c).DisplayText)) = 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 ' This formula check runs after the amount tests, so one
                                 ' formula cell can carry both a zero-amount entry and a
@@ -404,7 +404,7 @@ Partial Public Class Frm_ExcelUtility
                                     remarkblank = True
 
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit , Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount of payment/ credit , Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                             Case (6 + NewSectionColno)
@@ -414,11 +414,11 @@ Partial Public Class Frm_ExcelUtility
                                 ' cannot read ends the whole run through the Catch block.
                                 If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 ElseIf IsValidDate(DBNullToStr(sheet.Cells.Item(r, c).DisplayText)) = False Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                                 If Strings.Left(sheet.Cells.Item(r, c).Formula.ToString(), 1) = "=" And remarkblank = False Then
@@ -431,7 +431,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which amount paid / credited, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -514,7 +514,7 @@ Partial Public Class Frm_ExcelUtility
                                         If Not (rateval <> "" And DedResStatus <> "" And Dedcountry <> "" And Trim(AdminName) <> "") Then
                                             If DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) < 20 Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         End If
                                     End If
@@ -526,7 +526,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' held before this run rewrote it.
                                 If Val(DBNullToStr(sheet.Cells.Item(r, c).DisplayText)) = 0 And Val(sheet.Cells.Item(r, 15 + NewSectionColno).DisplayText.ToString()) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                                 ' From AccYear 2021, sections outside the listed exceptions
@@ -544,7 +544,7 @@ Partial Public Class Frm_ExcelUtility
                                         If (IsDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) AndAlso CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And Remtx.ToUpper() = "J") Then
                                             If Val(sheet.Cells.Item(r, c).DisplayText.Trim()) < higherrate Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Higher deduction rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Higher deduction rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
 
                                         End If
@@ -563,7 +563,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -575,7 +575,7 @@ Partial Public Class Frm_ExcelUtility
                                 CurrentVal = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
                                 If Trim(CurrentVal) <> "Y" And Trim(CurrentVal) <> "N" Then
                                     sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Grossing up Indicator", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Grossing up Indicator", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                             Case 10 + NewSectionColno
                                 ' TDS column. CheckAmount runs first, and the value is then
@@ -594,7 +594,7 @@ Partial Public Class Frm_ExcelUtility
                                     If Len(sheet.Cells.Item(r, c).Value.ToString()) - 2 > InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                         TotalError = TotalError + 1
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).Value.ToString(), "Invalid TDS,allowed only 2 decimal", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).Value.ToString(), "Invalid TDS,allowed only 2 decimal", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
                                 End If
                                 ' For TDS the formula check follows the decimal test, which
@@ -609,7 +609,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TDS, Formula is not allowed ", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TDS, Formula is not allowed ", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                             Case 11 + NewSectionColno
@@ -620,7 +620,7 @@ Partial Public Class Frm_ExcelUtility
                                 If InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) > 0 Then
                                     If Len(sheet.Cells.Item(r, c).DisplayText.ToString()) - 2 > InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Surcharge", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Surcharge", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
                                 End If
 
@@ -636,7 +636,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Surcharge, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Surcharge, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                             Case 12 + NewSectionColno
@@ -647,7 +647,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' checks.
                                     If Len(sheet.Cells.Item(r, c).DisplayText.ToString()) - 2 > InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Education Cess", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Education Cess", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
                                 End If
                                 dtDeductee("EducationCess") = DBNullTodecimal(sheet.Cells.Item(r, c).DisplayText)
@@ -662,7 +662,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Education Cess, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Education Cess, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -684,13 +684,13 @@ Partial Public Class Frm_ExcelUtility
                                 checkDedAmtValidation(r, c)
                                 If Val(DBNullToStr(sheet.Cells.Item(r, c).DisplayText)) = 0 And Val(sheet.Cells.Item(r, 10).DisplayText.ToString()) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 If InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) > 0 Then
                                     If Len(sheet.Cells.Item(r, c).Value.ToString()) - 2 > InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) Then
                                         TotalError = TotalError + 1
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).Value.ToString(), "Invalid Total Amount of tax deducted,allowed only 2 decimal", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).Value.ToString(), "Invalid Total Amount of tax deducted,allowed only 2 decimal", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
                                 End If
@@ -705,7 +705,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted, Formula is not allowed ", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted, Formula is not allowed ", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                                 ' The lower bound for tax is the rate applied to the payment
@@ -720,18 +720,18 @@ Partial Public Class Frm_ExcelUtility
                                 Dim tdsbasedrate As Double = Val(sheet.Cells.Item(r, (5 + NewSectionColno)).DisplayText)
                                 Dim tdsamtval As Double = 0
                                 tdsamtval = Math.Round(tdsbasedrate * trate / 100, 0) - 1
-                                If Val(trate) = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
+                                If trate = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
-                                ElseIf Val(trate) > 0 And Val(sheet.Cells.Item(r, c).DisplayText) = 0 Then
+                                ElseIf trate > 0 And Val(sheet.Cells.Item(r, c).DisplayText) = 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 ElseIf Val(sheet.Cells.Item(r, c).DisplayText) < tdsamtval Then
 
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -751,7 +751,7 @@ Partial Public Class Frm_ExcelUtility
                                 If Val(sheet.Cells.Item(r, (10 + NewSectionColno)).DisplayText.ToString()) > 0 And Val(sheet.Cells.Item(r, c).DisplayText.ToString()) = 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
                                     TotalError = TotalError + 1
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 ElseIf Val(sheet.Cells.Item(r, c).DisplayText.ToString()) = 0 Then
                                     sheet.Cells.Item(r, c).SetValue("")
@@ -775,7 +775,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which tax deducted, Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Date on which tax deducted, Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -794,7 +794,7 @@ Partial Public Class Frm_ExcelUtility
                                 If InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) > 0 Then
                                     If Len(sheet.Cells.Item(r, c).DisplayText.ToString()) - 2 > InStr(sheet.Cells.Item(r, c).DisplayText.ToString(), ".", CompareMethod.Binary) Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total tax deposited", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total tax deposited", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
                                 End If
                                 dtDeductee("TotalTaxDeposited") = DBNullTodecimal(sheet.Cells.Item(r, c).DisplayText)
@@ -808,7 +808,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     remarkblank = True
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total tax deposited. Formula is not allowed ", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total tax deposited. Formula is not allowed ", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
                                 Dim trates As Double = Val(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)
@@ -819,15 +819,15 @@ Partial Public Class Frm_ExcelUtility
                                 ' deducted-total message text, so only the A1 reference tells
                                 ' them apart.
                                 totaltdsval = Math.Round(tds_baserate * trates / 100, 0) - 1
-                                If Val(trates) = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
+                                If trates = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
-                                ElseIf Val(trates) > 0 And Val(sheet.Cells.Item(r, c).DisplayText) = 0 Then
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
+                                ElseIf trates > 0 And Val(sheet.Cells.Item(r, c).DisplayText) = 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 ElseIf Val(sheet.Cells.Item(r, c).DisplayText) < totaltdsval Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -850,7 +850,7 @@ Partial Public Class Frm_ExcelUtility
                                 SetZeroForNillChallan(r, c)
                                 If IsChallanNoAvailable(r, c) = False Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 ' A serial is also required when the recomputed total tax (13
                                 ' + offset) is positive and when the rate is positive. Each of
@@ -858,12 +858,12 @@ Partial Public Class Frm_ExcelUtility
                                 ' to three times.
                                 If Val(sheet.Cells.Item(r, 13 + NewSectionColno).DisplayText) > 0 And DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
 
                                 If Val(DBNullToStr(sheet.Cells.Item(r, c).DisplayText)) = 0 And Val(sheet.Cells.Item(r, 8 + NewSectionColno).DisplayText.ToString()) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Challan Serial No. (as per Challan detail)", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                 End If
                                 ' Val of the serial is stored in the String column ChallanNo,
                                 ' so 05 and 5 are stored alike.
@@ -904,7 +904,7 @@ Partial Public Class Frm_ExcelUtility
 
                                             Else
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             End If
                                         End If
@@ -913,42 +913,42 @@ Partial Public Class Frm_ExcelUtility
                                         If CurrentVal = "A" Or CurrentVal = "C" Then
                                             If Not ({"1004", "1039", "1040", "1041", "1042", "1043", "1044", "1045", "1046", "1047", "1048", "1049", "1050", "1051", "1052", "1053", "1054", "1055", "1056", "1057", "1058", "1060", "1062", "1063", "1064", "1065", "1066", "1067"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "G" Then
                                             If Not ({"1057"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "H" Then
                                             If Not ({"1056"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "I" Then
                                             If Not ({"1055"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "N" Then
                                             If Not ({"1064", "1065"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "O" Then
                                             If strrNew <> "1046" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "Y" Then
                                             If Not ({"1004", "1058", "1059", "1062", "1063", "1066", "1067"}.Contains(strrNew)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "Z" Then
                                             If strrNew <> "1057" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
 
                                         Else
@@ -962,7 +962,7 @@ Partial Public Class Frm_ExcelUtility
                                                 If pantype.Trim() <> "B" Then
                                                     sheet.Cells.Item(r, (19 + NewSectionColno)).FillColor = Color.Red
 
-                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -976,15 +976,15 @@ Partial Public Class Frm_ExcelUtility
                                     ' offset is blank. Then reason N is wrong for payments
                                     ' before 01/09/2019 and required for payments on or after
                                     ' that date.
-                                    If (DBNullTodouble(sheet.Cells.Item(r, (10 + NewSectionColno)).DisplayText) = 0 And Val(DBNullTodouble(sheet.Cells.Item(r, (20 + NewSectionColno)).DisplayText)) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
+                                    If (DBNullTodouble(sheet.Cells.Item(r, (10 + NewSectionColno)).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(r, (20 + NewSectionColno)).DisplayText) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
                                         If ndtype = "194N" Then
                                             If CurrentVal = "N" And CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) < CDate("01/09/2019") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             ElseIf (CurrentVal = "" Or CurrentVal <> "N") And CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/09/2019") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
 
                                         End If
@@ -1000,22 +1000,22 @@ Partial Public Class Frm_ExcelUtility
                                         If ndtype = "194LBA-A" And Val(ct) < 3.75 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf ndtype = "194LBA-B" And Val(ct) < 7.5 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf ndtype = "194LBA-C" And Val(ct) < 22.5 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf ndtype = "196D(1A)" And Val(ct) < 10 Then
                                             If Not (CurrentVal = "H" Or CurrentVal = "A") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         End If
                                     End If
@@ -1029,10 +1029,10 @@ Partial Public Class Frm_ExcelUtility
                                         If ndtype = "196D" Then
                                             If (CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/04/2021") And CurrentVal.ToUpper() <> "B" And CurrentVal.ToUpper() <> "I" And amt = 0 And sheet.Cells.Item(r, 21 + NewSectionColno).DisplayText.Trim() = "") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             ElseIf (CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/04/2021") And CurrentVal.ToUpper() <> "A" And amt > 0 And amt < 20 And sheet.Cells.Item(r, 21 + NewSectionColno).DisplayText.Trim() = "") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             End If
                                         End If
@@ -1041,15 +1041,15 @@ Partial Public Class Frm_ExcelUtility
                                     ' the 01/07/2020 boundary. It applies when the rate, the
                                     ' challan serial (18 + offset) and column 16 + offset are
                                     ' all empty or zero.
-                                    If (DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText) = 0 And Val(DBNullTodouble(sheet.Cells.Item(r, (18 + NewSectionColno)).DisplayText)) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
+                                    If (DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(r, (18 + NewSectionColno)).DisplayText) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
                                         If ndtype = "194NF" Then
                                             If CurrentVal = "M" And CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) < CDate("01/07/2020") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             ElseIf (CurrentVal = "" Or CurrentVal <> "M") And CDate(DBNullToStr(sheet.Cells.Item(r, 6).DisplayText)) >= CDate("01/07/2020") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
 
                                         End If
@@ -1073,7 +1073,7 @@ Partial Public Class Frm_ExcelUtility
 
                                                 Else
                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -1083,7 +1083,7 @@ Partial Public Class Frm_ExcelUtility
                                             If CurrentVal <> "" Then
                                                 If CurrentVal <> "A" And CurrentVal <> "B" And CurrentVal <> "D" And CurrentVal <> "G" Then
                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -1104,7 +1104,7 @@ Partial Public Class Frm_ExcelUtility
 
                                                 Else
                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -1114,7 +1114,7 @@ Partial Public Class Frm_ExcelUtility
                                             If CurrentVal <> "" Then
                                                 If CurrentVal <> "A" And CurrentVal <> "B" And CurrentVal <> "D" And CurrentVal <> "G" And CurrentVal <> "M" And CurrentVal <> "N" And CurrentVal <> "O" And CurrentVal <> "I" And CurrentVal <> "H" And CurrentVal <> "J" Then
                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -1137,14 +1137,14 @@ Partial Public Class Frm_ExcelUtility
                                                 validval = CheckNewTDSRate26Q(sheet.Cells.Item(r, 0).DisplayText.ToString(), sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText.ToString())
                                                 If (validval = False And CurrentVal = "") Then
                                                     sheet.Cells.Item(r, (19 + NewSectionColno)).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             Else
                                                 validval = CheckNewTDSRate26QBefore14May20(sheet.Cells.Item(r, 0).DisplayText.ToString(), sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText.ToString())
                                                 If (validval = False And CurrentVal = "" And sheet.Cells.Item(r, (19 + NewSectionColno)).DisplayText.ToString().Trim() = "") Then
                                                     sheet.Cells.Item(r, (19 + NewSectionColno)).FillColor = Color.Red
-                                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                 End If
                                             End If
@@ -1173,7 +1173,7 @@ Partial Public Class Frm_ExcelUtility
                                     remarkblank = True
 
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Formula value , Formula is not allowed", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                    AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Formula value , Formula is not allowed", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                 End If
 
@@ -1187,7 +1187,7 @@ Partial Public Class Frm_ExcelUtility
                                     If UCase(DBNullToStr(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText)) = "A" Then
                                         If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
                                             sheet.Cells.Item(r, c).FillColor = Color.Red
-                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Certificate Number", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Certificate Number", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                         End If
                                     ElseIf UCase(DBNullToStr(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText)) = "B" And DBNullToStr(sheet.Cells.Item(r, 14 + NewSectionColno).DisplayText) <> "" Then
@@ -1203,7 +1203,7 @@ Partial Public Class Frm_ExcelUtility
                                                 ' bad certificates shows one box per row during the
                                                 ' run.
                                                 MsgBox("Certificate No. of Form 15G/15H (Strings.Format -Alphabet G or H & 9 digits. e.g. for " & vbCrLf & "15G : G000000001 & for 15H : H000000001)" & vbCrLf & "(Leave blank till allotted by Income Tax Dept)")
-                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Certificate Number", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Certificate Number", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         End If
                                     End If
@@ -1221,7 +1221,7 @@ Partial Public Class Frm_ExcelUtility
                                         If DBNullToStr(sheet.Cells.Item(r, c).DisplayText).Trim() <> "A" And DBNullToStr(sheet.Cells.Item(r, c).DisplayText).Trim() <> "B" Then
 
                                             sheet.Cells.Item(r, c).FillColor = Color.Red
-                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TDS rate of ITD/DTAA", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TDS rate of ITD/DTAA", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                         End If
                                     End If
                                 ElseIf c = 22 + NewSectionColno Then
@@ -1255,10 +1255,10 @@ Partial Public Class Frm_ExcelUtility
                                         ' only the exact text False is reported. CInt on
                                         ' column 2 expects a number; any other value raises an
                                         ' exception that ends the run through the Catch block.
-                                        If {CInt("1040"), CInt("1041"), CInt("1042"), CInt("1043"), CInt("1044"), CInt("1045"), CInt("1046"), CInt("1048"), CInt("1049"), CInt("1050"), CInt("1051"), CInt("1052"), CInt("1053"), CInt("1054"), CInt("1055"), CInt("1056"), CInt("1057")}.Contains(CInt(sheet.Cells.Item(r, 2).Value.ToString())) Then
+                                        If {1040, 1041, 1042, 1043, 1044, 1045, 1046, 1048, 1049, 1050, 1051, 1052, 1053, 1054, 1055, 1056, 1057}.Contains(CInt(sheet.Cells.Item(r, 2).Value.ToString())) Then
                                             If CheckSectionRemittnce(CInt(sheet.Cells.Item(r, 2).Value.ToString()), strfwp2) = "False" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         End If
                                     End If
@@ -1272,7 +1272,7 @@ Partial Public Class Frm_ExcelUtility
 
                                             ElseIf strfwp2 = "" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             End If
                                         End If
@@ -1281,7 +1281,7 @@ Partial Public Class Frm_ExcelUtility
                                         If Trim(strfwp2) = UCase("SHORT TERM CAPITAL GAINS U/S 111A") Then
                                             If CDbl(AccYear) < 2019 Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                             End If
                                         End If
@@ -1307,7 +1307,7 @@ Partial Public Class Frm_ExcelUtility
                                                         ' reported from AccYear 2016.
                                                         If CDbl(AccYear) >= 2016 And Val(DBNullToStr(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 20 Then
                                                             sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                         End If
 
                                                     ElseIf Trim(strfwp2) = UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") Or Trim(strfwp2) = UCase("LONG TERM CAPITAL GAINS") Or Trim(strfwp2) = UCase("SHORT TERM CAPITAL GAINS") Or Trim(strfwp2) = UCase("INTEREST PAYMENT") Or Trim(strfwp2) = "ROYALTY" Or Trim(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or Trim(strfwp2).ToUpper = "DIVIDEND" Or Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") Or Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
@@ -1323,7 +1323,7 @@ Partial Public Class Frm_ExcelUtility
                                                                     sheet.Cells.Item(r, c).FillColor = Color.White
                                                                 Else
                                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                                 End If
                                                             Else
                                                                 ' For natures other than OTHER INCOME, with a rate
@@ -1332,7 +1332,7 @@ Partial Public Class Frm_ExcelUtility
                                                                 ' offset) is blank.
                                                                 If Trim(strfwp) = "" Or DBNullToStr(sheet.Cells.Item(r, (34 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (35 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (36 + NewSectionColno)).DisplayText) = "" Then
                                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                                    AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                                 End If
                                                             End If
                                                         End If
@@ -1347,7 +1347,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' the cell keeps the white fill from the reset above.
                                     If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" Then
 
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Country", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Country", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
 
@@ -1382,7 +1382,7 @@ Partial Public Class Frm_ExcelUtility
                                                         sheet.Cells.Item(r, (29 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (30 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (31 + NewSectionColno)).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Addresss", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Deductee Addresss", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, (25 + NewSectionColno)).FillColor = Color.White
                                                         sheet.Cells.Item(r, (26 + NewSectionColno)).FillColor = Color.White
@@ -1419,7 +1419,7 @@ Partial Public Class Frm_ExcelUtility
                                                 If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
@@ -1427,7 +1427,7 @@ Partial Public Class Frm_ExcelUtility
                                                 ElseIf Trim(strfwp2) <> "DIVIDEND" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
@@ -1456,7 +1456,7 @@ Partial Public Class Frm_ExcelUtility
                                                 If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
@@ -1464,7 +1464,7 @@ Partial Public Class Frm_ExcelUtility
                                                 ElseIf Trim(strfwp2) <> "DIVIDEND" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
@@ -1491,7 +1491,7 @@ Partial Public Class Frm_ExcelUtility
                                                 If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
@@ -1499,7 +1499,7 @@ Partial Public Class Frm_ExcelUtility
                                                 ElseIf Trim(strfwp2) <> "DIVIDEND" Then
                                                     If strFBTIN = "" Or strfwp = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
@@ -1514,13 +1514,13 @@ Partial Public Class Frm_ExcelUtility
                                     ' row with 500000 paid needs 500000 here.
                                     If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194N" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
                                     If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194N" Then
                                         If DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) <> DBNullTodouble(sheet.Cells.Item(r, 5 + NewSectionColno).DisplayText) Then
                                             sheet.Cells.Item(r, c).FillColor = Color.Red
-                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawal in excess of 1 crore should be same to amount of payment/ credit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawal in excess of 1 crore should be same to amount of payment/ credit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                         End If
                                     End If
                                 ElseIf c = 38 + NewSectionColno Then
@@ -1530,12 +1530,12 @@ Partial Public Class Frm_ExcelUtility
                                     CurrentVal = UCase(DBNullToStr(sheet.Cells.Item(r, (19 + NewSectionColno)).DisplayText))
                                     If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
                                     If (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "") And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount , Please fill amount either in column (AM) or (AN) for respective section", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount , Please fill amount either in column (AM) or (AN) for respective section", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     ElseIf (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) = "" And DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "") And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.White
@@ -1544,7 +1544,7 @@ Partial Public Class Frm_ExcelUtility
                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                     ElseIf DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount can't be blank, Please fill amount either in column (AM) or (AN) for respective section", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount can't be blank, Please fill amount either in column (AM) or (AN) for respective section", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
                                     ' When column 38 is the filled one, it must equal the
@@ -1553,11 +1553,11 @@ Partial Public Class Frm_ExcelUtility
                                     ' reported.
                                     If (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) = "") And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" And DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) <> DBNullTodouble(sheet.Cells.Item(r, 5 + NewSectionColno).DisplayText) Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawal between 20 lakh upto 1 crore should be same to amount of payment/ credit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawal between 20 lakh upto 1 crore should be same to amount of payment/ credit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
-                                    If (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) <> "" And Val(DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 1.5) And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" And CurrentVal <> "M" Then
+                                    If (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) <> "" And DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText) < 1.5) And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" And CurrentVal <> "M" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
 
@@ -1567,12 +1567,12 @@ Partial Public Class Frm_ExcelUtility
                                     CurrentVal = UCase(DBNullToStr(sheet.Cells.Item(r, (19 + NewSectionColno)).DisplayText))
                                     If DBNullToStr(sheet.Cells.Item(r, c).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
                                     If ((DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "")) And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount , Please fill amount either in column (AO) or (AP) for respective section", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount , Please fill amount either in column (AO) or (AP) for respective section", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     ElseIf (DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) = "" And DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "") And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.White
@@ -1582,7 +1582,7 @@ Partial Public Class Frm_ExcelUtility
 
                                     ElseIf DBNullToStr(sheet.Cells.Item(r, c).DisplayText) = "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount can't be blank, Please fill amount either in column (AO) or (AP) for respective section", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Amount can't be blank, Please fill amount either in column (AO) or (AP) for respective section", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
 
@@ -1591,16 +1591,16 @@ Partial Public Class Frm_ExcelUtility
                                     If DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "" And DBNullToStr(sheet.Cells.Item(r, (38 + NewSectionColno)).DisplayText) = "" And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" Then
                                         If DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) <> DBNullTodouble(sheet.Cells.Item(r, 5 + NewSectionColno).DisplayText) Then
                                             sheet.Cells.Item(r, c).FillColor = Color.Red
-                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawa in excess of  1 crore should be same to amount of payment/ credit", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                            AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Amount of cash withdrawa in excess of  1 crore should be same to amount of payment/ credit", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                         End If
 
                                     End If
                                     ' With column 39 filled, a rate under 3.75 is reported
                                     ' unless the reason is M. Rate 2 with a blank reason
                                     ' fails; rate 2 with M passes.
-                                    If DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "" And Val(DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 3.75 And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" And CurrentVal <> "M" Then
+                                    If DBNullToStr(sheet.Cells.Item(r, (39 + NewSectionColno)).DisplayText) <> "" And DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText) < 3.75 And DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "194NF" And CurrentVal <> "M" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
                                     End If
 
@@ -1612,7 +1612,7 @@ Partial Public Class Frm_ExcelUtility
                                     If sheet.Cells.Item(r, c).DisplayText = "" Then
                                         sheet.Cells.Item(r, c).FillColor = Color.Red
 
-                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Whether deductee opting out of taxation regime u/s 115BAC (1A)", CStr(sheet.Cells.Item(r, c).GetReferenceA1), "0")
+                                        AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Whether deductee opting out of taxation regime u/s 115BAC (1A)", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                     End If
                                 End If
 

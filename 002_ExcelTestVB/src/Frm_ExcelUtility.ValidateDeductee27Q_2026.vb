@@ -330,7 +330,7 @@ Partial Public Class Frm_ExcelUtility
                                     If HTR < 5 Then
                                         HTR = 5
                                     End If
-                                    If (CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText)) >= CDate("01/07/2021") And CurrentValue.ToUpper = "J" And CDbl(Val(sheet.Cells(i, j).DisplayText.Trim())) < HTR) Then
+                                    If (CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText)) >= CDate("01/07/2021") And CurrentValue.ToUpper = "J" And Val(sheet.Cells(i, j).DisplayText.Trim()) < HTR) Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Higher deduction rate", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
 
@@ -451,10 +451,10 @@ Partial Public Class Frm_ExcelUtility
                                 Dim DOP As Double = Val(sheet.Cells(i, 7).DisplayText)
                                 Dim Error28 As Double = 0
                                 Error28 = (Round(DOP * RAM / 100, 0)) - 1
-                                If Val(RAM) = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
+                                If RAM = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf Val(RAM) > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
+                                ElseIf RAM > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 ElseIf (Val(sheet.Cells(i, j).DisplayText) < Error28) Then
@@ -517,10 +517,10 @@ Partial Public Class Frm_ExcelUtility
                                 Dim DOP1 As Double = Val(sheet.Cells(i, 7).DisplayText)
                                 Dim Error29 As Double = 0
                                 Error29 = (Round(DOP1 * RAM1 / 100, 0)) - 1
-                                If Val(RAM1) = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
+                                If RAM1 = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf Val(RAM1) > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
+                                ElseIf RAM1 > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 ElseIf (Val(sheet.Cells(i, j).DisplayText) < Error29) Then
@@ -560,7 +560,7 @@ Partial Public Class Frm_ExcelUtility
                                 If i >= 5 Then
                                     sheet.Cells(i, j).FillColor = Color.White
                                 End If
-                                If (DBNullTodouble(sheet.Cells(i, 12).DisplayText) = 0) And ((Val(DBNullTodouble(sheet.Cells(i, 22).DisplayText))) = 0) And (Trim(sheet.Cells(i, 18).DisplayText.ToString()) = "") And SectionID = "194N" Then
+                                If (DBNullTodouble(sheet.Cells(i, 12).DisplayText) = 0) And ((DBNullTodouble(sheet.Cells(i, 22).DisplayText)) = 0) And (Trim(sheet.Cells(i, 18).DisplayText.ToString()) = "") And SectionID = "194N" Then
                                     If CurrentVal = "N" And CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText)) < CDate("01/09/2019") Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -603,7 +603,7 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 End If
 
-                                If (DBNullTodouble(sheet.Cells(i, 10).DisplayText) = 0) And ((Val(DBNullTodouble(sheet.Cells(i, 20).DisplayText))) = 0) And (Trim(sheet.Cells(i, 16).DisplayText.ToString()) = "") And SectionID = "194NF" Then
+                                If (DBNullTodouble(sheet.Cells(i, 10).DisplayText) = 0) And ((DBNullTodouble(sheet.Cells(i, 20).DisplayText)) = 0) And (Trim(sheet.Cells(i, 16).DisplayText.ToString()) = "") And SectionID = "194NF" Then
                                     If CurrentVal = "M" And CDate(DBNullToStr(sheet.Cells(i, 8).DisplayText)) < CDate("01/07/2020") Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -762,7 +762,7 @@ Partial Public Class Frm_ExcelUtility
                                         End If
                                     End If
                                 ElseIf j = 26 Then
-                                    If CStr(DBNullToStr(sheet.Cells(i, j).DisplayText)) = "" Then
+                                    If DBNullToStr(sheet.Cells(i, j).DisplayText) = "" Then
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Country", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
                                 ElseIf j = 33 Then
@@ -903,7 +903,7 @@ Partial Public Class Frm_ExcelUtility
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Amount of cash withdrawal between 20 lakh upto 1 crore should be same to amount of payment/ credit", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
 
-                                    If (DBNullToStr(sheet.Cells(i, 40).DisplayText) <> "" And Val(DBNullTodouble(sheet.Cells(i, 10).DisplayText)) < 1.5 And DBNullToStr(sheet.Cells(i, 0).DisplayText) = "194NF" And CurrentVal <> "M") Then
+                                    If (DBNullToStr(sheet.Cells(i, 40).DisplayText) <> "" And DBNullTodouble(sheet.Cells(i, 10).DisplayText) < 1.5 And DBNullToStr(sheet.Cells(i, 0).DisplayText) = "194NF" And CurrentVal <> "M") Then
                                         sheet.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Rate", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                     End If
