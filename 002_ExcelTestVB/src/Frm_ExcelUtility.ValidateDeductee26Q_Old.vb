@@ -1062,9 +1062,6 @@ Partial Public Class Frm_ExcelUtility
                             If n = 20 + NewSectionColno Then
                                 CurrentVal = ""
                                 CurrentVal = UCase(sheet.Cells.Item(i, n).DisplayText)
-                                If i = 98 Then
-                                    MaxFinancialYearDt = ""
-                                End If
 
                                 ' From AccYear 2020, a blank certificate is listed for 194JA below
                                 ' rate 1.5 unless the reason code is E or S, and for 194JB below

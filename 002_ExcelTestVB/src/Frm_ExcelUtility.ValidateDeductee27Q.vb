@@ -1240,10 +1240,6 @@ Partial Public Class Frm_ExcelUtility
                                     strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (30 + NewSectionColno)).DisplayText))
                                     Dim strLC As String = UCase(DBNullToStr(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText))
                                     Dim strTmp As String = ""
-                                    strTmp = ""
-                                    If r = 5 Then
-                                        strfwp2 = ""
-                                    End If
                                     ' strfwp2 holds the remittance text as typed. Most
                                     ' comparisons below trim it but do not upper-case it, so
                                     ' they match only text already typed in upper case.

@@ -702,9 +702,6 @@ Partial Public Class Frm_ExcelUtility
                                     PANS = UCase(DBNullToStr(sheet.Cells(i, 21).DisplayText))
 
 
-                                    If i = 5 Then
-                                        RemStatus = ""
-                                    End If
                                     If AccYear > 2012 Then
                                         RemStatus = DBNullToStr(sheet.Cells(i, j).DisplayText)
                                         PANS = DBNullToStr(sheet.Cells(i, 4).DisplayText)
