@@ -30,11 +30,11 @@ Partial Public Class Frm_ExcelUtility
     Private Sub ValidateDeductee27Q()
         ' Reset on every run; nothing else in this method reads or changes it.
         tmpExptDeducteeSrNo = 0
-        ' strfwp and strfwp2 are filled while the remittance column is checked. They are read
+        ' strDeducteeAddress and strRemittanceValue are filled while the remittance column is checked. They are read
         ' again by later columns of the same row (address, email, contact, TIN), so they carry
         ' state across columns rather than serving as per-cell scratch values.
-        Dim strfwp As String = ""
-        Dim strfwp2 As String = ""
+        Dim strDeducteeAddress As String = ""
+        Dim strRemittanceValue As String = ""
         ' strEndDate is declared outside the row loop. Once any row with a tax-deduction date
         ' sets it to 31 March of the year after AccYear, it stays set for every later row of
         ' the run.
@@ -270,14 +270,14 @@ Partial Public Class Frm_ExcelUtility
 
                                     ' The PAN is upper-cased on reading because the PAN column
                                     ' itself is normalised only later in the pass.
-                                    Dim Remtx As String = UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText))
+                                    Dim strPAN As String = UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText))
                                     Dim rstatus As String
                                     ' For the three PAN placeholder values the status is fixed
                                     ' at 10 and written only into a blank status cell, so a
                                     ' typed status is kept. For a real PAN, CheckPartyStatus
                                     ' gets the row, the status column and the PAN. Its result
                                     ' replaces the cell unless it is Invalid or empty.
-                                    If Remtx = "PANNOTAVBL" Or Remtx = "PANAPPLIED" Or Remtx = "PANINVALID" Then
+                                    If strPAN = "PANNOTAVBL" Or strPAN = "PANAPPLIED" Or strPAN = "PANINVALID" Then
 
                                         rstatus = "10"
                                         If DBNullToStr(sheet.Cells.Item(r, 1 + NewSectionColno).DisplayText).Trim() = "" Then
@@ -285,7 +285,7 @@ Partial Public Class Frm_ExcelUtility
                                         End If
 
                                     Else
-                                        rstatus = CheckPartyStatus(r, 3, Remtx)
+                                        rstatus = CheckPartyStatus(r, 3, strPAN)
                                         If rstatus <> "Invalid" And rstatus <> "" Then
                                             sheet.Cells.Item(r, 1 + NewSectionColno).Value = rstatus
 
@@ -298,9 +298,9 @@ Partial Public Class Frm_ExcelUtility
                                     ' to column 1, where the old layout keeps the status.
                                     ' Earlier years use CheckDeducteeCode instead.
                                     If CDbl(AccYear) >= 2023 Then
-                                        Dim Remtx As String = UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText))
+                                        Dim strPAN As String = UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText))
                                         Dim rstatus As String
-                                        If Remtx = "PANNOTAVBL" Or Remtx = "PANAPPLIED" Or Remtx = "PANINVALID" Then
+                                        If strPAN = "PANNOTAVBL" Or strPAN = "PANAPPLIED" Or strPAN = "PANINVALID" Then
 
                                             rstatus = "10"
                                             If DBNullToStr(sheet.Cells.Item(r, c).DisplayText).Trim() = "" Then
@@ -308,7 +308,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         Else
-                                            rstatus = CheckPartyStatus(r, c, Remtx)
+                                            rstatus = CheckPartyStatus(r, c, strPAN)
                                             If rstatus <> "Invalid" And rstatus <> "" Then
                                                 sheet.Cells.Item(r, c).Value = rstatus
 
@@ -480,25 +480,25 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             Case 8 + NewSectionColno
                                 sheet.Cells.Item(r, c).FillColor = Color.White
-                                ' Rate column. Remtx here holds the reason for lower or higher
+                                ' Rate column. strReasonCode here holds the reason for lower or higher
                                 ' deduction (column 19 + offset), not a PAN. SecCode is the
                                 ' section already normalised by the first column.
-                                Dim Remtx As String = UCase(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText)
+                                Dim strReasonCode As String = UCase(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText)
                                 Dim SecCode As String = DBNullToStr(sheet.Cells.Item(r, 0).DisplayText)
                                 Dim nattStr As String = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
-                                ' rateval, DedResStatus and Dedcountry read columns 22, 34 and
-                                ' 35 (plus offset), AdminName this row's address, 25 to 30. When
+                                ' strRemittance, strEmail and strContactNo read columns 22, 34 and
+                                ' 35 (plus offset), strAddressText this row's address, 25 to 30. When
                                 ' all four are filled, the placeholder-PAN rule below does not
                                 ' demand the minimum rate.
-                                Dim rateval As String = DBNullToStr(sheet.Cells.Item(r, 22 + NewSectionColno).DisplayText)
-                                Dim DedResStatus = DBNullToStr(sheet.Cells.Item(r, 34 + NewSectionColno).DisplayText)
-                                Dim Dedcountry = DBNullToStr(sheet.Cells.Item(r, 35 + NewSectionColno).DisplayText)
-                                Dim AdminName As String = ""
-                                AdminName = Trim(DBNullToStr(sheet.Cells.Item(r, 25 + NewSectionColno).DisplayText)) & " " & DBNullToStr(sheet.Cells.Item(r, 26 + NewSectionColno).DisplayText).ToUpper
-                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 27 + NewSectionColno).DisplayText))
-                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 28 + NewSectionColno).DisplayText))
-                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 29 + NewSectionColno).DisplayText))
-                                AdminName = Trim(AdminName) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 30 + NewSectionColno).DisplayText))
+                                Dim strRemittance As String = DBNullToStr(sheet.Cells.Item(r, 22 + NewSectionColno).DisplayText)
+                                Dim strEmail = DBNullToStr(sheet.Cells.Item(r, 34 + NewSectionColno).DisplayText)
+                                Dim strContactNo = DBNullToStr(sheet.Cells.Item(r, 35 + NewSectionColno).DisplayText)
+                                Dim strAddressText As String = ""
+                                strAddressText = Trim(DBNullToStr(sheet.Cells.Item(r, 25 + NewSectionColno).DisplayText)) & " " & DBNullToStr(sheet.Cells.Item(r, 26 + NewSectionColno).DisplayText).ToUpper
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 27 + NewSectionColno).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 28 + NewSectionColno).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 29 + NewSectionColno).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, 30 + NewSectionColno).DisplayText))
 
                                 ' CheckRateAmount runs on every row first. The tests after it
                                 ' add rules tied to the PAN, the deposited total and the
@@ -511,7 +511,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' 35 blank is reported; rate 18 with all four filled is not.
                                 If CDbl(AccYear) > 2009 Then
                                     If UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANNOTAVBL" Or UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANINVALID" Or UCase(DBNullToStr(sheet.Cells.Item(r, 2 + NewSectionColno).DisplayText)) = "PANAPPLIED" Then
-                                        If Not (rateval <> "" And DedResStatus <> "" And Dedcountry <> "" And Trim(AdminName) <> "") Then
+                                        If Not (strRemittance <> "" And strEmail <> "" And strContactNo <> "" And Trim(strAddressText) <> "") Then
                                             If DBNullTodouble(sheet.Cells.Item(r, c).DisplayText) < 20 Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -541,7 +541,7 @@ Partial Public Class Frm_ExcelUtility
                                         If higherrate < 5 Then
                                             higherrate = 5
                                         End If
-                                        If (IsDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) AndAlso CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And Remtx.ToUpper() = "J") Then
+                                        If (IsDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) AndAlso CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And strReasonCode.ToUpper() = "J") Then
                                             If Val(sheet.Cells.Item(r, c).DisplayText.Trim()) < higherrate Then
                                                 sheet.Cells.Item(r, c).FillColor = System.Drawing.Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Higher deduction rate", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -717,9 +717,9 @@ Partial Public Class Frm_ExcelUtility
                                 ' with a positive rate, is reported before the bound is
                                 ' tested.
                                 Dim trate As Double = Val(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)
-                                Dim tdsbasedrate As Double = Val(sheet.Cells.Item(r, (5 + NewSectionColno)).DisplayText)
+                                Dim dPaymentAmount As Double = Val(sheet.Cells.Item(r, (5 + NewSectionColno)).DisplayText)
                                 Dim tdsamtval As Double = 0
-                                tdsamtval = Math.Round(tdsbasedrate * trate / 100, 0) - 1
+                                tdsamtval = Math.Round(dPaymentAmount * trate / 100, 0) - 1
                                 If trate = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
                                     AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -812,13 +812,13 @@ Partial Public Class Frm_ExcelUtility
 
                                 End If
                                 Dim trates As Double = Val(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)
-                                Dim tds_baserate As Double = Val(sheet.Cells.Item(r, (5 + NewSectionColno)).DisplayText)
+                                Dim dPaymentAmount As Double = Val(sheet.Cells.Item(r, (5 + NewSectionColno)).DisplayText)
                                 Dim totaltdsval As Double = 0
                                 ' The same rate-times-amount bound used for the deducted total
                                 ' is applied to the deposited total. Its entries carry the
                                 ' deducted-total message text, so only the A1 reference tells
                                 ' them apart.
-                                totaltdsval = Math.Round(tds_baserate * trates / 100, 0) - 1
+                                totaltdsval = Math.Round(dPaymentAmount * trates / 100, 0) - 1
                                 If trates = 0 And Val(sheet.Cells.Item(r, c).DisplayText) > 0 Then
                                     sheet.Cells.Item(r, c).FillColor = Color.Red
                                     AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -877,9 +877,9 @@ Partial Public Class Frm_ExcelUtility
                                 ' of B lifts the missing-reason error.
                                 Dim pantype As String = sheet.Cells.Item(r, 23).DisplayText
 
-                                ' ndtype is the section, which the first column has already
+                                ' strSection is the section, which the first column has already
                                 ' trimmed and upper-cased.
-                                Dim ndtype As String = DBNullToStr(sheet.Cells.Item(r, 0).DisplayText).Trim().ToUpper
+                                Dim strSection As String = DBNullToStr(sheet.Cells.Item(r, 0).DisplayText).Trim().ToUpper
                                 PanRef = DBNullToStr(sheet.Cells.Item(r, (2 + NewSectionColno)).DisplayText)
                                 ' CurrentVal is captured before any default is written. When a
                                 ' blank reason is filled with C below, the remaining tests in
@@ -888,10 +888,10 @@ Partial Public Class Frm_ExcelUtility
 
                                 If CDbl(AccYear) >= 2026 Then
 
-                                    Dim strrNew As String = ""
+                                    Dim strNewActCode As String = ""
                                     ' In the 2026 layout, the code in column 2 decides which
                                     ' reason letters a real PAN may use.
-                                    strrNew = sheet.Cells.Item(r, 2).DisplayText
+                                    strNewActCode = sheet.Cells.Item(r, 2).DisplayText
 
                                     ' For a PAN placeholder the reason must be C: a blank is
                                     ' filled with C, and any other letter is reported.
@@ -911,42 +911,42 @@ Partial Public Class Frm_ExcelUtility
                                     Else
 
                                         If CurrentVal = "A" Or CurrentVal = "C" Then
-                                            If Not ({"1004", "1039", "1040", "1041", "1042", "1043", "1044", "1045", "1046", "1047", "1048", "1049", "1050", "1051", "1052", "1053", "1054", "1055", "1056", "1057", "1058", "1060", "1062", "1063", "1064", "1065", "1066", "1067"}.Contains(strrNew)) Then
+                                            If Not ({"1004", "1039", "1040", "1041", "1042", "1043", "1044", "1045", "1046", "1047", "1048", "1049", "1050", "1051", "1052", "1053", "1054", "1055", "1056", "1057", "1058", "1060", "1062", "1063", "1064", "1065", "1066", "1067"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "G" Then
-                                            If Not ({"1057"}.Contains(strrNew)) Then
+                                            If Not ({"1057"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "H" Then
-                                            If Not ({"1056"}.Contains(strrNew)) Then
+                                            If Not ({"1056"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "I" Then
-                                            If Not ({"1055"}.Contains(strrNew)) Then
+                                            If Not ({"1055"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "N" Then
-                                            If Not ({"1064", "1065"}.Contains(strrNew)) Then
+                                            If Not ({"1064", "1065"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "O" Then
-                                            If strrNew <> "1046" Then
+                                            If strNewActCode <> "1046" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "Y" Then
-                                            If Not ({"1004", "1058", "1059", "1062", "1063", "1066", "1067"}.Contains(strrNew)) Then
+                                            If Not ({"1004", "1058", "1059", "1062", "1063", "1066", "1067"}.Contains(strNewActCode)) Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
                                         ElseIf CurrentVal = "Z" Then
-                                            If strrNew <> "1057" Then
+                                            If strNewActCode <> "1057" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
@@ -977,7 +977,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' before 01/09/2019 and required for payments on or after
                                     ' that date.
                                     If (DBNullTodouble(sheet.Cells.Item(r, (10 + NewSectionColno)).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(r, (20 + NewSectionColno)).DisplayText) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
-                                        If ndtype = "194N" Then
+                                        If strSection = "194N" Then
                                             If CurrentVal = "N" And CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) < CDate("01/09/2019") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -997,22 +997,22 @@ Partial Public Class Frm_ExcelUtility
                                     ' under 10 needs H or A. For example, ct 5 on 194LBA-B
                                     ' with a blank reason is reported.
                                     If CDbl(AccYear) >= 2020 Then
-                                        If ndtype = "194LBA-A" And Val(ct) < 3.75 Then
+                                        If strSection = "194LBA-A" And Val(ct) < 3.75 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
-                                        ElseIf ndtype = "194LBA-B" And Val(ct) < 7.5 Then
+                                        ElseIf strSection = "194LBA-B" And Val(ct) < 7.5 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
-                                        ElseIf ndtype = "194LBA-C" And Val(ct) < 22.5 Then
+                                        ElseIf strSection = "194LBA-C" And Val(ct) < 22.5 Then
                                             If Not (CurrentVal = "O" Or CurrentVal = "A" Or CurrentVal = "G" Or CurrentVal = "Z") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
-                                        ElseIf ndtype = "196D(1A)" And Val(ct) < 10 Then
+                                        ElseIf strSection = "196D(1A)" And Val(ct) < 10 Then
                                             If Not (CurrentVal = "H" Or CurrentVal = "A") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -1026,7 +1026,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' reported.
                                     If CDbl(AccYear) >= 2021 Then
                                         Dim amt As Double = Val(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText.Trim())
-                                        If ndtype = "196D" Then
+                                        If strSection = "196D" Then
                                             If (CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) >= CDate("01/04/2021") And CurrentVal.ToUpper() <> "B" And CurrentVal.ToUpper() <> "I" And amt = 0 And sheet.Cells.Item(r, 21 + NewSectionColno).DisplayText.Trim() = "") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -1042,7 +1042,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' challan serial (18 + offset) and column 16 + offset are
                                     ' all empty or zero.
                                     If (DBNullTodouble(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText) = 0 And DBNullTodouble(sheet.Cells.Item(r, (18 + NewSectionColno)).DisplayText) = 0 And Trim(sheet.Cells.Item(r, (16 + NewSectionColno)).DisplayText.ToString()) = "") Then
-                                        If ndtype = "194NF" Then
+                                        If strSection = "194NF" Then
                                             If CurrentVal = "M" And CDate(DBNullToStr(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText)) < CDate("01/07/2020") Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, r + 1, sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Reason for Lower / Higher Deduction", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -1131,7 +1131,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' A rate the table rejects with no reason given turns the
                                     ' reason cell red.
                                     If (sheet.Cells.Item(r, (14 + NewSectionColno)).DisplayText.ToString() <> "") Then
-                                        If ndtype <> "194NF" Then
+                                        If strSection <> "194NF" Then
                                             Dim validval As Boolean = True
                                             If CDate(DBNullToStr(sheet.Cells.Item(r, 14 + NewSectionColno).DisplayText)) >= CDate("14/05/2020") And CDate(DBNullToStr(sheet.Cells.Item(r, 14 + NewSectionColno).DisplayText)) < CDate("01/04/2021") Then
                                                 validval = CheckNewTDSRate26Q(sheet.Cells.Item(r, 0).DisplayText.ToString(), sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText.ToString())
@@ -1226,24 +1226,24 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 ElseIf c = 22 + NewSectionColno Then
 
-                                    ' Nature of remittance. strfwp joins columns 25 to 30
+                                    ' Nature of remittance. strDeducteeAddress joins columns 25 to 30
                                     ' (plus offset) in upper case with single spaces. It stays
                                     ' in the form-level field for the address, email, contact
                                     ' and TIN columns later in the row.
-                                    strfwp = ""
-                                    strfwp2 = ""
-                                    strfwp = UCase(DBNullToStr(sheet.Cells.Item(r, (25 + NewSectionColno)).DisplayText))
-                                    strfwp = Trim(strfwp) & " " & DBNullToStr(sheet.Cells.Item(r, (26 + NewSectionColno)).DisplayText).ToUpper
-                                    strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (27 + NewSectionColno)).DisplayText))
-                                    strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (28 + NewSectionColno)).DisplayText))
-                                    strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (29 + NewSectionColno)).DisplayText))
-                                    strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (30 + NewSectionColno)).DisplayText))
+                                    strDeducteeAddress = ""
+                                    strRemittanceValue = ""
+                                    strDeducteeAddress = UCase(DBNullToStr(sheet.Cells.Item(r, (25 + NewSectionColno)).DisplayText))
+                                    strDeducteeAddress = Trim(strDeducteeAddress) & " " & DBNullToStr(sheet.Cells.Item(r, (26 + NewSectionColno)).DisplayText).ToUpper
+                                    strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (27 + NewSectionColno)).DisplayText))
+                                    strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (28 + NewSectionColno)).DisplayText))
+                                    strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (29 + NewSectionColno)).DisplayText))
+                                    strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (30 + NewSectionColno)).DisplayText))
                                     Dim strLC As String = UCase(DBNullToStr(sheet.Cells.Item(r, 19 + NewSectionColno).DisplayText))
                                     Dim strTmp As String = ""
-                                    ' strfwp2 holds the remittance text as typed. Most
+                                    ' strRemittanceValue holds the remittance text as typed. Most
                                     ' comparisons below trim it but do not upper-case it, so
                                     ' they match only text already typed in upper case.
-                                    strfwp2 = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
+                                    strRemittanceValue = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
                                     If Val(AccYear) >= 2026 Then
                                         ' From 2026, when column 2 holds one of the listed
                                         ' codes, CheckSectionRemittnce must accept the
@@ -1252,7 +1252,7 @@ Partial Public Class Frm_ExcelUtility
                                         ' column 2 expects a number; any other value raises an
                                         ' exception that ends the run through the Catch block.
                                         If {1040, 1041, 1042, 1043, 1044, 1045, 1046, 1048, 1049, 1050, 1051, 1052, 1053, 1054, 1055, 1056, 1057}.Contains(CInt(sheet.Cells.Item(r, 2).Value.ToString())) Then
-                                            If CheckSectionRemittnce(CInt(sheet.Cells.Item(r, 2).Value.ToString()), strfwp2) = "False" Then
+                                            If CheckSectionRemittnce(CInt(sheet.Cells.Item(r, 2).Value.ToString()), strRemittanceValue) = "False" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                             End If
@@ -1266,7 +1266,7 @@ Partial Public Class Frm_ExcelUtility
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
                                             If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) = "196D" Then
 
-                                            ElseIf strfwp2 = "" Then
+                                            ElseIf strRemittanceValue = "" Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
@@ -1274,7 +1274,7 @@ Partial Public Class Frm_ExcelUtility
                                         End If
                                         ' SHORT TERM CAPITAL GAINS U/S 111A is reported for
                                         ' AccYear before 2019 and accepted from 2019 on.
-                                        If Trim(strfwp2) = UCase("SHORT TERM CAPITAL GAINS U/S 111A") Then
+                                        If Trim(strRemittanceValue) = UCase("SHORT TERM CAPITAL GAINS U/S 111A") Then
                                             If CDbl(AccYear) < 2019 Then
                                                 sheet.Cells.Item(r, c).FillColor = Color.Red
                                                 AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
@@ -1282,7 +1282,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
                                         End If
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
-                                            If strfwp2 <> "" Then
+                                            If strRemittanceValue <> "" Then
                                                 ' For placeholder PANs from 2026, a rate under 20
                                                 ' with one of the listed codes from
                                                 ' getRemittanceCode sets the form-level
@@ -1297,7 +1297,7 @@ Partial Public Class Frm_ExcelUtility
                                                             Remittanceflag = True
                                                         End If
 
-                                                    ElseIf Trim(strfwp2) <> UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") And Trim(strfwp2) <> UCase("LONG TERM CAPITAL GAINS") And Trim(strfwp2) <> UCase("SHORT TERM CAPITAL GAINS") And Trim(strfwp2) <> UCase("INTEREST PAYMENT") And Trim(strfwp2) <> "ROYALTY" And Trim(strfwp2) <> "DIVIDEND" And Trim(strfwp2) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") And Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") And Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
+                                                    ElseIf Trim(strRemittanceValue) <> UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") And Trim(strRemittanceValue) <> UCase("LONG TERM CAPITAL GAINS") And Trim(strRemittanceValue) <> UCase("SHORT TERM CAPITAL GAINS") And Trim(strRemittanceValue) <> UCase("INTEREST PAYMENT") And Trim(strRemittanceValue) <> "ROYALTY" And Trim(strRemittanceValue) <> "DIVIDEND" And Trim(strRemittanceValue) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") And Trim(strRemittanceValue) <> UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") And Trim(strRemittanceValue) <> UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
                                                         ' Before 2026, for placeholder PANs whose remittance
                                                         ' is none of the listed natures, a rate under 20 is
                                                         ' reported from AccYear 2016.
@@ -1306,16 +1306,16 @@ Partial Public Class Frm_ExcelUtility
                                                             AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                         End If
 
-                                                    ElseIf Trim(strfwp2) = UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") Or Trim(strfwp2) = UCase("LONG TERM CAPITAL GAINS") Or Trim(strfwp2) = UCase("SHORT TERM CAPITAL GAINS") Or Trim(strfwp2) = UCase("INTEREST PAYMENT") Or Trim(strfwp2) = "ROYALTY" Or Trim(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or Trim(strfwp2).ToUpper = "DIVIDEND" Or Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") Or Trim(strfwp2) <> UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
+                                                    ElseIf Trim(strRemittanceValue) = UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") Or Trim(strRemittanceValue) = UCase("LONG TERM CAPITAL GAINS") Or Trim(strRemittanceValue) = UCase("SHORT TERM CAPITAL GAINS") Or Trim(strRemittanceValue) = UCase("INTEREST PAYMENT") Or Trim(strRemittanceValue) = "ROYALTY" Or Trim(strRemittanceValue) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or Trim(strRemittanceValue).ToUpper = "DIVIDEND" Or Trim(strRemittanceValue) <> UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") Or Trim(strRemittanceValue) <> UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
                                                         If CDbl(AccYear) >= 2013 And Val(DBNullToStr(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 20 Then
-                                                            strfwp = UCase(DBNullToStr(sheet.Cells.Item(r, (25 + NewSectionColno)).DisplayText))
-                                                            strfwp = Trim(strfwp) & " " & DBNullToStr(sheet.Cells.Item(r, (26 + NewSectionColno)).DisplayText).ToUpper
-                                                            strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (27 + NewSectionColno)).DisplayText))
-                                                            strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (28 + NewSectionColno)).DisplayText))
-                                                            strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (29 + NewSectionColno)).DisplayText))
-                                                            strfwp = Trim(strfwp) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (30 + NewSectionColno)).DisplayText))
-                                                            If Trim(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                                If Trim(strfwp) = "" Or DBNullToStr(sheet.Cells.Item(r, (34 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (35 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (36 + NewSectionColno)).DisplayText) = "" Then
+                                                            strDeducteeAddress = UCase(DBNullToStr(sheet.Cells.Item(r, (25 + NewSectionColno)).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & DBNullToStr(sheet.Cells.Item(r, (26 + NewSectionColno)).DisplayText).ToUpper
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (27 + NewSectionColno)).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (28 + NewSectionColno)).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (29 + NewSectionColno)).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells.Item(r, (30 + NewSectionColno)).DisplayText))
+                                                            If Trim(strRemittanceValue) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
+                                                                If Trim(strDeducteeAddress) = "" Or DBNullToStr(sheet.Cells.Item(r, (34 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (35 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (36 + NewSectionColno)).DisplayText) = "" Then
                                                                     sheet.Cells.Item(r, c).FillColor = Color.White
                                                                 Else
                                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
@@ -1326,7 +1326,7 @@ Partial Public Class Frm_ExcelUtility
                                                                 ' under 20 from AccYear 2013, the remittance is
                                                                 ' reported when any of columns 34, 35 or 36 (plus
                                                                 ' offset) is blank.
-                                                                If Trim(strfwp) = "" Or DBNullToStr(sheet.Cells.Item(r, (34 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (35 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (36 + NewSectionColno)).DisplayText) = "" Then
+                                                                If Trim(strDeducteeAddress) = "" Or DBNullToStr(sheet.Cells.Item(r, (34 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (35 + NewSectionColno)).DisplayText) = "" Or DBNullToStr(sheet.Cells.Item(r, (36 + NewSectionColno)).DisplayText) = "" Then
                                                                     sheet.Cells.Item(r, c).FillColor = Color.Red
                                                                     AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                                 End If
@@ -1351,26 +1351,26 @@ Partial Public Class Frm_ExcelUtility
                                     ' Address columns apply to placeholder PANs with a rate
                                     ' under 20 from AccYear 2016, outside section 194LC. For a
                                     ' remittance other than OTHER INCOME, columns 25 to 31
-                                    ' (plus offset) are painted together: red when strfwp is
+                                    ' (plus offset) are painted together: red when strDeducteeAddress is
                                     ' empty, white otherwise.
                                     If ((CDbl(AccYear) >= 2016 And Val(DBNullToStr(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 20)) Then
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
                                             If (Val(AccYear) >= 2026) Then
 
-                                                ' From 2026, strfwp2 is replaced here by the code
+                                                ' From 2026, strRemittanceValue is replaced here by the code
                                                 ' getRemittanceCode returns for the remittance text;
                                                 ' before 2026 it is the text itself.
-                                                strfwp2 = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             Else
-                                                strfwp2 = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             End If
                                             ' PanRef was last assigned in this row's remittance
                                             ' column, so this test reads the current row's PAN.
                                             If PanRef = "PANNOTAVBL" Or PanRef = "PANINVALID" Or PanRef = "PANAPPLIED" Then
-                                                If UCase(strfwp2) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If Trim(strfwp) = "" Then
+                                                If UCase(strRemittanceValue) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
+                                                    If Trim(strDeducteeAddress) = "" Then
                                                         sheet.Cells.Item(r, (25 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (26 + NewSectionColno)).FillColor = Color.Red
                                                         sheet.Cells.Item(r, (27 + NewSectionColno)).FillColor = Color.Red
@@ -1405,23 +1405,23 @@ Partial Public Class Frm_ExcelUtility
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
                                             If (Val(AccYear) >= 2026) Then
 
-                                                strfwp2 = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             Else
-                                                strfwp2 = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             End If
                                             If PanRef = "PANNOTAVBL" Or PanRef = "PANINVALID" Or PanRef = "PANAPPLIED" Then
-                                                If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                If UCase(strRemittanceValue) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strRemittanceValue = "19" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
 
-                                                ElseIf Trim(strfwp2) <> "DIVIDEND" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                ElseIf Trim(strRemittanceValue) <> "DIVIDEND" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid Email id", sheet.Cells.Item(r, c).GetReferenceA1, "0")
 
@@ -1441,24 +1441,24 @@ Partial Public Class Frm_ExcelUtility
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
                                             If (Val(AccYear) >= 2026) Then
 
-                                                strfwp2 = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             Else
-                                                strfwp2 = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             End If
                                             If PanRef = "PANNOTAVBL" Or PanRef = "PANINVALID" Or PanRef = "PANAPPLIED" Then
 
-                                                If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                If UCase(strRemittanceValue) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strRemittanceValue = "19" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
 
-                                                ElseIf Trim(strfwp2) <> "DIVIDEND" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                ElseIf Trim(strRemittanceValue) <> "DIVIDEND" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
@@ -1470,30 +1470,30 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 ElseIf c = 36 + NewSectionColno Then
                                     ' The TIN column applies the rule a third time. All three
-                                    ' columns read PanRef and strfwp as this row's reason and
+                                    ' columns read PanRef and strDeducteeAddress as this row's reason and
                                     ' remittance columns left them.
                                     Dim strFBTIN As String = DBNullToStr(sheet.Cells.Item(r, c).DisplayText)
                                     If (CDbl(AccYear) >= 2016 And Val(DBNullToStr(sheet.Cells.Item(r, (8 + NewSectionColno)).DisplayText)) < 20) Then
                                         If DBNullToStr(sheet.Cells.Item(r, 0).DisplayText) <> "194LC" Then
                                             If (Val(AccYear) >= 2026) Then
 
-                                                strfwp2 = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = getRemittanceCode(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             Else
-                                                strfwp2 = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
+                                                strRemittanceValue = DBNullToStr(sheet.Cells.Item(r, (22 + NewSectionColno)).DisplayText)
 
                                             End If
                                             If PanRef = "PANNOTAVBL" Or PanRef = "PANINVALID" Or PanRef = "PANAPPLIED" Then
-                                                If UCase(strfwp2) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strfwp2 = "19" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                If UCase(strRemittanceValue) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or strRemittanceValue = "19" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
                                                         sheet.Cells.Item(r, c).FillColor = Color.White
                                                     End If
 
-                                                ElseIf Trim(strfwp2) <> "DIVIDEND" Then
-                                                    If strFBTIN = "" Or strfwp = "" Then
+                                                ElseIf Trim(strRemittanceValue) <> "DIVIDEND" Then
+                                                    If strFBTIN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells.Item(r, c).FillColor = Color.Red
                                                         AddErrorInList(strSheetname, (r + 1), sheet.Cells.Item(r, c).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells.Item(r, c).GetReferenceA1, "0")
                                                     Else
