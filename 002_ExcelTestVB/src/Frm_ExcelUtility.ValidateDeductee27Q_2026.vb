@@ -7,7 +7,7 @@ Partial Public Class Frm_ExcelUtility
 
     Private Sub ValidateDeductee27Q_2026()
         tmpExptDeducteeSrNo = 0
-        Dim LCFrmDt As String = ""
+        Dim strDeducteeAddress As String = ""
         Dim RemStatus As String = ""
         Dim LCToDt As String = ""
         Dim QtrEndDt As Double = 0.0
@@ -293,13 +293,13 @@ Partial Public Class Frm_ExcelUtility
                                 Dim City As String = DBNullToStr(sheet.Cells(i, 24).DisplayText)
                                 Dim Country As String = DBNullToStr(sheet.Cells(i, 36).DisplayText)
                                 Dim PinCode As String = DBNullToStr(sheet.Cells(i, 37).DisplayText)
-                                Dim TIN_UIDValue As String = ""
+                                Dim strAddressText As String = ""
 
-                                TIN_UIDValue = Trim(DBNullToStr(sheet.Cells(i, 27).DisplayText)) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
-                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
-                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
-                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
-                                TIN_UIDValue = Trim(TIN_UIDValue) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
+                                strAddressText = Trim(DBNullToStr(sheet.Cells(i, 27).DisplayText)) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
+                                strAddressText = Trim(strAddressText) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
 
                                 CheckRateAmount(i, j)
                                 If AccYear > 2009 Then
@@ -308,7 +308,7 @@ Partial Public Class Frm_ExcelUtility
                                         Dim SectionPANS As String = DBNullToStr(sheet.Cells(i, 0).DisplayText).ToString()
 
 
-                                        If Not ((City) <> "" And (Country) <> "" And (PinCode) <> "" And Trim(TIN_UIDValue) <> "") Then
+                                        If Not ((City) <> "" And (Country) <> "" And (PinCode) <> "" And Trim(strAddressText) <> "") Then
                                             If DBNullTodouble(sheet.Cells(i, j).DisplayText) < 20 Then
                                                 sheet.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Rate", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -447,17 +447,17 @@ Partial Public Class Frm_ExcelUtility
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted, Formula is not allowed ", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 End If
-                                Dim RAM As Double = Val(sheet.Cells(i, 10).DisplayText)
-                                Dim DOP As Double = Val(sheet.Cells(i, 7).DisplayText)
-                                Dim Error28 As Double = 0
-                                Error28 = (Round(DOP * RAM / 100, 0)) - 1
-                                If RAM = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
+                                Dim dRate As Double = Val(sheet.Cells(i, 10).DisplayText)
+                                Dim dPaymentAmount As Double = Val(sheet.Cells(i, 7).DisplayText)
+                                Dim dMinExpectedTax As Double = 0
+                                dMinExpectedTax = (Round(dPaymentAmount * dRate / 100, 0)) - 1
+                                If dRate = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf RAM > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
+                                ElseIf dRate > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf (Val(sheet.Cells(i, j).DisplayText) < Error28) Then
+                                ElseIf (Val(sheet.Cells(i, j).DisplayText) < dMinExpectedTax) Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 End If
@@ -513,17 +513,17 @@ Partial Public Class Frm_ExcelUtility
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total tax deposited. Formula is not allowed ", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 End If
-                                Dim RAM1 As Double = Val(sheet.Cells(i, 10).DisplayText)
-                                Dim DOP1 As Double = Val(sheet.Cells(i, 7).DisplayText)
-                                Dim Error29 As Double = 0
-                                Error29 = (Round(DOP1 * RAM1 / 100, 0)) - 1
-                                If RAM1 = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
+                                Dim dRate As Double = Val(sheet.Cells(i, 10).DisplayText)
+                                Dim dPaymentAmount As Double = Val(sheet.Cells(i, 7).DisplayText)
+                                Dim dMinExpectedTax As Double = 0
+                                dMinExpectedTax = (Round(dPaymentAmount * dRate / 100, 0)) - 1
+                                If dRate = 0 And Val(sheet.Cells(i, j).DisplayText) > 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf RAM1 > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
+                                ElseIf dRate > 0 And Val(sheet.Cells(i, j).DisplayText) = 0 Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
-                                ElseIf (Val(sheet.Cells(i, j).DisplayText) < Error29) Then
+                                ElseIf (Val(sheet.Cells(i, j).DisplayText) < dMinExpectedTax) Then
                                     sheet.Cells(i, j).FillColor = Color.Red
                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Total Amount of tax deducted", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                 End If
@@ -697,7 +697,7 @@ Partial Public Class Frm_ExcelUtility
 
 
                                 ElseIf j = 24 Then
-                                    LCFrmDt = ""
+                                    strDeducteeAddress = ""
                                     RemStatus = ""
                                     PANS = UCase(DBNullToStr(sheet.Cells(i, 21).DisplayText))
 
@@ -732,21 +732,21 @@ Partial Public Class Frm_ExcelUtility
                                                 Else
                                                     If Trim(RemStatus) = UCase("FEES FOR TECHNICAL SERVICES/ FEES FOR INCLUDED SERVICES") Or Trim(RemStatus) = UCase("LONG TERM CAPITAL GAINS") Or Trim(RemStatus) = UCase("SHORT TERM CAPITAL GAINS") Or Trim(RemStatus) = UCase("INTEREST PAYMENT") Or Trim(RemStatus) = "ROYALTY" Or Trim(RemStatus) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Or Trim(RemStatus).ToUpper() = "DIVIDEND" Or Trim(RemStatus) = UCase("Long-Term Capital Gains arising from Transfer of units referred to in section 115AB") Or Trim(RemStatus) = UCase("Long-Term Capital Gains arising from Transfer of such bond or Global Depository Receipts referred to in section 115AC") Then
                                                         If AccYear >= 2013 And Val(DBNullToStr(sheet.Cells(i, 10).DisplayText)) < 20 Then
-                                                            LCFrmDt = UCase(DBNullToStr(sheet.Cells(i, 27).DisplayText))
-                                                            LCFrmDt = Trim(LCFrmDt) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
-                                                            LCFrmDt = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
-                                                            LCFrmDt = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
-                                                            LCFrmDt = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
-                                                            LCFrmDt = Trim(LCFrmDt) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
+                                                            strDeducteeAddress = UCase(DBNullToStr(sheet.Cells(i, 27).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & DBNullToStr(sheet.Cells(i, 28).DisplayText).ToUpper
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells(i, 29).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells(i, 30).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells(i, 31).DisplayText))
+                                                            strDeducteeAddress = Trim(strDeducteeAddress) & " " & UCase(DBNullToStr(sheet.Cells(i, 32).DisplayText))
                                                             If Trim(RemStatus) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                                If Trim(LCFrmDt) = "" Or DBNullToStr(sheet.Cells(i, 36).DisplayText) = "" Or DBNullToStr(sheet.Cells(i, 37).DisplayText) = "" Or DBNullToStr(sheet.Cells(i, 38).DisplayText) = "" Then
+                                                                If Trim(strDeducteeAddress) = "" Or DBNullToStr(sheet.Cells(i, 36).DisplayText) = "" Or DBNullToStr(sheet.Cells(i, 37).DisplayText) = "" Or DBNullToStr(sheet.Cells(i, 38).DisplayText) = "" Then
                                                                     sheet.Cells(i, j).FillColor = Color.White
                                                                 Else
                                                                     sheet.Cells(i, j).FillColor = Color.Red
                                                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                                 End If
                                                             Else
-                                                                If Trim(LCFrmDt) = "" Or DBNullToStr(sheet.Cells(i, 36).DisplayText) = "" Or
+                                                                If Trim(strDeducteeAddress) = "" Or DBNullToStr(sheet.Cells(i, 36).DisplayText) = "" Or
                                                                     DBNullToStr(sheet.Cells(i, 37).DisplayText) = "" Or DBNullToStr(sheet.Cells(i, 38).DisplayText) = "" Then
                                                                     sheet.Cells(i, j).FillColor = Color.Red
                                                                     AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Nature of remittance", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
@@ -768,7 +768,7 @@ Partial Public Class Frm_ExcelUtility
                                             RemStatus = DBNullToStr(sheet.Cells(i, 24).DisplayText)
                                             If PANS = "PANNOTAVBL" Or PANS = "PANINVALID" Or PANS = "PANAPPLIED" Then
                                                 If UCase(RemStatus) <> UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If LCFrmDt = "" Then
+                                                    If strDeducteeAddress = "" Then
                                                         sheet.Cells(i, 27).FillColor = Color.Red
                                                         sheet.Cells(i, 28).FillColor = Color.Red
                                                         sheet.Cells(i, 29).FillColor = Color.Red
@@ -801,14 +801,14 @@ Partial Public Class Frm_ExcelUtility
                                             RemStatus = DBNullToStr(sheet.Cells(i, 24).DisplayText)
                                             If PANS = "PANNOTAVBL" Or PANS = "PANINVALID" Or PANS = "PANAPPLIED" Then
                                                 If UCase(RemStatus) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Email id", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
                                                         sheet.Cells(i, j).FillColor = Color.White
                                                     End If
                                                 ElseIf Trim(RemStatus) <> "DIVIDEND" Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid Email id", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
@@ -826,14 +826,14 @@ Partial Public Class Frm_ExcelUtility
                                             RemStatus = DBNullToStr(sheet.Cells(i, 24).DisplayText)
                                             If PANS = "PANNOTAVBL" Or PANS = "PANINVALID" Or PANS = "PANAPPLIED" Then
                                                 If UCase(RemStatus) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
                                                         sheet.Cells(i, j).FillColor = Color.White
                                                     End If
                                                 ElseIf Trim(RemStatus) <> "DIVIDEND" Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid ContactNo", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
@@ -850,14 +850,14 @@ Partial Public Class Frm_ExcelUtility
                                             RemStatus = DBNullToStr(sheet.Cells(i, 24).DisplayText)
                                             If PANS = "PANNOTAVBL" Or PANS = "PANINVALID" Or PANS = "PANAPPLIED" Then
                                                 If UCase(RemStatus) = UCase("OTHER INCOME / OTHER (NOT IN THE NATURE OF INCOME)") Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
                                                         sheet.Cells(i, j).FillColor = Color.White
                                                     End If
                                                 ElseIf Trim(RemStatus) <> "DIVIDEND" Then
-                                                    If LCPAN = "" Or LCFrmDt = "" Then
+                                                    If LCPAN = "" Or strDeducteeAddress = "" Then
                                                         sheet.Cells(i, j).FillColor = Color.Red
                                                         AddErrorInList("Deductee Detail", i + 1, sheet.Cells(i, j).DisplayText.ToString(), "Invalid TIN_UID", sheet.Cells(i, j).GetReferenceA1().ToString(), "0")
                                                     Else
