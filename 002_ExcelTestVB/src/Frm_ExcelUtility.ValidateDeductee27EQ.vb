@@ -33,7 +33,7 @@ Partial Public Class Frm_ExcelUtility
         Dim dlAssessmentYear As Double = 0.0
         Dim iRow As Integer = 0
         Dim iCol As Integer = 0
-        Dim strStatusType As String = ""
+        Dim strPAN As String = ""
 
         Try
             TotalError = 0
@@ -353,12 +353,12 @@ Partial Public Class Frm_ExcelUtility
                                     End If
 
                                 ElseIf AccYear >= 2021 Then
-                                    Dim dats As Double = GetHigherTCSRate27EQ(sheet.Cells(iRow, 0).DisplayText.Trim)
-                                    If dats < 5 Then
-                                        dats = 5
+                                    Dim dHigherRate As Double = GetHigherTCSRate27EQ(sheet.Cells(iRow, 0).DisplayText.Trim)
+                                    If dHigherRate < 5 Then
+                                        dHigherRate = 5
                                     End If
                                     If CDate(DBNullToStr(sheet.Cells(iRow, 7 + NewSectionColno).DisplayText)) >= CDate("01/07/2021") And strClass.ToUpper = "I" Then
-                                        If Val(sheet.Cells(iRow, iCol).DisplayText.Trim()) < dats Then
+                                        If Val(sheet.Cells(iRow, iCol).DisplayText.Trim()) < dHigherRate Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Higher deduction rate", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
@@ -513,17 +513,17 @@ Partial Public Class Frm_ExcelUtility
                             End If
                             Dim intValue As Integer = Val(sheet.Cells(iRow, 11 + NewSectionColno).DisplayText)
                             Dim strSectionCode As String = DBNullToStr(sheet.Cells(iRow, 0).DisplayText)
-                            strStatusType = DBNullToStr(sheet.Cells(iRow, 2 + NewSectionColno).DisplayText)
+                            strPAN = DBNullToStr(sheet.Cells(iRow, 2 + NewSectionColno).DisplayText)
 
                             CurrentVal = UCase(DBNullToStr(sheet.Cells(iRow, 20 + NewSectionColno).DisplayText))
                             If AccYear >= 2026 Then
 
-                                Dim Rest As String = ""
+                                Dim strNewActCode As String = ""
                                 Dim Sectioncode As String = ""
 
 
-                                Rest = sheet.Cells(iRow, 2).DisplayText
-                                If strStatusType = "PANNOTAVBL" Or strStatusType = "PANINVALID" Or strStatusType = "PANAPPLIED" Then
+                                strNewActCode = sheet.Cells(iRow, 2).DisplayText
+                                If strPAN = "PANNOTAVBL" Or strPAN = "PANINVALID" Or strPAN = "PANAPPLIED" Then
                                     If CurrentVal <> "C" Then
                                         sheet.Cells(iRow, iCol).FillColor = Color.Red
                                         AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
@@ -533,28 +533,28 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 Else
                                     If CurrentVal = "A" Or CurrentVal = "C" Then
-                                        If Not (Rest = "1068" Or Rest = "1069" Or Rest = "1070" Or Rest = "1071" Or Rest = "1072" Or Rest = "1073" Or Rest = "1074" Or Rest = "1075" Or Rest = "1076" Or Rest = "1077" Or Rest = "1078" Or Rest = "1079" Or Rest = "1080" Or Rest = "1081" Or Rest = "1082" Or Rest = "1083" Or Rest = "1084" Or Rest = "1085" Or Rest = "1086" Or Rest = "1087" Or Rest = "1088" Or Rest = "1089" Or Rest = "1090" Or Rest = "1091" Or Rest = "1092") Then
+                                        If Not (strNewActCode = "1068" Or strNewActCode = "1069" Or strNewActCode = "1070" Or strNewActCode = "1071" Or strNewActCode = "1072" Or strNewActCode = "1073" Or strNewActCode = "1074" Or strNewActCode = "1075" Or strNewActCode = "1076" Or strNewActCode = "1077" Or strNewActCode = "1078" Or strNewActCode = "1079" Or strNewActCode = "1080" Or strNewActCode = "1081" Or strNewActCode = "1082" Or strNewActCode = "1083" Or strNewActCode = "1084" Or strNewActCode = "1085" Or strNewActCode = "1086" Or strNewActCode = "1087" Or strNewActCode = "1088" Or strNewActCode = "1089" Or strNewActCode = "1090" Or strNewActCode = "1091" Or strNewActCode = "1092") Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
                                     ElseIf CurrentVal = "B" Then
-                                        If Not (Rest = "1068" Or Rest = "1069" Or Rest = "1070" Or Rest = "1071" Or Rest = "1072" Or Rest = "1073" Or Rest = "1074") Then
+                                        If Not (strNewActCode = "1068" Or strNewActCode = "1069" Or strNewActCode = "1070" Or strNewActCode = "1071" Or strNewActCode = "1072" Or strNewActCode = "1073" Or strNewActCode = "1074") Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
                                     ElseIf CurrentVal = "F" Then
-                                        If Not (Rest = "1086" Or Rest = "1087" Or Rest = "1088" Or Rest = "1089") Then
+                                        If Not (strNewActCode = "1086" Or strNewActCode = "1087" Or strNewActCode = "1088" Or strNewActCode = "1089") Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
                                     ElseIf CurrentVal = "K" Or CurrentVal = "Y" Then
-                                        If Not (Rest = "1086" Or Rest = "1087") Then
+                                        If Not (strNewActCode = "1086" Or strNewActCode = "1087") Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
 
                                     ElseIf CurrentVal = "Z" Then
-                                        If Not (Rest = "1075" Or Rest = "1076" Or Rest = "1077" Or Rest = "1078" Or Rest = "1079" Or Rest = "1080" Or Rest = "1081" Or Rest = "1082" Or Rest = "1083" Or Rest = "1084" Or Rest = "1085") Then
+                                        If Not (strNewActCode = "1075" Or strNewActCode = "1076" Or strNewActCode = "1077" Or strNewActCode = "1078" Or strNewActCode = "1079" Or strNewActCode = "1080" Or strNewActCode = "1081" Or strNewActCode = "1082" Or strNewActCode = "1083" Or strNewActCode = "1084" Or strNewActCode = "1085") Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Reason for Lower / Higher Deduction", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
                                         End If
@@ -567,7 +567,7 @@ Partial Public Class Frm_ExcelUtility
                             Else
 
                                 If CurrentVal = "C" Then
-                                    If strStatusType = "PANNOTAVBL" Or strStatusType = "PANINVALID" Or strStatusType = "PANAPPLIED" Then
+                                    If strPAN = "PANNOTAVBL" Or strPAN = "PANINVALID" Or strPAN = "PANAPPLIED" Then
                                         If AccYear > 2016 Then
                                             If CurrentVal = "C" Then
                                                 sheet.Cells(iRow, iCol).FillColor = Color.White
@@ -655,10 +655,10 @@ Partial Public Class Frm_ExcelUtility
 
                                 End If
                             ElseIf iCol = 29 + NewSectionColno Then
-                                strStatusType = DBNullToStr(sheet.Cells(iRow, 2 + NewSectionColno).DisplayText)
+                                strPAN = DBNullToStr(sheet.Cells(iRow, 2 + NewSectionColno).DisplayText)
                                 CurrentVal = UCase(DBNullToStr(sheet.Cells(iRow, iCol).DisplayText))
                                 If AccYear >= 2017 Then
-                                    If UCase(strStatusType) = "PANNOTAVBL" Or UCase(strStatusType) = "PANINVALID" Or UCase(strStatusType) = "PANAPPLIED" Then
+                                    If UCase(strPAN) = "PANNOTAVBL" Or UCase(strPAN) = "PANINVALID" Or UCase(strPAN) = "PANAPPLIED" Then
                                         If CurrentVal = "" Then
                                             sheet.Cells(iRow, iCol).FillColor = Color.Red
                                             AddErrorInList(strSheetname, iRow + 1, sheet.Cells(iRow, iCol).DisplayText.ToString, "Invalid Whether Collectee is Non -Resident", sheet.Cells(iRow, iCol).GetReferenceA1.ToString, "0")
