@@ -554,10 +554,10 @@ Partial Public Class Frm_ExcelUtility
                             ' The typed total is always overwritten with TDS + surcharge + cess
                             ' parsed as decimals: 1000 + 0 + 40 gives 1040. The new value is added
                             ' to dlTotalAmountofPayment, which therefore sums tax, not payments.
-                            ' BalamceDeposit holds the rate.
+                            ' dRate holds the rate.
                             sheet.Cells.Item(i, n).SetValue(DBNullTodecimal(sheet.Cells.Item(i, 10 + NewSectionColno).DisplayText) + DBNullTodecimal(sheet.Cells.Item(i, 11 + NewSectionColno).DisplayText) + DBNullTodecimal(sheet.Cells.Item(i, 12 + NewSectionColno).DisplayText))
                             dlTotalAmountofPayment = dlTotalAmountofPayment + Val(sheet.Cells.Item(i, n).DisplayText.ToString)
-                            Dim BalamceDeposit As Double = Val(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText)
+                            Dim dRate As Double = Val(sheet.Cells.Item(i, 8 + NewSectionColno).DisplayText)
                             CheckAmount(i, n)
                             'Check to Amount if Rate is <> 0
                             checkDedAmtValidation(i, n)
@@ -599,10 +599,10 @@ Partial Public Class Frm_ExcelUtility
                             If valueof = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) = 0 Then
                                 sheet.Cells.Item(i, n).FillColor = Color.White
                             Else
-                                If BalamceDeposit = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
+                                If dRate = 0 And Math.Round(Val(sheet.Cells.Item(i, n).DisplayText)) > 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total Amount of tax deducted", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
-                                ElseIf BalamceDeposit > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
+                                ElseIf dRate > 0 And Val(sheet.Cells.Item(i, n).DisplayText) = 0 Then
                                     sheet.Cells.Item(i, n).FillColor = Color.Red
                                     AddErrorInList(strSheetname, i + 1, sheet.Cells.Item(i, n).DisplayText.ToString, "Invalid Total Amount of tax deducted", sheet.Cells.Item(i, n).GetReferenceA1.ToString, "0")
                                 Else
