@@ -96,7 +96,6 @@ Partial Public Class Frm_ExcelUtility
                         If AccYear > 2012 And iChlnSrno = Val(dtDeducteeSrno.Rows(dtDeducteeSrno.Rows.Count - 1).Item("ChallanSerialNo")) Then
                             TotalDeducteeCalculate = GetTotalDeducteeWithNilRecord(iChlnSrno)
                             sblineTxt.Append(CStr(TotalDeducteeCalculate) & AddDelimiter)
-                            Dim dTotalDeduCount As Double = Val(Replace(CStr(TotalDeducteeCalculate), "^", ""))
 
                         Else
                             sblineTxt.Append(CStr(getNumberOfDeductee(iChlnSrno)) & AddDelimiter)
@@ -348,7 +347,6 @@ Partial Public Class Frm_ExcelUtility
                     ' the string returned after the loop carries no challan text; the lines reach
                     ' the file only through sw_txt.
                     sblineTxt.Clear()
-                    iLineCount = iLineCount
                     ' When the deductee writer sets iDupChln, the run stops after the message and
                     ' returns Nothing. Challans already written stay in sw_txt, and later challans
                     ' are not processed.
@@ -358,7 +356,6 @@ Partial Public Class Frm_ExcelUtility
                     End If
                 Next
             Else  'form 26Q/27Q
-                Dim _cntDesc As Decimal = dlTotalNoChallan
                 ' The number of challans to emit. Rows beyond this count are never written.
                 iTotalNoChallan = TotalNochallan()
                 For Each rowCh As DataRow In dtvCh.ToTable(True).Rows
@@ -383,7 +380,6 @@ Partial Public Class Frm_ExcelUtility
                     If AccYear > 2012 And iChlnSrno = iTotalNoChallan Then
                         TotalDeducteeCalculate = GetTotalDeducteeWithNilRecord(iChlnSrno)
                         sblineTxt.Append(CStr(TotalDeducteeCalculate) & AddDelimiter)
-                        Dim dTotalDeduCount As Double = Val(Replace(CStr(TotalDeducteeCalculate), "^", ""))
 
                     Else
                         ' Counts are looked up by the positional challan number, while the
@@ -571,7 +567,6 @@ Partial Public Class Frm_ExcelUtility
                     End If
 
                     sw_txt.Write(sblineTxt)
-                    Dim _cltMult As Integer = dlTotalNoChallan
 
                     ' Deductee lines are written by the writer matching FormName. Any other form
                     ' name writes the challan lines with no deductee lines. None of these writers
@@ -584,7 +579,6 @@ Partial Public Class Frm_ExcelUtility
                         sblineTxt.Append(setDeducteeInfo27EQ(rowCh("SerialNo"), "1", CInt(iLineCount), iChlnSrno & AddDelimiter, iDupChln, isNilChallan))   ' Deductee information has been written here..........
                     End If
                     sblineTxt.Clear()
-                    iLineCount = iLineCount
                     ' As in 24Q, a True iDupChln ends the run after the current challan and its
                     ' deductees have been written.
                     If iDupChln Then
