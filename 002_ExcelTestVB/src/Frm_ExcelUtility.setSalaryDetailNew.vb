@@ -53,9 +53,6 @@ Partial Public Class Frm_ExcelUtility
 				SD5 = "A" & AddDelimiter()
 
 				SD6 = (AddDelimiter()) & ""
-				If iLineCount = 2273 Then
-					SD6 = (AddDelimiter()) & ""
-				End If
 
 
 				' ToUpper is late-bound on the row value, and the upper-cased PAN then passes
