@@ -563,13 +563,11 @@ Partial Public Class Frm_ExcelUtility
             If FormName = "24Q" Then
                 ' Row indexes start at 2, so the first two rows of the sheet are never compared.
                 For iDT As Integer = 2 To MaxFinalRecords_challan
-                    Dim temp As String
                     ' Val converts the cell text and the comparison is exact Double equality.
                     ' "00012345" matches 12345, and a non-numeric cell gives 0, which matches a
                     ' BankChallanNo of 0.
                     If (Val(sheetChallan.Cells(iDT, 12).Value.ToString) = BankChallanNo) Then
-                        temp = sheetChallan.Cells(iDT, 0).Value.ToString
-                        ChallanSrNo = temp
+                        ChallanSrNo = sheetChallan.Cells(iDT, 0).Value.ToString
                         ' The first matching row wins, so a repeated challan number further down
                         ' the sheet is ignored.
                         Exit For
@@ -577,10 +575,8 @@ Partial Public Class Frm_ExcelUtility
                 Next
             Else
                 For iDT As Integer = 2 To MaxFinalRecords_challan
-                    Dim temp As String
                     If (Val(sheetChallan.Cells(iDT, 13).Value.ToString) = BankChallanNo) Then
-                        temp = sheetChallan.Cells(iDT, 0).Value.ToString
-                        ChallanSrNo = temp
+                        ChallanSrNo = sheetChallan.Cells(iDT, 0).Value.ToString
                         Exit For
                     End If
                 Next

@@ -14,7 +14,6 @@ Partial Public Class Frm_ExcelUtility
     ''' </summary>
     Public Function CreateChallanDetails() As String
 
-        Dim sRetdata As String
         Dim tLine As String
         Dim i As Integer
         Dim remainingTCS As Double = 0
@@ -238,10 +237,10 @@ Partial Public Class Frm_ExcelUtility
                         If AccYear > 2012 Then
                             sblineTxt.Append("" & AddDelimiter)
                         Else
-                            If Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "S" _
-                                                         Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "E" _
-                                                         Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "H" _
-                                                         Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "N" Then
+                            If Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "S" _
+                                                         Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "E" _
+                                                         Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "H" _
+                                                         Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "N" Then
                                 sblineTxt.Append("92A" & AddDelimiter)
                             Else
                                 sblineTxt.Append("92B" & AddDelimiter)
@@ -282,10 +281,10 @@ Partial Public Class Frm_ExcelUtility
                         ' Cheque/DD field: after AccYear 2012 it is always blank. Before that it
                         ' is blank only for a book-entry challan of one of the listed deductor
                         ' types.
-                        If Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "S" _
-                                                             Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "E" _
-                                                             Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "H" _
-                                                             Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "N" Then
+                        If Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "S" _
+                                                             Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "E" _
+                                                             Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "H" _
+                                                             Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "N" Then
                             If UCase(rowCh("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
                                 sblineTxt.Append("" & AddDelimiter)
                             Else
@@ -521,10 +520,10 @@ Partial Public Class Frm_ExcelUtility
                         ' uppercases the flag. Other types and cash challans get the cheque
                         ' value under the same Val rule as 24Q.
                         If AccYear < 2013 Then
-                            If Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "S" _
-                                                              Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "E" _
-                                                              Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "H" _
-                                                              Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(CType(sheetDeductor.Cells(15, 1), Cell).Value.ToString))) = "N" Then
+                            If Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "A" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "S" _
+                                                              Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "D" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "E" _
+                                                              Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "G" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "H" _
+                                                              Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "L" Or Trim(GetCompTypeCode(Trim(sheetDeductor.Cells(15, 1).Value.ToString))) = "N" Then
                                 If UCase(rowCh("WhetherTdsDepositedbyBookEntry").Trim) = "Y" Then
                                     sblineTxt.Append("" & AddDelimiter)
                                 Else
@@ -591,8 +590,7 @@ Partial Public Class Frm_ExcelUtility
 
             ' After a complete run the builder has just been cleared, so the text returned here
             ' does not repeat the lines already sent to sw_txt.
-            sRetdata = sblineTxt.ToString
-            Return sRetdata
+            Return sblineTxt.ToString
 
         Catch ex As Exception
             ' Any failure, such as a bad deposit date or a missing column, is logged with the form
