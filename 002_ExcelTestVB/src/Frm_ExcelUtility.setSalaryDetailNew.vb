@@ -95,7 +95,7 @@ Partial Public Class Frm_ExcelUtility
 
 				' FormatNumber with 2 decimals, a leading zero, no parentheses and no grouping
 				' turns 1234.5 into "1234.50" and 0.5 into "0.50".
-				SD13 = FormatNumber(Val(CStr("") & R("TotalSalary")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD13 = FormatNumber(Val("" & R("TotalSalary")), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 				SD14 = (AddDelimiter()) & ""
 
 
@@ -105,14 +105,14 @@ Partial Public Class Frm_ExcelUtility
 				' Counts how many of the three deduction columns are positive, giving 0 to 3. For
 				' example, 2400, 0 and 50000 give "2". Val reads only the leading numeric part, so
 				' "1,234" counts as 1.
-				If Val(CStr("") & R("Deduction16ii")) > 0 Then
+				If Val("" & R("Deduction16ii")) > 0 Then
 					iCountOF16 = iCountOF16 + 1
 				End If
 
-				If Val(CStr("") & R("Deduction16iii")) > 0 Then
+				If Val("" & R("Deduction16iii")) > 0 Then
 					iCountOF16 = iCountOF16 + 1
 				End If
-				If Val(CStr("") & R("Deduction16ia_stddeduction")) > 0 Then
+				If Val("" & R("Deduction16ia_stddeduction")) > 0 Then
 					iCountOF16 = iCountOF16 + 1
 				End If
 
@@ -121,46 +121,46 @@ Partial Public Class Frm_ExcelUtility
 				SD16 = FormatNumber(Val(R("Total16Deduction")), 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
 
 				SD17 = FormatNumber(Val(R("IncomeChargeableAmount")), 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
-				SD18 = FormatNumber(CStr(Val(R("OtherIncomeandLossfromProperty")) & ""), 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
-				SD19 = FormatNumber(CStr(Val(R("GrossTotalIncome")) & ""), 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
+				SD18 = FormatNumber(Val(R("OtherIncomeandLossfromProperty")) & "", 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
+				SD19 = FormatNumber(Val(R("GrossTotalIncome")) & "", 2, TriState.True, TriState.False, TriState.False) & "" & AddDelimiter()
 				SD20 = AddDelimiter() & ""
 				SD21 = (getNoChapterVIA(R)) & AddDelimiter()
 
-				SD22 = FormatNumber(CStr(Val(R("TotalDeduction_chapterVIA")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD23 = FormatNumber(CStr(Val(R("TotalTaxableIncome")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD24 = FormatNumber(CStr(Val(R("IncomeTax")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD25 = FormatNumber(CStr(Val(R("Surcharge")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD26 = FormatNumber(CStr(Val(R("Cess")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD27 = FormatNumber(CStr(Val(R("Reliefus89")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-				SD28 = FormatNumber(CStr(Val(R("NetIncomeTax")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD22 = FormatNumber(Val(R("TotalDeduction_chapterVIA")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD23 = FormatNumber(Val(R("TotalTaxableIncome")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD24 = FormatNumber(Val(R("IncomeTax")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD25 = FormatNumber(Val(R("Surcharge")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD26 = FormatNumber(Val(R("Cess")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD27 = FormatNumber(Val(R("Reliefus89")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD28 = FormatNumber(Val(R("NetIncomeTax")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 				' From AccYear 2013 this field holds the whole-year tax deducted; for 2012 and
 				' earlier it holds the total deposited.
 				If AccYear > 2012 Then
-					SD29 = FormatNumber(CStr(Val(R("TotalTaxDeducted_WholeYear")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD29 = FormatNumber(Val(R("TotalTaxDeducted_WholeYear")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 				Else
-					SD29 = FormatNumber(CStr(Val(R("TotalTaxDeposited")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD29 = FormatNumber(Val(R("TotalTaxDeposited")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 				End If
 
-				SD30 = FormatNumber(CStr(Val(R("Shortfall")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+				SD30 = FormatNumber(Val(R("Shortfall")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 				' Only later years get the extended fields SD31 onward and the "New" deduction
 				' sub-records. Years up to 2012 take the Else branch further down.
 				If AccYear > 2012 Then
 					' Sum of the three deductible columns. For example, 150000 + 0 + 50000 is
 					' written as "200000.00".
-					SD31 = FormatNumber(CStr(Val(Val(R("Deductible80C")) + Val(R("Deductible80CCC")) + Val(R("Deductible80CCD_1"))) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD31 = FormatNumber((Val(R("Deductible80C")) + Val(R("Deductible80CCC")) + Val(R("Deductible80CCD_1"))) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 					SD32 = AddDelimiter() & ""
 					SD33 = AddDelimiter() & ""
 
 					' Sum of the three salary components, which are also written separately as
 					' SD67 to SD69.
-					SD34 = FormatNumber(CStr(Val(Val(R("GrossSalary_undersection_171")) + Val(R("Valueofperquisites_Us_172")) + Val(R("Profitsinlieuofsalary_US_173_asForm12BA"))) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD34 = FormatNumber((Val(R("GrossSalary_undersection_171")) + Val(R("Valueofperquisites_Us_172")) + Val(R("Profitsinlieuofsalary_US_173_asForm12BA"))) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
-					SD35 = FormatNumber(CStr(Val(R("ReportedTaxableAmount")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD36 = FormatNumber(CStr(Val(R("TotalTaxDeducted")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD37 = FormatNumber(CStr(Val(R("ReportedAmountofTDS")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD35 = FormatNumber(Val(R("ReportedTaxableAmount")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD36 = FormatNumber(Val(R("TotalTaxDeducted")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD37 = FormatNumber(Val(R("ReportedAmountofTDS")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 					SD38 = CStr("" & R("TaxDeductedatHigherRate") & AddDelimiter())
 
 					' Landlord, lender and contribution-flag fields are filled only when AccYear
@@ -259,13 +259,13 @@ Partial Public Class Frm_ExcelUtility
 
 							SD62 = xplace(xplace(xplace(EmpJoinDt_Str, "/", ""), "\", ""), "-", "") & AddDelimiter()
 
-							SD63 = FormatNumber(CStr(Val(R("AmountPaid_Contributions")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							SD63 = FormatNumber(Val(R("AmountPaid_Contributions")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 							' The rate uses four decimals, so 10 is written as "10.0000".
-							SD64 = FormatNumber(CStr(Val(R("RateofDeduction")) & ""), 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-							SD65 = FormatNumber(CStr(Val(R("Taxdeducted_superannuationfund")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							SD64 = FormatNumber(Val(R("RateofDeduction")) & "", 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							SD65 = FormatNumber(Val(R("Taxdeducted_superannuationfund")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
-							SD66 = FormatNumber(CStr(Val(R("GrossTotalIncome_superannuationfund")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							SD66 = FormatNumber(Val(R("GrossTotalIncome_superannuationfund")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 							SD67 = ""
 
 						Else
@@ -292,9 +292,9 @@ Partial Public Class Frm_ExcelUtility
 
 					' Whatever the branches above left in SD67, it is always replaced here by the
 					' salary component.
-					SD67 = FormatNumber(CStr(Val(R("GrossSalary_undersection_171")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD68 = FormatNumber(CStr(Val(R("Valueofperquisites_Us_172")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD69 = FormatNumber(CStr(Val(R("Profitsinlieuofsalary_US_173_asForm12BA")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD67 = FormatNumber(Val(R("GrossSalary_undersection_171")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD68 = FormatNumber(Val(R("Valueofperquisites_Us_172")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD69 = FormatNumber(Val(R("Profitsinlieuofsalary_US_173_asForm12BA")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 					' The tax-regime answer "Y"/"YES" or "N"/"NO" (trimmed, upper-cased) decides
 					' whether this amount is blanked. "N" from 2023 on blanks it, "Y" in 2020 to
@@ -305,13 +305,13 @@ Partial Public Class Frm_ExcelUtility
 					ElseIf ((R("Whether_Opting_Taxtion").Trim().ToUpper() = "YES" Or R("Whether_Opting_Taxtion").Trim().ToUpper() = "Y") And AccYear >= 2020) And AccYear <= 2022 Then
 						SD70 = (AddDelimiter()) & ""
 					Else
-						SD70 = FormatNumber(CStr(Val(R("TravelConcession_us_105")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+						SD70 = FormatNumber(Val(R("TravelConcession_us_105")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 					End If
 
 
-					SD71 = FormatNumber(CStr(Val(R("Deathcumretirementgratuity_us_1010")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD72 = FormatNumber(CStr(Val(R("CommutedPension_us_1010A")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD73 = FormatNumber(CStr(Val(R("Leavesalaryencashment_us_1010AA")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD71 = FormatNumber(Val(R("Deathcumretirementgratuity_us_1010")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD72 = FormatNumber(Val(R("CommutedPension_us_1010A")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD73 = FormatNumber(Val(R("Leavesalaryencashment_us_1010AA")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 					' Uses the same regime and year test as SD70, applied to the house-rent
 					' allowance amount.
@@ -320,13 +320,13 @@ Partial Public Class Frm_ExcelUtility
 					ElseIf ((R("Whether_Opting_Taxtion").Trim().ToUpper() = "YES" Or R("Whether_Opting_Taxtion").Trim().ToUpper() = "Y") And AccYear >= 2020) And AccYear <= 2022 Then
 						SD74 = (AddDelimiter()) & ""
 					Else
-						SD74 = FormatNumber(CStr(Val(R("HouseRentallowance_us_1013A")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+						SD74 = FormatNumber(Val(R("HouseRentallowance_us_1013A")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 					End If
-					SD75 = FormatNumber(CStr(Val(R("OtherExemption_us_10")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD76 = FormatNumber(CStr(Val(R("TotalExemption_us_10")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
-					SD77 = FormatNumber(CStr(Val(R("Income_from_othersources")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD75 = FormatNumber(Val(R("OtherExemption_us_10")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD76 = FormatNumber(Val(R("TotalExemption_us_10")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD77 = FormatNumber(Val(R("Income_from_othersources")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
-					SD78 = FormatNumber(CStr(Val(R("Rebateus87A")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+					SD78 = FormatNumber(Val(R("Rebateus87A")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 
 					SD79 = ""
 
@@ -350,14 +350,14 @@ Partial Public Class Frm_ExcelUtility
 					' empty, so the record always ends with eight trailing fields after SD79.
 					If AccYear >= 2010 Then
 						If AccYear >= 2023 Then
-							OS1 = FormatNumber(CStr(Val(R("OtherSplAllow")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							OS1 = FormatNumber(Val(R("OtherSplAllow")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 						Else
 							OS1 = (AddDelimiter()) & ""
 						End If
 
 
 						If AccYear >= 2024 Then
-							OS2 = FormatNumber(CStr(Val(R("ReportedOtherTDS")) & ""), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+							OS2 = FormatNumber(Val(R("ReportedOtherTDS")) & "", 2, TriState.True, TriState.False, TriState.False) & AddDelimiter()
 						Else
 							OS2 = (AddDelimiter()) & ""
 						End If
