@@ -15,8 +15,8 @@ Partial Public Class Frm_ExcelUtility
     Sub verifySalaryNew()
         Dim dlColumn As Double
         Dim dlRow As Double
-        Dim estimatedtaxstatus As String = ""
-        Dim estimatedtax As String = ""
+        Dim yesNoFlag As String = ""
+        Dim partyPAN As String = ""
         Dim LetterStatus As String = ""
         Dim totalPAN As Integer = 0
         Dim leftTotal As Double = 0.0
@@ -222,9 +222,9 @@ Partial Public Class Frm_ExcelUtility
                             ' The whole text is compared, upper-cased, so "y" passes but "Yes"
                             ' fails. When AccYear is 2015 or less nothing is checked and the fill
                             ' is left as it is.
-                            estimatedtaxstatus = SheetSalary.Cells(dlRow, dlColumn).DisplayText
+                            yesNoFlag = SheetSalary.Cells(dlRow, dlColumn).DisplayText
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Or UCase(estimatedtaxstatus) = "N" Then
+                                If UCase(yesNoFlag) = "Y" Or UCase(yesNoFlag) = "N" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.White
                                 Else
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -235,10 +235,10 @@ Partial Public Class Frm_ExcelUtility
                             ' Only the first letter, upper-cased, is kept, so "Yes" or "no" pass
                             ' here, while column 29 compares its whole text. This value, not
                             ' column 29's, decides whether columns 31 to 39 are required. It stays
-                            ' in estimatedtaxstatus until column 40 replaces it.
-                            estimatedtaxstatus = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
+                            ' in yesNoFlag until column 40 replaces it.
+                            yesNoFlag = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Or UCase(estimatedtaxstatus) = "N" Then
+                                If UCase(yesNoFlag) = "Y" Or UCase(yesNoFlag) = "N" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.White
                                 Else
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -252,7 +252,7 @@ Partial Public Class Frm_ExcelUtility
                             totalPAN = Val(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             ' This uses the first letter of column 30, not column 29. When that
                             ' flag is not "Y" the count is not checked and may hold anything.
-                            If (AccYear > 2015 And UCase(estimatedtaxstatus) = "Y") Then
+                            If (AccYear > 2015 And UCase(yesNoFlag) = "Y") Then
                                 If Val(totalPAN) > 0 And Val(totalPAN) < 5 Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.White
                                 Else
@@ -262,31 +262,31 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 32   'PAN of Landlord 1
 
-                            ' estimatedtax keeps the landlord 1 PAN for the name check in column
+                            ' partyPAN keeps the landlord 1 PAN for the name check in column
                             ' 33.
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If Val(totalPAN) > 0 Then
                                         ' For the first landlord these three placeholder values
                                         ' are rejected, and so is a blank cell. Landlord 1
                                         ' therefore needs a PAN or one of the three special values
                                         ' below. The comparison is case-sensitive against the text
                                         ' as typed.
-                                        If estimatedtax = "PANNOTAVBL" Or estimatedtax = "PANINVALID" Or estimatedtax = "PANAPPLIED" Then
+                                        If partyPAN = "PANNOTAVBL" Or partyPAN = "PANINVALID" Or partyPAN = "PANAPPLIED" Then
                                             SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Total No. of PAN of the landlord ", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
-                                        ElseIf estimatedtax <> "" Then
+                                        ElseIf partyPAN <> "" Then
                                             SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.White
                                         Else
                                             SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Total No. of PAN of the landlord ", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                         End If
-                                        If estimatedtax <> "" Then
+                                        If partyPAN <> "" Then
                                             ' GOVERNMENT, NONRESDENT and OTHERVALUE, spelled
                                             ' exactly as here, are accepted as given and skip the
                                             ' PAN format check.
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid PAN", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -299,11 +299,11 @@ Partial Public Class Frm_ExcelUtility
                         Case 33   'Name of Landlord 1
                             LetterStatus = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     ' The name is required only when the PAN in the column before
                                     ' it is filled; with a blank PAN the name cell is not looked
                                     ' at.
-                                    If estimatedtax <> "" Then
+                                    If partyPAN <> "" Then
                                         If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                             SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Name of Landlord 1", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -314,33 +314,33 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 34                 'pan of landlord 2
-                            ' estimatedtax is replaced for each landlord, so each name column
+                            ' partyPAN is replaced for each landlord, so each name column
                             ' checks only against the PAN just before it.
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     ' Any count above 1 makes this column required; landlords 3
                                     ' and 4 in columns 36 and 38 need counts above 2 and 3. A count
                                     ' of 1 or less together with a filled cell is an error.
                                     If totalPAN > 1 Then
                                         ' A placeholder value skips the blank test and goes on to
                                         ' IsValidPAN like any other text.
-                                        If estimatedtax <> "PANNOTAVBL" And estimatedtax <> "PANINVALID" And estimatedtax <> "PANAPPLIED" Then
-                                            If estimatedtax = "" Then
+                                        If partyPAN <> "PANNOTAVBL" And partyPAN <> "PANINVALID" And partyPAN <> "PANAPPLIED" Then
+                                            If partyPAN = "" Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                 AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                             End If
                                         End If
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid PAN", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                                 End If
                                             End If
                                         End If
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 2 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -350,7 +350,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 ' Columns 35, 37 and 39 follow the same rule: a name is needed
                                 ' whenever the PAN before it is filled, whatever the count.
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Name of Landlord 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -360,27 +360,27 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 36     'pan of landlord 3
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If totalPAN > 2 Then
-                                        If estimatedtax <> "PANNOTAVBL" And estimatedtax <> "PANINVALID" And estimatedtax <> "PANAPPLIED" Then
-                                            If estimatedtax = "" Then
+                                        If partyPAN <> "PANNOTAVBL" And partyPAN <> "PANINVALID" And partyPAN <> "PANAPPLIED" Then
+                                            If partyPAN = "" Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                 AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                             End If
                                         End If
 
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid PAN", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                                 End If
                                             End If
                                         End If
-                                    ElseIf totalPAN < 3 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 3 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -388,7 +388,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 37     'name of landlord 3
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Name of Landlord 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -398,27 +398,27 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 38          'pan of landlord 4
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If totalPAN > 3 Then
-                                        If estimatedtax <> "PANNOTAVBL" And estimatedtax <> "PANINVALID" And estimatedtax <> "PANAPPLIED" Then
-                                            If estimatedtax = "" Then
+                                        If partyPAN <> "PANNOTAVBL" And partyPAN <> "PANINVALID" And partyPAN <> "PANAPPLIED" Then
+                                            If partyPAN = "" Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                 AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                             End If
                                         End If
 
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid PAN", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                                 End If
                                             End If
                                         End If
-                                    ElseIf totalPAN < 4 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 4 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of Landlord 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -426,7 +426,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 39                'name of landlord 4
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
 
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -437,21 +437,21 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 40          ' Interest paid  to the lender under the head 'Income from house property'
-                            ' From this column on, estimatedtaxstatus is the lender flag, so
+                            ' From this column on, yesNoFlag is the lender flag, so
                             ' columns 41 to 49 follow this cell and no longer the landlord answer
                             ' from column 30.
-                            estimatedtaxstatus = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
+                            yesNoFlag = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
                             ' When AccYear is above 2015, the first letter taken above is replaced
                             ' by the whole cell text and compared upper-cased, so "y" passes but
                             ' "Yes" is rejected here. For 2015 or less the first letter stays and
                             ' nothing is checked.
                             If AccYear > 2015 Then
-                                estimatedtaxstatus = ""
-                                estimatedtaxstatus = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
-                                If estimatedtaxstatus = "" Then
+                                yesNoFlag = ""
+                                yesNoFlag = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                                If yesNoFlag = "" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
-                                ElseIf UCase(estimatedtaxstatus) <> "Y" And UCase(estimatedtaxstatus) <> "N" Then
+                                ElseIf UCase(yesNoFlag) <> "Y" And UCase(yesNoFlag) <> "N" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                 Else
@@ -463,7 +463,7 @@ Partial Public Class Frm_ExcelUtility
                             ' totalPAN now holds the lender count and replaces the landlord count
                             ' for columns 42 to 49.
                             totalPAN = Val(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                            If (AccYear > 2015 And UCase(estimatedtaxstatus) = "Y") Then
+                            If (AccYear > 2015 And UCase(yesNoFlag) = "Y") Then
                                 If Val(totalPAN) > 0 And Val(totalPAN) < 5 Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.White
                                 Else
@@ -473,17 +473,17 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 42   'PAN of lender 1
 
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             LetterStatus = Strings.Left(SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToUpper(), 1)
                             If AccYear > 2015 Then
                                 ' Unlike landlord 1, the placeholder values get no special
                                 ' treatment here. Any non-blank text goes to IsValidPAN unless it
                                 ' is one of the three special values; blank is an error while the
                                 ' count is above 0.
-                                If (UCase(estimatedtaxstatus) = "Y" And Val(totalPAN) > 0) Then
-                                    If estimatedtax <> "" Then
-                                        If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                If (UCase(yesNoFlag) = "Y" And Val(totalPAN) > 0) Then
+                                    If partyPAN <> "" Then
+                                        If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                             If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                 SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                 AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 1", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -497,7 +497,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 43            'name of lender 1
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
 
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
@@ -508,16 +508,16 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 44 'PAN of lender 2
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     ' Lenders 2 to 4 become required when the count reaches their
                                     ' number, and a blank cell is then an error. A filled cell
                                     ' with a smaller count is an error as well.
                                     If totalPAN > 1 Then
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -527,7 +527,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                         End If
-                                    ElseIf totalPAN < 2 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 2 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -535,7 +535,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 45            'name of lender 2
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid   Name of lender 2", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -545,13 +545,13 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 46 'PAN of lender 3
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If totalPAN > 2 Then
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -562,7 +562,7 @@ Partial Public Class Frm_ExcelUtility
                                             AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                         End If
 
-                                    ElseIf totalPAN < 3 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 3 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                     End If
@@ -570,7 +570,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 47    'name of lender 3
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid   Name of lender 3", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -580,13 +580,13 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 48     'PAN of lender 4
-                            estimatedtax = ""
-                            estimatedtax = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
+                            partyPAN = ""
+                            partyPAN = DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If totalPAN > 3 Then
-                                        If estimatedtax <> "" Then
-                                            If Not (estimatedtax = "GOVERNMENT" Or estimatedtax = "NONRESDENT" Or estimatedtax = "OTHERVALUE") Then
+                                        If partyPAN <> "" Then
+                                            If Not (partyPAN = "GOVERNMENT" Or partyPAN = "NONRESDENT" Or partyPAN = "OTHERVALUE") Then
                                                 If IsValidPAN(UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))) = False Then
                                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -598,7 +598,7 @@ Partial Public Class Frm_ExcelUtility
                                         End If
 
 
-                                    ElseIf totalPAN < 4 And estimatedtax <> "" Then
+                                    ElseIf totalPAN < 4 And partyPAN <> "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  PAN of lender 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
 
@@ -607,7 +607,7 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 49            'name of lender 4
                             If AccYear > 2015 Then
-                                If (UCase(estimatedtaxstatus) = "Y" And estimatedtax <> "") Then
+                                If (UCase(yesNoFlag) = "Y" And partyPAN <> "") Then
                                     If DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText) = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid   Name of lender 4", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -619,15 +619,15 @@ Partial Public Class Frm_ExcelUtility
 
                         Case 50 'Whether contributions paid by the trustees
                             If AccYear > 2015 Then
-                                estimatedtaxstatus = ""
+                                yesNoFlag = ""
                                 ' The text is upper-cased before comparing, so "y" and "n" pass
-                                ' here as in column 40. From here on, estimatedtaxstatus is the
+                                ' here as in column 40. From here on, yesNoFlag is the
                                 ' trustee flag that columns 51 to 57 follow.
-                                estimatedtaxstatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If estimatedtaxstatus = "" Then
+                                yesNoFlag = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
+                                If yesNoFlag = "" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid   Whether contributions paid by the trustees", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
-                                ElseIf estimatedtaxstatus <> "Y" And estimatedtaxstatus <> "N" Then
+                                ElseIf yesNoFlag <> "Y" And yesNoFlag <> "N" Then
                                     SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                     AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Whether contributions paid by the trustees", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
                                 Else
@@ -642,7 +642,7 @@ Partial Public Class Frm_ExcelUtility
                                 ' With the flag "Y" a blank cell is an error. Otherwise a blank
                                 ' cell turns white and a filled one keeps its current fill.
                                 ' Columns 52 to 57 use the same pattern.
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Name of superannuation fund", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -657,7 +657,7 @@ Partial Public Class Frm_ExcelUtility
                             LetterStatus = ""
                             If AccYear > 2015 Then
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Date from which the employee has contributed", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -672,7 +672,7 @@ Partial Public Class Frm_ExcelUtility
                             LetterStatus = ""
                             If AccYear > 2015 Then
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid  Date to which the employee has contributed", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -687,7 +687,7 @@ Partial Public Class Frm_ExcelUtility
                             LetterStatus = ""
                             If AccYear > 2015 Then
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Contribution Amount", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -702,7 +702,7 @@ Partial Public Class Frm_ExcelUtility
                             LetterStatus = ""
                             If AccYear > 2015 Then
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Contribution Rate", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -718,7 +718,7 @@ Partial Public Class Frm_ExcelUtility
                             LetterStatus = ""
                             If AccYear > 2015 Then
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Contribution amount of tax deducted", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")
@@ -732,14 +732,14 @@ Partial Public Class Frm_ExcelUtility
                         Case 57              'Gross total income including contribution repaid
                             LetterStatus = ""
                             If AccYear > 2015 Then
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     ' Column 57 is recomputed as column 14 plus column 54 before
                                     ' the blank test, so the check below reads the freshly written
                                     ' value.
                                     SheetSalary.Cells(dlRow, dlColumn).SetValue(CalculateTotal(dlRow, dlColumn, "14,54"))
                                 End If
                                 LetterStatus = UCase(DBNullToStr(SheetSalary.Cells(dlRow, dlColumn).DisplayText))
-                                If UCase(estimatedtaxstatus) = "Y" Then
+                                If UCase(yesNoFlag) = "Y" Then
                                     If LetterStatus = "" Then
                                         SheetSalary.Cells(dlRow, dlColumn).FillColor = Color.Red
                                         AddErrorInList("Salary Details New", dlRow + 1, SheetSalary.Cells(dlRow, dlColumn).DisplayText.ToString(), "Invalid Gross total income including contribution repaid", SheetSalary.Cells(dlRow, dlColumn).GetReferenceA1().ToString(), "0")

@@ -10,7 +10,7 @@ Partial Public Class Frm_ExcelUtility
     ''' as well. Any exception ends the whole run and leaves the rest of the rows unchecked.
     ''' </summary>
     Public Sub verifySalaryNew_2018()
-        Dim i As Double, j As Double, strYesNo As String = "", varFloodAffected As String = "", strFieldValue As String = "", intNoOfHRA As Integer = 0
+        Dim i As Double, j As Double, strYesNo As String = "", strPartyPAN As String = "", strFieldValue As String = "", intNoOfHRA As Integer = 0
         Dim AllowanceTot As Double = 0, AllowTotNotOnlyUS10 As Double = 0
         ' These counters restart at zero on every run. iDeducteeInfo then goes up by one for each
         ' row read, not for each row that passes the checks.
@@ -736,7 +736,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 65  'PAN of Landlord 1 
                             ' The PAN text is kept so that the name check in the next column can
                             ' tell whether this PAN cell was filled.
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             SheetSalary.Cells(i, j).FillColor = Color.White
 
                             If AccYear > 2015 Then
@@ -746,10 +746,10 @@ Partial Public Class Frm_ExcelUtility
                                         ' PANINVALID and PANAPPLIED are all rejected, and so is a
                                         ' blank cell. These are compared as read, without
                                         ' uppercasing.
-                                        If (varFloodAffected = "PANNOTAVBL" Or varFloodAffected = "PANINVALID" Or varFloodAffected = "PANAPPLIED") Then
+                                        If (strPartyPAN = "PANNOTAVBL" Or strPartyPAN = "PANINVALID" Or strPartyPAN = "PANAPPLIED") Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid Total No. of PAN of the landlord ", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
-                                        ElseIf varFloodAffected = "" Then
+                                        ElseIf strPartyPAN = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid Total No. of PAN of the landlord ", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         Else : SheetSalary.Cells(i, j).FillColor = Color.White
@@ -759,7 +759,7 @@ Partial Public Class Frm_ExcelUtility
                                         ' IsValidPAN in uppercase. The exempt values are matched
                                         ' exactly as typed, while IsValidPAN receives the
                                         ' uppercased text.
-                                        If Not (varFloodAffected = "" Or varFloodAffected = "GOVERNMENT" Or varFloodAffected = "NONRESDENT" Or varFloodAffected = "OTHERVALUE") Then
+                                        If Not (strPartyPAN = "" Or strPartyPAN = "GOVERNMENT" Or strPartyPAN = "NONRESDENT" Or strPartyPAN = "OTHERVALUE") Then
                                             If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid PAN", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -775,7 +775,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' A landlord or lender name is required only when the PAN cell
                                     ' just before it was filled. The kept PAN text is what decides
                                     ' this.
-                                    If varFloodAffected <> "" Then
+                                    If strPartyPAN <> "" Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Name of Landlord 1", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -787,10 +787,10 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 67  'PAN of Landlord 2 
 
-                            varFloodAffected = ""
+                            strPartyPAN = ""
                             ' The PAN is captured before the trim and uppercase write-back below.
                             ' All comparisons in this block use the text as originally typed.
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
@@ -800,13 +800,13 @@ Partial Public Class Frm_ExcelUtility
                                     ' With fewer than two landlords declared, a filled PAN here is
                                     ' flagged.
                                     If Val(intNoOfHRA) > 1 Then
-                                        If Not (varFloodAffected = "PANNOTAVBL" Or varFloodAffected = "PANINVALID" Or varFloodAffected = "PANAPPLIED") Then
-                                            If varFloodAffected = "" Then
+                                        If Not (strPartyPAN = "PANNOTAVBL" Or strPartyPAN = "PANINVALID" Or strPartyPAN = "PANAPPLIED") Then
+                                            If strPartyPAN = "" Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                             End If
                                         End If
-                                        If Not (varFloodAffected = "" Or varFloodAffected = "GOVERNMENT" Or varFloodAffected = "NONRESDENT" Or varFloodAffected = "OTHERVALUE") Then
+                                        If Not (strPartyPAN = "" Or strPartyPAN = "GOVERNMENT" Or strPartyPAN = "NONRESDENT" Or strPartyPAN = "OTHERVALUE") Then
 
                                             If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
@@ -814,7 +814,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 2 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -828,7 +828,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' The name of landlord 2 is required only when its PAN was
                                     ' filled and the count covers a second landlord. Landlords 3
                                     ' and 4 follow the same rule below.
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 1 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 1 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Name of Landlord 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -839,20 +839,20 @@ Partial Public Class Frm_ExcelUtility
                             End If
                         Case 69  'PAN of Landlord 3 
 
-                            varFloodAffected = ""
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = ""
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
                                     If Val(intNoOfHRA) > 2 Then
-                                        If Not (varFloodAffected = "PANNOTAVBL" Or varFloodAffected = "PANINVALID" Or varFloodAffected = "PANAPPLIED") Then
-                                            If varFloodAffected = "" Then
+                                        If Not (strPartyPAN = "PANNOTAVBL" Or strPartyPAN = "PANINVALID" Or strPartyPAN = "PANAPPLIED") Then
+                                            If strPartyPAN = "" Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                             End If
                                         End If
-                                        If Not (varFloodAffected = "" Or varFloodAffected = "GOVERNMENT" Or varFloodAffected = "NONRESDENT" Or varFloodAffected = "OTHERVALUE") Then
+                                        If Not (strPartyPAN = "" Or strPartyPAN = "GOVERNMENT" Or strPartyPAN = "NONRESDENT" Or strPartyPAN = "OTHERVALUE") Then
 
                                             If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
@@ -860,7 +860,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 3 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 3 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -870,7 +870,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 2 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 2 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Name of Landlord 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -880,20 +880,20 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 71  'PAN of Landlord 4 
-                            varFloodAffected = ""
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = ""
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
                                     If Val(intNoOfHRA) > 3 Then
-                                        If Not (varFloodAffected = "PANNOTAVBL" Or varFloodAffected = "PANINVALID" Or varFloodAffected = "PANAPPLIED") Then
-                                            If varFloodAffected = "" Then
+                                        If Not (strPartyPAN = "PANNOTAVBL" Or strPartyPAN = "PANINVALID" Or strPartyPAN = "PANAPPLIED") Then
+                                            If strPartyPAN = "" Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
                                                 AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                             End If
                                         End If
-                                        If Not (varFloodAffected = "" Or varFloodAffected = "GOVERNMENT" Or varFloodAffected = "NONRESDENT" Or varFloodAffected = "OTHERVALUE") Then
+                                        If Not (strPartyPAN = "" Or strPartyPAN = "GOVERNMENT" Or strPartyPAN = "NONRESDENT" Or strPartyPAN = "OTHERVALUE") Then
 
                                             If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                 SheetSalary.Cells(i, j).FillColor = Color.Red
@@ -901,7 +901,7 @@ Partial Public Class Frm_ExcelUtility
                                             End If
 
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 4 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 4 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of Landlord 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -911,7 +911,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 3 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 3 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  Name of Landlord 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -953,17 +953,17 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 75 'PAN of lender 1 
-                            varFloodAffected = ""
+                            strPartyPAN = ""
                             ' The lender PAN is captured before it is trimmed and uppercased. The
                             ' exempt-literal comparisons below use the text as originally typed.
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     If Val(intNoOfHRA) > 0 Then
-                                        If varFloodAffected <> "" Then
+                                        If strPartyPAN <> "" Then
                                             SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
-                                            If varFloodAffected <> "GOVERNMENT" And varFloodAffected <> "NONRESDENT" And varFloodAffected <> "OTHERVALUE" Then
+                                            If strPartyPAN <> "GOVERNMENT" And strPartyPAN <> "NONRESDENT" And strPartyPAN <> "OTHERVALUE" Then
                                                 If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 1", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -984,7 +984,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" Then
+                                    If strPartyPAN <> "" Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid   Name of lender 1", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -994,15 +994,15 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 77 'PAN of lender 2 
-                            varFloodAffected = ""
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = ""
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     If Val(intNoOfHRA) > 1 Then
-                                        If varFloodAffected <> "" Then
+                                        If strPartyPAN <> "" Then
                                             SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
-                                            If varFloodAffected <> "GOVERNMENT" And varFloodAffected <> "NONRESDENT" And varFloodAffected <> "OTHERVALUE" Then
+                                            If strPartyPAN <> "GOVERNMENT" And strPartyPAN <> "NONRESDENT" And strPartyPAN <> "OTHERVALUE" Then
                                                 If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -1012,7 +1012,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 2 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 2 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -1023,7 +1023,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 1 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 1 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid   Name of lender 2", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -1033,15 +1033,15 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 79 'PAN of lender 3 
-                            varFloodAffected = ""
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = ""
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     If Val(intNoOfHRA) > 2 Then
-                                        If varFloodAffected <> "" Then
+                                        If strPartyPAN <> "" Then
                                             SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
-                                            If varFloodAffected <> "GOVERNMENT" And varFloodAffected <> "NONRESDENT" And varFloodAffected <> "OTHERVALUE" Then
+                                            If strPartyPAN <> "GOVERNMENT" And strPartyPAN <> "NONRESDENT" And strPartyPAN <> "OTHERVALUE" Then
                                                 If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -1051,7 +1051,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 3 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 3 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -1061,7 +1061,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 2 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 2 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid   Name of lender 3", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -1071,15 +1071,15 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                             End If
                         Case 81 'PAN of lender 4 
-                            varFloodAffected = ""
-                            varFloodAffected = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
+                            strPartyPAN = ""
+                            strPartyPAN = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
                                     If Val(intNoOfHRA) > 3 Then
-                                        If varFloodAffected <> "" Then
+                                        If strPartyPAN <> "" Then
                                             SheetSalary.Cells(i, j).SetValue(Trim(SheetSalary.Cells(i, j).DisplayText.ToString()).ToUpper)
-                                            If varFloodAffected <> "GOVERNMENT" And varFloodAffected <> "NONRESDENT" And varFloodAffected <> "OTHERVALUE" Then
+                                            If strPartyPAN <> "GOVERNMENT" And strPartyPAN <> "NONRESDENT" And strPartyPAN <> "OTHERVALUE" Then
                                                 If IsValidPAN(UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText))) = False Then
                                                     SheetSalary.Cells(i, j).FillColor = Color.Red
                                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
@@ -1089,7 +1089,7 @@ Partial Public Class Frm_ExcelUtility
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                         End If
-                                    ElseIf Val(intNoOfHRA) < 4 And varFloodAffected <> "" Then
+                                    ElseIf Val(intNoOfHRA) < 4 And strPartyPAN <> "" Then
                                         SheetSalary.Cells(i, j).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid  PAN of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")
                                     End If
@@ -1099,7 +1099,7 @@ Partial Public Class Frm_ExcelUtility
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, j).FillColor = Color.White
                                 If UCase(strYesNo) = "Y" Then
-                                    If varFloodAffected <> "" And Val(intNoOfHRA) > 3 Then
+                                    If strPartyPAN <> "" And Val(intNoOfHRA) > 3 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, j).DisplayText) = "" Then
                                             SheetSalary.Cells(i, j).FillColor = Color.Red
                                             AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, j).DisplayText.ToString, "Invalid   Name of lender 4", SheetSalary.Cells(i, j).GetReferenceA1.ToString, "0")

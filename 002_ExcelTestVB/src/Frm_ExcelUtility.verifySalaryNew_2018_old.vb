@@ -43,7 +43,7 @@ Partial Public Class Frm_ExcelUtility
     ''' </summary>
     Public Sub verifySalaryNew_2018_old()
         Dim i, z As Double
-        Dim FinalTaxDedByEmp As String = ""
+        Dim YesNoFlag As String = ""
         Dim LndrPN1 As String = ""
         Dim LndrPN2 As String = ""
         Dim LndrPN3 As String = ""
@@ -282,12 +282,12 @@ Partial Public Class Frm_ExcelUtility
                             SheetSalary.Cells(i, z).SetValue(CalculateSubstract(i, z, "43,46"))
                         Case 48 'dl27
                             'validation for only Asst year > 2016
-                            FinalTaxDedByEmp = SheetSalary.Cells(i, z).DisplayText
+                            YesNoFlag = SheetSalary.Cells(i, z).DisplayText
                             If AccYear > 2015 Then
                                 ' Y or N in either case is accepted. The check applies only when
                                 ' AccYear is above 2015; otherwise the cell keeps whatever colour
                                 ' it had.
-                                If UCase(FinalTaxDedByEmp) = "Y" Or UCase(FinalTaxDedByEmp) = "N" Then
+                                If UCase(YesNoFlag) = "Y" Or UCase(YesNoFlag) = "N" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.White
                                 Else
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -297,9 +297,9 @@ Partial Public Class Frm_ExcelUtility
 
                         Case 49
                             'validation for only Asst year > 2016
-                            FinalTaxDedByEmp = SheetSalary.Cells(i, z).DisplayText
+                            YesNoFlag = SheetSalary.Cells(i, z).DisplayText
                             If AccYear > 2015 Then
-                                If UCase(FinalTaxDedByEmp) = "Y" Or UCase(FinalTaxDedByEmp) = "N" Then
+                                If UCase(YesNoFlag) = "Y" Or UCase(YesNoFlag) = "N" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.White
                                 Else
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -316,7 +316,7 @@ Partial Public Class Frm_ExcelUtility
                             ' landlord slots that must be filled.
                             lenderTotalCnt = Val(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' With the rent flag Y the count must be 1 to 4. A value of 0,
                                     ' a blank, or 5 or more is reported.
                                     If (Val(lenderTotalCnt) > 0 And Val(lenderTotalCnt) < 5) Then
@@ -333,7 +333,7 @@ Partial Public Class Frm_ExcelUtility
                             LndrPN1 = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             SheetSalary.Cells(i, z).FillColor = Color.White
                             If AccYear > 2015 Then
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If Val(lenderTotalCnt) > 0 Then
                                         ' For landlord 1 the three placeholder words are
                                         ' themselves errors, unlike slots 2 to 4 where they stand
@@ -364,7 +364,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 52
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' The name of landlord 1 is required whenever its PAN column
                                     ' held text, whatever the declared count.
                                     If LndrPN1 <> "" Then
@@ -388,7 +388,7 @@ Partial Public Class Frm_ExcelUtility
                             LndrPN2 = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     SheetSalary.Cells(i, z).SetValue(Trim(SheetSalary.Cells(i, z).DisplayText.ToString).ToUpper)
                                     ' Slot 2 is checked only when the declared count is at least
                                     ' 2. A blank PAN is an error, but PANNOTAVBL, PANINVALID and
@@ -421,7 +421,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 54
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' A name is required only when PAN 2 is present and the count
                                     ' covers slot 2. An empty PAN slot never asks for a name.
                                     If LndrPN2 <> "" And Val(lenderTotalCnt) > 1 Then
@@ -439,7 +439,7 @@ Partial Public Class Frm_ExcelUtility
                             LndrPN3 = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     SheetSalary.Cells(i, z).SetValue(Trim(SheetSalary.Cells(i, z).DisplayText.ToString).ToUpper)
                                     If Val(lenderTotalCnt) > 2 Then
                                         If Not (LndrPN3 = "PANNOTAVBL" Or LndrPN3 = "PANINVALID" Or LndrPN3 = "PANAPPLIED") Then
@@ -465,7 +465,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 56
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If LndrPN3 <> "" And Val(lenderTotalCnt) > 2 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -482,7 +482,7 @@ Partial Public Class Frm_ExcelUtility
                             LndrPN4 = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     SheetSalary.Cells(i, z).SetValue(Trim(SheetSalary.Cells(i, z).DisplayText.ToString).ToUpper)
                                     If Val(lenderTotalCnt) > 3 Then
                                         If Not (LndrPN4 = "PANNOTAVBL" Or LndrPN4 = "PANINVALID" Or LndrPN4 = "PANAPPLIED") Then
@@ -508,7 +508,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 58
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If LndrPN4 <> "" And Val(lenderTotalCnt) > 3 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -522,16 +522,16 @@ Partial Public Class Frm_ExcelUtility
 
                         Case 59
                             If AccYear > 2015 Then
-                                ' From here FinalTaxDedByEmp holds this column's lender-interest
+                                ' From here YesNoFlag holds this column's lender-interest
                                 ' answer instead of the rent answer, and columns 60 to 68 follow
                                 ' it. Moving or dropping this assignment would make the lender
                                 ' checks follow the landlord flag.
-                                FinalTaxDedByEmp = ""
-                                FinalTaxDedByEmp = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
-                                If FinalTaxDedByEmp = "" Then
+                                YesNoFlag = ""
+                                YesNoFlag = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
+                                If YesNoFlag = "" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
-                                ElseIf FinalTaxDedByEmp <> "Y" And FinalTaxDedByEmp <> "N" Then
+                                ElseIf YesNoFlag <> "Y" And YesNoFlag <> "N" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Interest paid  to the lender under the head 'Income from house property'", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
                                 Else
@@ -545,7 +545,7 @@ Partial Public Class Frm_ExcelUtility
                             ' the lender flag is Y.
                             lenderTotalCnt = Val(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
                             If AccYear > 2015 Then
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If (Val(lenderTotalCnt) > 0 And Val(lenderTotalCnt) < 5) Then
                                         SheetSalary.Cells(i, z).FillColor = Color.White
                                     Else
@@ -561,7 +561,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' Lender 1 must be filled whenever the count is above 0.
                                     ' Unlike the landlord slots, the placeholder words get no
                                     ' exception here: PANNOTAVBL and the like go to IsValidPAN
@@ -588,7 +588,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 62
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk <> "" Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -605,7 +605,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' Lender slot 2 is required when the count is at least 2, and
                                     ' a value here with a count of 1 is reported by the ElseIf
                                     ' below. Columns 65 and 67 apply the same rule with 3 and 4.
@@ -635,7 +635,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk <> "" And Val(lenderTotalCnt) > 1 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -652,7 +652,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If Val(lenderTotalCnt) > 2 Then
                                         If strChk <> "" Then
                                             SheetSalary.Cells(i, z).SetValue(Trim(SheetSalary.Cells(i, z).DisplayText.ToString).ToUpper)
@@ -678,7 +678,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 66 '5_5 Name of lender 3
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk <> "" And Val(lenderTotalCnt) > 2 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -695,7 +695,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText)
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If Val(lenderTotalCnt) > 3 Then
                                         If strChk <> "" Then
                                             SheetSalary.Cells(i, z).SetValue(Trim(SheetSalary.Cells(i, z).DisplayText.ToString).ToUpper)
@@ -721,7 +721,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 68 ' 5_6_1 Name of lender 4
                             If AccYear > 2015 Then
                                 SheetSalary.Cells(i, z).FillColor = Color.White
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk <> "" And Val(lenderTotalCnt) > 3 Then
                                         If UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText) = "" Then
                                             SheetSalary.Cells(i, z).FillColor = Color.Red
@@ -735,15 +735,15 @@ Partial Public Class Frm_ExcelUtility
 
                         Case 69
                             If AccYear > 2015 Then
-                                ' FinalTaxDedByEmp is replaced again, now by the pension-fund
+                                ' YesNoFlag is replaced again, now by the pension-fund
                                 ' answer, and columns 70 to 76 follow it. It is uppercased, so "y"
                                 ' and "n" pass here.
-                                FinalTaxDedByEmp = ""
-                                FinalTaxDedByEmp = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If FinalTaxDedByEmp = "" Then
+                                YesNoFlag = ""
+                                YesNoFlag = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
+                                If YesNoFlag = "" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid   Whether contributions paid by the trustees", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
-                                ElseIf FinalTaxDedByEmp <> "Y" And FinalTaxDedByEmp <> "N" Then
+                                ElseIf YesNoFlag <> "Y" And YesNoFlag <> "N" Then
                                     SheetSalary.Cells(i, z).FillColor = Color.Red
                                     AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Whether contributions paid by the trustees", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
                                 Else
@@ -760,7 +760,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Name of superannuation fund", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -778,7 +778,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Date from which the employee has contributed", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -796,7 +796,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid  Date to which the employee has contributed", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -815,7 +815,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid Contribution Amount", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -834,7 +834,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid Contribution Rate", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -853,7 +853,7 @@ Partial Public Class Frm_ExcelUtility
                             strChk = ""
                             If AccYear > 2015 Then
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid Contribution amount of tax deducted", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
@@ -871,7 +871,7 @@ Partial Public Class Frm_ExcelUtility
                         Case 76
                             strChk = ""
                             If AccYear > 2015 Then
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     ' With the pension flag Y this cell is overwritten with the
                                     ' total of columns 25 and 73 before the presence check. The
                                     ' check below therefore looks at the computed value, not what
@@ -880,7 +880,7 @@ Partial Public Class Frm_ExcelUtility
                                     SheetSalary.Cells(i, z).SetValue(CalculateTotal(i, z, "25,73"))
                                 End If
                                 strChk = UCase(UtilityFunction.DBNullToStr(SheetSalary.Cells(i, z).DisplayText))
-                                If UCase(FinalTaxDedByEmp) = "Y" Then
+                                If UCase(YesNoFlag) = "Y" Then
                                     If strChk = "" Then
                                         SheetSalary.Cells(i, z).FillColor = Color.Red
                                         AddErrorInList("SalaryDetailsNew", i + 1, SheetSalary.Cells(i, z).DisplayText.ToString, "Invalid Gross total income including contribution repaid", SheetSalary.Cells(i, z).GetReferenceA1().ToString, "0")
