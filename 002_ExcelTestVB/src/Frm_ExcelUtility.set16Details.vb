@@ -46,8 +46,8 @@ Partial Public Class Frm_ExcelUtility
         Dim iSlNo As Double
         iSlNo = 1
 
-        Dim PQR As Object
-        Dim UVWXY As Object
+        Dim Line_No As Object
+        Dim Record_Type As Object
         Dim Deducting_Employee_ID As Object
         Dim Unit As Object
         Dim slno As Object
@@ -59,8 +59,8 @@ Partial Public Class Frm_ExcelUtility
         If Val(SalaryInf(Currentindex).Deduction16ii) > 0 Then
 
             iLineno = iLineno + 1
-            PQR = iLineno & UtilityFunction.AddDelimiter()
-            UVWXY = "S16" & UtilityFunction.AddDelimiter()
+            Line_No = iLineno & UtilityFunction.AddDelimiter()
+            Record_Type = "S16" & UtilityFunction.AddDelimiter()
             Deducting_Employee_ID = "1" & UtilityFunction.AddDelimiter()
             Unit = SD4
             slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -75,14 +75,14 @@ Partial Public Class Frm_ExcelUtility
             Book_Adjustment = ""
 
 
-            strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
+            strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
             iSlNo = iSlNo + 1
         End If
         If Val(SalaryInf(Currentindex).Deduction16iii) > 0 Then
 
             iLineno = iLineno + 1
-            PQR = iLineno & UtilityFunction.AddDelimiter()
-            UVWXY = "S16" & UtilityFunction.AddDelimiter()
+            Line_No = iLineno & UtilityFunction.AddDelimiter()
+            Record_Type = "S16" & UtilityFunction.AddDelimiter()
             Deducting_Employee_ID = "1" & UtilityFunction.AddDelimiter()
             Unit = SD4
             slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -95,14 +95,14 @@ Partial Public Class Frm_ExcelUtility
             Book_Adjustment = ""
             Val(SalaryInf(Currentindex).Deduction16ii)
 
-            strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
+            strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
             iSlNo = iSlNo + 1
         End If
 
         If Val(SalaryInf(Currentindex).Deduction16ia_stddeduction) > 0 Then
             iLineno = iLineno + 1
-            PQR = iLineno & UtilityFunction.AddDelimiter()
-            UVWXY = "S16" & UtilityFunction.AddDelimiter()
+            Line_No = iLineno & UtilityFunction.AddDelimiter()
+            Record_Type = "S16" & UtilityFunction.AddDelimiter()
             Deducting_Employee_ID = "1" & UtilityFunction.AddDelimiter()
             Unit = SD4
             slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -115,7 +115,7 @@ Partial Public Class Frm_ExcelUtility
             Book_Adjustment = ""
             Val(SalaryInf(Currentindex).Deduction16ia_stddeduction)
 
-            strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
+            strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & vbCrLf)
         End If
 
         ' Records the last line number used, which the caller needs because iLineno is passed
@@ -136,8 +136,8 @@ Partial Public Class Frm_ExcelUtility
         Dim iSlNo As Double
         iSlNo = 1
 
-        Dim PQR As Object
-        Dim UVWXY As Object
+        Dim Line_No As Object
+        Dim Record_Type As Object
         Dim Deducting_Employee_ID As Object
         Dim Unit As Object
         Dim slno As Object
@@ -151,8 +151,8 @@ Partial Public Class Frm_ExcelUtility
             If Val("" & DR1("Deduction16iii")) > 0 Then
 
                 iLineno = iLineno + 1
-                PQR = iLineno & UtilityFunction.AddDelimiter()
-                UVWXY = "P16" & UtilityFunction.AddDelimiter()
+                Line_No = iLineno & UtilityFunction.AddDelimiter()
+                Record_Type = "P16" & UtilityFunction.AddDelimiter()
                 Deducting_Employee_ID = BH3 & UtilityFunction.AddDelimiter()
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -167,14 +167,14 @@ Partial Public Class Frm_ExcelUtility
                 Book_Adjustment = ""
                 Val("" & DR1("Deduction16iii"))
 
-                strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
+                strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
                 iSlNo = iSlNo + 1
             End If
             If Val("" & DR1("Deduction16ia_stddeduction")) > 0 Then
 
                 iLineno = iLineno + 1
-                PQR = iLineno & UtilityFunction.AddDelimiter()
-                UVWXY = "P16" & UtilityFunction.AddDelimiter()
+                Line_No = iLineno & UtilityFunction.AddDelimiter()
+                Record_Type = "P16" & UtilityFunction.AddDelimiter()
                 Deducting_Employee_ID = BH3 & UtilityFunction.AddDelimiter()
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -187,7 +187,7 @@ Partial Public Class Frm_ExcelUtility
                 Book_Adjustment = ""
                 Val("" & DR1("Deduction16ia_stddeduction"))
 
-                strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
+                strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
             End If
 
             salaryiLineCount = iLineno
@@ -210,8 +210,8 @@ Partial Public Class Frm_ExcelUtility
         Dim iSlNo As Double
         iSlNo = 1
 
-        Dim PQR As Object
-        Dim UVWXY As Object
+        Dim Line_No As Object
+        Dim Record_Type As Object
         Dim Deducting_Employee_ID As Object
         Dim Unit As Object
         Dim slno As Object
@@ -225,8 +225,8 @@ Partial Public Class Frm_ExcelUtility
             If Val("" & DR1("Deduction16ii")) > 0 Then
 
                 iLineno = iLineno + 1
-                PQR = iLineno & UtilityFunction.AddDelimiter()
-                UVWXY = "S16" & UtilityFunction.AddDelimiter()
+                Line_No = iLineno & UtilityFunction.AddDelimiter()
+                Record_Type = "S16" & UtilityFunction.AddDelimiter()
                 Deducting_Employee_ID = BH3 & UtilityFunction.AddDelimiter()
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -259,7 +259,7 @@ Partial Public Class Frm_ExcelUtility
                 ' Book_Adjustment is the last field and is written empty with no trailing
                 ' delimiter before the line break.
                 Book_Adjustment = ""
-                strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
+                strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
                 ' The serial number advances only when a line is written, so serial numbers stay
                 ' consecutive within one employee's block and restart at 1 for the next call.
                 iSlNo = iSlNo + 1
@@ -267,8 +267,8 @@ Partial Public Class Frm_ExcelUtility
             If Val("" & DR1("Deduction16iii")) > 0 Then
 
                 iLineno = iLineno + 1
-                PQR = iLineno & UtilityFunction.AddDelimiter()
-                UVWXY = "S16" & UtilityFunction.AddDelimiter()
+                Line_No = iLineno & UtilityFunction.AddDelimiter()
+                Record_Type = "S16" & UtilityFunction.AddDelimiter()
                 Deducting_Employee_ID = BH3 & UtilityFunction.AddDelimiter()
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -290,14 +290,14 @@ Partial Public Class Frm_ExcelUtility
                 Book_Adjustment = ""
                 Val("" & DR1("Deduction16ii"))
 
-                strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
+                strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
                 iSlNo = iSlNo + 1
             End If
 
             If Val("" & DR1("Deduction16ia_stddeduction")) > 0 Then
                 iLineno = iLineno + 1
-                PQR = iLineno & UtilityFunction.AddDelimiter()
-                UVWXY = "S16" & UtilityFunction.AddDelimiter()
+                Line_No = iLineno & UtilityFunction.AddDelimiter()
+                Record_Type = "S16" & UtilityFunction.AddDelimiter()
                 Deducting_Employee_ID = BH3 & UtilityFunction.AddDelimiter()
                 Unit = SD4
                 slno = iSlNo & UtilityFunction.AddDelimiter()
@@ -314,7 +314,7 @@ Partial Public Class Frm_ExcelUtility
                 Book_Adjustment = ""
                 Val("" & DR1("Deduction16ia_stddeduction"))
 
-                strtext.Append(PQR & UVWXY & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
+                strtext.Append(Line_No & Record_Type & Deducting_Employee_ID & Unit & slno & Particulars & Amount & Book_Adjustment & Environment.NewLine)
             End If
 
             ' iLineno is passed ByVal, so the caller reads the last line number from
