@@ -18,11 +18,11 @@ Partial Public Class Frm_ExcelUtility
     ''' dlTotalNoDeductee is below one.
     ''' </summary>
     Private Sub FillDeductee26QV_ViewReturn()
-        Dim dtChallan As New DataTable
+        Dim dtDeducteeCopy As New DataTable
         ' The copy is taken before CreateDeducteeDetails_table runs, so the loops below read the
         ' rows as they were on entry while new rows go into DT_DeducteeDetails; looping over the
         ' copy also keeps the Rows.Add calls away from the collection being enumerated.
-        dtChallan = DT_DeducteeDetails.Copy
+        dtDeducteeCopy = DT_DeducteeDetails.Copy
 
         ' Counts only rows added by the ordinary, non-nil-challan loop; it stays 0 on the
         ' nil-challan path and is appended to the log name if an exception is caught.
@@ -90,7 +90,7 @@ Partial Public Class Frm_ExcelUtility
             ' rows in the snapshot are dropped. DataTable.Select also skips rows whose Rate is
             ' null under either filter.
             If ReturnNilChallan = False Then
-                For Each row As DataRow In dtChallan.Select("Rate > 0")
+                For Each row As DataRow In dtDeducteeCopy.Select("Rate > 0")
                     iDeducteeInfo = iDeducteeInfo + 1
                     NewRow1 = DT_DeducteeDetails.NewRow
                     Dim iSNo1 As Integer = CInt(iDeducteeInfo)
@@ -225,7 +225,7 @@ Partial Public Class Frm_ExcelUtility
             ' 1 to 3, then 4 and 5.
             If ReturnNilChallan = True Then
                 ' Same field copy as the ordinary loop, except that totdeductee is not counted.
-                For Each row As DataRow In dtChallan.Select("Rate > 0")
+                For Each row As DataRow In dtDeducteeCopy.Select("Rate > 0")
                     iDeducteeInfo = iDeducteeInfo + 1
                     NewRow1 = DT_DeducteeDetails.NewRow
                     Dim iSNo1 As Integer = CInt(iDeducteeInfo)
@@ -329,7 +329,7 @@ Partial Public Class Frm_ExcelUtility
                 ' A zero rate always gives Itax 0, so every row here gets blank deduction and
                 ' deposit dates and challan serial 0. Only a zero-amount row with a non-empty test
                 ' cell has that serial replaced by the lookup below.
-                For Each row As DataRow In dtChallan.Select("Rate = 0")
+                For Each row As DataRow In dtDeducteeCopy.Select("Rate = 0")
                     iDeducteeInfo = iDeducteeInfo + 1
                     NewRow1 = DT_DeducteeDetails.NewRow
                     Dim iSNo1 As Integer = CInt(iDeducteeInfo)

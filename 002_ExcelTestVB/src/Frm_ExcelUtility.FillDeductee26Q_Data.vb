@@ -32,7 +32,7 @@ Partial Public Class Frm_ExcelUtility
         CreateDeducteeDetails_table()
 
 
-        Dim BulkSQLInDB As New StringBuilder
+        Dim sbCsv As New StringBuilder
         ' Every 300,000 rows in the large-sheet branch, the process working set is trimmed.
         Dim iLimitLoop As Integer = 300000
         Dim IValBulk As Double = 0
@@ -69,7 +69,7 @@ Partial Public Class Frm_ExcelUtility
             iMaxRows26Q = sheet.GetDataRange.BottomRowIndex + 100
             Dim iDedCount As Integer = 0
             iDedCount = 0
-            Dim dtotripct As Double = 0
+            Dim dlRate As Double = 0
             Dim lMaxVCols26Q As Integer
             tmpExptDeducteeSrNo = 0
 
@@ -84,7 +84,7 @@ Partial Public Class Frm_ExcelUtility
             ' merged in batches, so no DataRow objects are made one by one.
             If iMaxRows26Q > 150000 Then
 
-                Dim FileTotripct As String = ""
+                Dim strCsvLine As String = ""
                 Dim strDelimiter As String = ","
                 Dim CnCDate As String = ""
                 Dim CnPayDedDate As String = ""
@@ -94,7 +94,7 @@ Partial Public Class Frm_ExcelUtility
                     System.IO.File.Delete(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv")
                 End If
 
-                BulkSQLInDB = New StringBuilder
+                sbCsv = New StringBuilder
 
                 Try
                     iColumnefectcount = NewSectionColno
@@ -133,7 +133,7 @@ Partial Public Class Frm_ExcelUtility
                         Else
                             IValWait = IValWait + 1
                         End If
-                        FileTotripct = ""
+                        strCsvLine = ""
                         iDedCount = 0
                         iDedCount = iDeducteeInfo
                         ' Builds one comma-separated record. Most sheet values are written twice
@@ -141,107 +141,107 @@ Partial Public Class Frm_ExcelUtility
                         ' pairs such as section/SectionCode and PAN/PermanentAccountNumber. Commas
                         ' inside cell text are replaced or removed so that a value cannot split
                         ' into extra CSV fields.
-                        FileTotripct = FileTotripct & iDedCount & strDelimiter
-                        FileTotripct = FileTotripct + arr2(0).Replace(",", " ") & strDelimiter
-                        FileTotripct = FileTotripct + arr2(0).Replace(",", " ") & strDelimiter
-                        FileTotripct = FileTotripct & iDeducteeInfo & strDelimiter
+                        strCsvLine = strCsvLine & iDedCount & strDelimiter
+                        strCsvLine = strCsvLine + arr2(0).Replace(",", " ") & strDelimiter
+                        strCsvLine = strCsvLine + arr2(0).Replace(",", " ") & strDelimiter
+                        strCsvLine = strCsvLine & iDeducteeInfo & strDelimiter
                         ' Only the new layout adds the two new-act section columns to the record.
                         ' Records therefore have more fields for assessment years from 2026.
                         If Val(MdlMain.AccYear) >= 2026 Then
-                            FileTotripct = FileTotripct + arr2(1) & strDelimiter
-                            FileTotripct = FileTotripct + arr2(2) & strDelimiter
+                            strCsvLine = strCsvLine + arr2(1) & strDelimiter
+                            strCsvLine = strCsvLine + arr2(2) & strDelimiter
                         End If
-                        FileTotripct = FileTotripct + arr2(1 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + arr2(1 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + MdlMain.ReplaceSplChr(arr2(2 + iColumnefectcount).ToUpper).Replace(",", "") & strDelimiter
-                        FileTotripct = FileTotripct + MdlMain.ReplaceSplChr(arr2(2 + iColumnefectcount).ToUpper).Replace(",", "") & strDelimiter
-                        FileTotripct = FileTotripct + arr2(3 + iColumnefectcount).ToUpper.Trim.Replace(",", "") & strDelimiter
-                        FileTotripct = FileTotripct + MdlMain.ReplaceSplChr(arr2(4 + iColumnefectcount)).Replace(",", " ") & strDelimiter
-                        FileTotripct = FileTotripct + MdlMain.ReplaceSplChr(arr2(4 + iColumnefectcount)).Replace(",", " ") & strDelimiter
+                        strCsvLine = strCsvLine + arr2(1 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(1 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + MdlMain.ReplaceSplChr(arr2(2 + iColumnefectcount).ToUpper).Replace(",", "") & strDelimiter
+                        strCsvLine = strCsvLine + MdlMain.ReplaceSplChr(arr2(2 + iColumnefectcount).ToUpper).Replace(",", "") & strDelimiter
+                        strCsvLine = strCsvLine + arr2(3 + iColumnefectcount).ToUpper.Trim.Replace(",", "") & strDelimiter
+                        strCsvLine = strCsvLine + MdlMain.ReplaceSplChr(arr2(4 + iColumnefectcount)).Replace(",", " ") & strDelimiter
+                        strCsvLine = strCsvLine + MdlMain.ReplaceSplChr(arr2(4 + iColumnefectcount)).Replace(",", " ") & strDelimiter
                         ' The amount is normalised through Val and fixed to two decimals. For
                         ' example, "1500" becomes "1500.00", and a non-numeric cell becomes
                         ' "0.00".
                         Dim d8 As String = Val(arr2(5 + iColumnefectcount)).ToString("0.00")
-                        FileTotripct = FileTotripct + d8 & strDelimiter
-                        FileTotripct = FileTotripct + d8 & strDelimiter
+                        strCsvLine = strCsvLine + d8 & strDelimiter
+                        strCsvLine = strCsvLine + d8 & strDelimiter
                         If arr2(6 + iColumnefectcount) <> "" Then
                             CnCDate = CDate(arr2(6 + iColumnefectcount))
                         Else
                             CnCDate = ""
                         End If
 
-                        FileTotripct = FileTotripct + CnCDate & strDelimiter
-                        FileTotripct = FileTotripct + CnCDate & strDelimiter
-                        FileTotripct = FileTotripct + arr2(7 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + arr2(7 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + CnCDate & strDelimiter
+                        strCsvLine = strCsvLine + CnCDate & strDelimiter
+                        strCsvLine = strCsvLine + arr2(7 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(7 + iColumnefectcount) & strDelimiter
                         ' The rate keeps four decimals, so "10" becomes "10.0000".
                         Dim d9 As String = Val(arr2(8 + iColumnefectcount)).ToString("0.0000")
 
-                        FileTotripct = FileTotripct + d9 & strDelimiter
-                        FileTotripct = FileTotripct + d9 & strDelimiter
-                        dtotripct = Val(arr2(8 + iColumnefectcount))
-                        FileTotripct = FileTotripct + arr2(9 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + d9 & strDelimiter
+                        strCsvLine = strCsvLine + d9 & strDelimiter
+                        dlRate = Val(arr2(8 + iColumnefectcount))
+                        strCsvLine = strCsvLine + arr2(9 + iColumnefectcount) & strDelimiter
                         Dim d10 As String = Val(arr2(10 + iColumnefectcount)).ToString("0.00")
                         Dim d11 As String = Val(arr2(11 + iColumnefectcount)).ToString("0.00")
                         Dim d12 As String = Val(arr2(12 + iColumnefectcount)).ToString("0.00")
-                        FileTotripct = FileTotripct + d10 & strDelimiter
-                        FileTotripct = FileTotripct + d11 & strDelimiter
-                        FileTotripct = FileTotripct + d12 & strDelimiter
+                        strCsvLine = strCsvLine + d10 & strDelimiter
+                        strCsvLine = strCsvLine + d11 & strDelimiter
+                        strCsvLine = strCsvLine + d12 & strDelimiter
 
                         ' Column 13 + offset holds the total tax deducted. The TDS, surcharge and
                         ' cess values d10 to d12 are then repeated for the second set of
                         ' deducted-amount fields.
-                        FileTotripct = FileTotripct + Val(arr2(13 + iColumnefectcount)).ToString("0.00") & strDelimiter
-                        FileTotripct = FileTotripct + d10 & strDelimiter
-                        FileTotripct = FileTotripct + d11 & strDelimiter
-                        FileTotripct = FileTotripct + d12 & strDelimiter
+                        strCsvLine = strCsvLine + Val(arr2(13 + iColumnefectcount)).ToString("0.00") & strDelimiter
+                        strCsvLine = strCsvLine + d10 & strDelimiter
+                        strCsvLine = strCsvLine + d11 & strDelimiter
+                        strCsvLine = strCsvLine + d12 & strDelimiter
                         Dim d14 As String = arr2(14 + iColumnefectcount).Trim
                         ' A non-blank deduction date is written three times, one for each date
                         ' field. A blank date adds three empty fields.
                         If d14 <> "" Then
                             CnPayDedDate = CDate(d14)
 
-                            FileTotripct = FileTotripct + CDate(CnPayDedDate) & strDelimiter
+                            strCsvLine = strCsvLine + CDate(CnPayDedDate) & strDelimiter
 
-                            FileTotripct = FileTotripct + CDate(CnPayDedDate) & strDelimiter
+                            strCsvLine = strCsvLine + CDate(CnPayDedDate) & strDelimiter
 
-                            FileTotripct = FileTotripct + CDate(CnPayDedDate) & strDelimiter
+                            strCsvLine = strCsvLine + CDate(CnPayDedDate) & strDelimiter
 
                         Else
                             CnPayDedDate = ""
-                            FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
-                            FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
-                            FileTotripct = FileTotripct + CnPayDedDate & strDelimiter
+                            strCsvLine = strCsvLine + CnPayDedDate & strDelimiter
+                            strCsvLine = strCsvLine + CnPayDedDate & strDelimiter
+                            strCsvLine = strCsvLine + CnPayDedDate & strDelimiter
                         End If
 
-                        FileTotripct = FileTotripct + Val(arr2(15 + iColumnefectcount)).ToString("0.00") & strDelimiter
+                        strCsvLine = strCsvLine + Val(arr2(15 + iColumnefectcount)).ToString("0.00") & strDelimiter
 
                         ' BSR code and bank challan number are copied only when the challan serial
                         ' is positive. Otherwise each of the three fields is a single space.
                         If Val(arr2(18 + iColumnefectcount)) > 0 Then
-                            FileTotripct = FileTotripct + arr2(16 + iColumnefectcount) & strDelimiter
-                            FileTotripct = FileTotripct + arr2(16 + iColumnefectcount) & strDelimiter
-                            FileTotripct = FileTotripct + arr2(17 + iColumnefectcount) & strDelimiter
+                            strCsvLine = strCsvLine + arr2(16 + iColumnefectcount) & strDelimiter
+                            strCsvLine = strCsvLine + arr2(16 + iColumnefectcount) & strDelimiter
+                            strCsvLine = strCsvLine + arr2(17 + iColumnefectcount) & strDelimiter
                         Else
-                            FileTotripct = FileTotripct + " " & strDelimiter
-                            FileTotripct = FileTotripct + " " & strDelimiter
-                            FileTotripct = FileTotripct + " " & strDelimiter
+                            strCsvLine = strCsvLine + " " & strDelimiter
+                            strCsvLine = strCsvLine + " " & strDelimiter
+                            strCsvLine = strCsvLine + " " & strDelimiter
 
                         End If
                         Dim d19 As String = Val(arr2(18 + iColumnefectcount)).ToString()
                         ' Either way the challan serial is written as Val of the cell. A blank
                         ' cell gives d19 = "0".
                         If arr2(18 + iColumnefectcount).Trim <> "" Then
-                            FileTotripct = FileTotripct & Val(arr2(18 + iColumnefectcount)) & strDelimiter
+                            strCsvLine = strCsvLine & Val(arr2(18 + iColumnefectcount)) & strDelimiter
                         Else
-                            FileTotripct = FileTotripct + d19 & strDelimiter
+                            strCsvLine = strCsvLine + d19 & strDelimiter
 
                         End If
-                        dtotripct = 0
+                        dlRate = 0
                         Dim d20 As String = arr2(19 + iColumnefectcount)
-                        FileTotripct = FileTotripct + d20 & strDelimiter
-                        FileTotripct = FileTotripct + d20 & strDelimiter
-                        FileTotripct = FileTotripct + d20 & strDelimiter
+                        strCsvLine = strCsvLine + d20 & strDelimiter
+                        strCsvLine = strCsvLine + d20 & strDelimiter
+                        strCsvLine = strCsvLine + d20 & strDelimiter
                         ' CertificateReason keeps the first non-blank reason met across all rows.
                         ' Later rows never replace it once it is set.
                         If CertificateReason.Trim = "" Then
@@ -250,12 +250,12 @@ Partial Public Class Frm_ExcelUtility
                             End If
 
                         End If
-                        FileTotripct = FileTotripct + arr2(20 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + arr2(21 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + arr2(22 + iColumnefectcount) & strDelimiter
-                        FileTotripct = FileTotripct + arr2(23 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(20 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(21 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(22 + iColumnefectcount) & strDelimiter
+                        strCsvLine = strCsvLine + arr2(23 + iColumnefectcount) & strDelimiter
 
-                        BulkSQLInDB.AppendLine(FileTotripct)
+                        sbCsv.AppendLine(strCsvLine)
                         IValBulk = IValBulk + 1
                         ' Each time IValBulk reaches 300,000, SetProcessWorkingSetSize with -1, -1
                         ' asks Windows to trim the process working set. A failure is only logged
@@ -286,10 +286,10 @@ Partial Public Class Frm_ExcelUtility
                                 System.IO.File.Delete(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv")
                             End If
                             Dim writer_i As TextWriter = New StreamWriter(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv", False)
-                            writer_i.Write(BulkSQLInDB)
+                            writer_i.Write(sbCsv)
                             writer_i.Close()
                             writer_i.Dispose()
-                            BulkSQLInDB.Clear()
+                            sbCsv.Clear()
                             Dim fn As String = Application.StartupPath + "\" + "TmpCSVExcel" + ".csv"
                             DT_DeducteeDetails.Merge(CSVToDataTable(fn), True)
                         End If
@@ -305,10 +305,10 @@ Partial Public Class Frm_ExcelUtility
                             System.IO.File.Delete(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv")
                         End If
                         Dim writer_i As TextWriter = New StreamWriter(Application.StartupPath + "\" + "TmpCSVExcel" + ".csv", False)
-                        writer_i.Write(BulkSQLInDB)
+                        writer_i.Write(sbCsv)
                         writer_i.Close()
                         writer_i.Dispose()
-                        BulkSQLInDB.Clear()
+                        sbCsv.Clear()
                         Dim fn As Object = Application.StartupPath + "\" + "TmpCSVExcel" + ".csv"
                         DT_DeducteeDetails.Merge(CSVToDataTable(fn), True)
                     End If
@@ -395,7 +395,7 @@ Partial Public Class Frm_ExcelUtility
                     Dim d8Val As Double = Val(arr(8 + iColumnefectcount))
                     D1("Rate") = d8Val
                     D1("RateAtWhichTaxDeducted") = d8Val
-                    dtotripct = d8Val
+                    dlRate = d8Val
 
                     D1("GrossingUpIndicator") = arr(9 + iColumnefectcount)
 
@@ -414,7 +414,7 @@ Partial Public Class Frm_ExcelUtility
                     ' example, 10,000 at 10 gives 1,000, which is positive, so the challan serial
                     ' is taken from the sheet. With a zero amount or rate the result is 0, and the
                     ' serial is set to 0 unless the serial cell has text.
-                    Dim RequriedDeductedAMT As Double = Math.Round(((d6Val * dtotripct) / 100), 0)
+                    Dim RequriedDeductedAMT As Double = Math.Round(((d6Val * dlRate) / 100), 0)
 
                     Dim d14 As String = arr(14 + iColumnefectcount).Trim
                     If d14 <> "" Then
@@ -450,7 +450,7 @@ Partial Public Class Frm_ExcelUtility
                         D1("ChallanSerialNo") = Val(d18)
                     End If
 
-                    dtotripct = 0
+                    dlRate = 0
 
                     Dim d20 As String = arr(19 + iColumnefectcount)
                     D1("ReasonForNonDeduction") = d20

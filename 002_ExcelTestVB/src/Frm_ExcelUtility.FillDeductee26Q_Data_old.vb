@@ -34,7 +34,7 @@ Partial Public Class Frm_ExcelUtility
         Dim ColCtr As Integer = 0
         Dim ColCtrNew As Integer = 0
         Dim NewRow As DataRow
-        Dim tmpAmtPaid As Double
+        Dim tmpRate As Double
 
         Dim datCtr As Double = 0
         Dim isUpdating As Boolean = False
@@ -166,7 +166,7 @@ Partial Public Class Frm_ExcelUtility
                             tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText).ToString("0.0000") & delimiter_Comma
                             tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText).ToString("0.0000") & delimiter_Comma
 
-                            tmpAmtPaid = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
+                            tmpRate = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 9 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 10 + ColCtrNew).DisplayText).ToString("0.00") & delimiter_Comma
                             tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 11 + ColCtrNew).DisplayText).ToString("0.00") & delimiter_Comma
@@ -211,7 +211,7 @@ Partial Public Class Frm_ExcelUtility
                             Else
                                 tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText) & delimiter_Comma
                             End If
-                            tmpAmtPaid = 0
+                            tmpRate = 0
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText & delimiter_Comma
@@ -317,7 +317,7 @@ Partial Public Class Frm_ExcelUtility
                         NewRow("Rate") = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
                         NewRow("RateAtWhichTaxDeducted") = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
 
-                        tmpAmtPaid = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
+                        tmpRate = Val(sheet.Cells(RowCtr, 8 + ColCtrNew).DisplayText)
 
                         NewRow("GrossingUpIndicator") = sheet.Cells(RowCtr, 9 + ColCtrNew).DisplayText.ToString
                         NewRow("TDS") = Val(sheet.Cells(RowCtr, 10 + ColCtrNew).DisplayText)
@@ -327,10 +327,10 @@ Partial Public Class Frm_ExcelUtility
                         NewRow("TDSDeducted") = Val(sheet.Cells(RowCtr, 10 + ColCtrNew).DisplayText)
                         NewRow("SurchargeDeducted") = Val(sheet.Cells(RowCtr, 11 + ColCtrNew).DisplayText)
                         NewRow("CessDeducted") = Val(sheet.Cells(RowCtr, 12 + ColCtrNew).DisplayText)
-                        ' tmpAmtPaid holds the rate at this point, so this is payment times rate
+                        ' tmpRate holds the rate at this point, so this is payment times rate
                         ' over 100, rounded to whole units. For example, 50,000 at 10 gives 5,000.
                         ' This value decides the default challan serial below.
-                        Dim tmpTotalRate As Double = Math.Round(tmpPaymentAmt * tmpAmtPaid / 100, 0)
+                        Dim tmpExpectedTax As Double = Math.Round(tmpPaymentAmt * tmpRate / 100, 0)
                         If sheet.Cells(RowCtr, 14 + ColCtrNew).DisplayText.Trim <> "" Then
                             NewRow("DateofDeduction") = sheet.Cells(RowCtr, 14 + ColCtrNew).DisplayText
                             NewRow("DateOnWhicheTaxDeducted") = sheet.Cells(RowCtr, 14 + ColCtrNew).DisplayText
@@ -348,7 +348,7 @@ Partial Public Class Frm_ExcelUtility
 
                         ' The challan serial column is used only when the computed tax is
                         ' positive. Otherwise the serial starts at 0.
-                        If tmpTotalRate > 0 Then
+                        If tmpExpectedTax > 0 Then
                             NewRow("ChallanSerialNo") = Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText.ToString)
                         Else
                             NewRow("ChallanSerialNo") = 0
@@ -358,7 +358,7 @@ Partial Public Class Frm_ExcelUtility
                         If sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText.ToString.Trim() <> "" Then
                             NewRow("ChallanSerialNo") = Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText.ToString)
                         End If
-                        tmpAmtPaid = 0
+                        tmpRate = 0
                         NewRow("ReasonForNonDeduction") = sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText
                         NewRow("Reason") = sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText
                         NewRow("NonLowerDeduction") = sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText
