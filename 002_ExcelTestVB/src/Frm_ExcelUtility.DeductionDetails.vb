@@ -505,12 +505,12 @@ Partial Public Class Frm_ExcelUtility
 
         ' The = comparison here is numeric, so any numeric zero matches, unlike the Equals test in
         ' setNilChallanEntry. The count is taken even when the 24Q branch does not use it.
-        Dim section_ As Integer = (From P In MdlMain.DT_DeducteeDetails Where P("ChallanSerialNo") = 0 And P("TDS") = 0 Select P).Count()
+        Dim iNilDeducteeCount As Integer = (From P In MdlMain.DT_DeducteeDetails Where P("ChallanSerialNo") = 0 And P("TDS") = 0 Select P).Count()
 
         If FormName = "24Q" Then
             iDeductee = iNilChallan
         Else
-            iDeductee = section_
+            iDeductee = iNilDeducteeCount
         End If
         getTotalDeducteeforChallan = iDeductee
 

@@ -24,16 +24,16 @@ Partial Public Class Frm_ExcelUtility
             Dim k As Integer = sheet.GetDataRange().BottomRowIndex - 1
 
             If (FormName = "27EQ") Then
-                For Each Str As DataRow In DT_DeducteeDetails.Rows
+                For Each deducteeRow As DataRow In DT_DeducteeDetails.Rows
                     ' Val turns a blank or non-numeric rate into 0, so a row with a missing rate
                     ' and a filled section also counts; a null section counts as blank.
-                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (("" & Str("section")).Trim <> "") Then
+                    If (Val("" & deducteeRow("RateAtWhichTaxDeducted")) = 0) And (("" & deducteeRow("section")).Trim <> "") Then
                         Return True
                     End If
                 Next
             Else
-                For Each Str As DataRow In DT_DeducteeDetails.Rows
-                    If (Val("" & Str("RateAtWhichTaxDeducted")) = 0) And (("" & Str("section")).Trim <> "") Then
+                For Each deducteeRow As DataRow In DT_DeducteeDetails.Rows
+                    If (Val("" & deducteeRow("RateAtWhichTaxDeducted")) = 0) And (("" & deducteeRow("section")).Trim <> "") Then
                         Return True
                     End If
                 Next
