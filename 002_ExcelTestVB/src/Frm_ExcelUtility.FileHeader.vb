@@ -23,21 +23,13 @@ Partial Public Class Frm_ExcelUtility
         Try
             Dim k As Integer = sheet.GetDataRange().BottomRowIndex - 1
 
-            If (FormName = "27EQ") Then
-                For Each deducteeRow As DataRow In DT_DeducteeDetails.Rows
-                    ' Val turns a blank or non-numeric rate into 0, so a row with a missing rate
-                    ' and a filled section also counts; a null section counts as blank.
-                    If (Val("" & deducteeRow("RateAtWhichTaxDeducted")) = 0) And (("" & deducteeRow("section")).Trim <> "") Then
-                        Return True
-                    End If
-                Next
-            Else
-                For Each deducteeRow As DataRow In DT_DeducteeDetails.Rows
-                    If (Val("" & deducteeRow("RateAtWhichTaxDeducted")) = 0) And (("" & deducteeRow("section")).Trim <> "") Then
-                        Return True
-                    End If
-                Next
-            End If
+            For Each deducteeRow As DataRow In DT_DeducteeDetails.Rows
+                ' Val turns a blank or non-numeric rate into 0, so a row with a missing rate
+                ' and a filled section also counts; a null section counts as blank.
+                If (Val("" & deducteeRow("RateAtWhichTaxDeducted")) = 0) And (("" & deducteeRow("section")).Trim <> "") Then
+                    Return True
+                End If
+            Next
             Return False
         Catch ex As Exception
             ' Any error while reading the rows reports that no such row exists.

@@ -206,11 +206,7 @@ Partial Public Class Frm_ExcelUtility
                                 tmp_newRow = tmp_newRow & " " & delimiter_Comma
                             End If
 
-                            If sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText.ToString().Trim() <> "" Then
-                                tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText) & delimiter_Comma
-                            Else
-                                tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText) & delimiter_Comma
-                            End If
+                            tmp_newRow = tmp_newRow & Val(sheet.Cells(RowCtr, 18 + ColCtrNew).DisplayText) & delimiter_Comma
                             tmpRate = 0
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText & delimiter_Comma
@@ -221,9 +217,6 @@ Partial Public Class Frm_ExcelUtility
                                 CertificateReason = sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText.ToString
                             End If
 
-                            If sheet.Cells(RowCtr, 19 + ColCtrNew).DisplayText <> "" Then
-
-                            End If
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 20 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 21 + ColCtrNew).DisplayText & delimiter_Comma
                             tmp_newRow = tmp_newRow & sheet.Cells(RowCtr, 22 + ColCtrNew).DisplayText & delimiter_Comma

@@ -95,40 +95,24 @@ Partial Public Class Frm_ExcelUtility
                 CD17 = AddDelimiter() & ""
                 ' In this branch both form types produce identical fields, with the date in CD19
                 ' and CD18 left empty.
-                If FormName = "24Q" Then
-                    CD18 = AddDelimiter() & ""
-                    ' Implicit conversion of the cell's shown text to a Date. Text that cannot be
-                    ' converted raises an error that is skipped, leaving dtCellDate unchanged.
-                    dtCellDate = sheetDeductor.Cells(30, 1).DisplayText
-                    strFind1 = "/"
-                    strReplace1 = ""
-                    ' The "ddMMyyyy" pattern yields eight digits: two for the day, two for the
-                    ' month and four for the year. The following replacements strip any slash,
-                    ' backslash or hyphen still present.
-                    strDate1 = xplace(dtCellDate.ToString("ddMMyyyy"), strFind1, strReplace1)
-                    strFind2 = "\"
-                    strReplace2 = ""
-                    strDate2 = xplace(strDate1, strFind2, strReplace2)
-                    strFind3 = "-"
-                    strReplace3 = ""
-                    CD19 = xplace(strDate2, strFind3, strReplace3) & AddDelimiter()
-                    CD20 = AddDelimiter() & ""
-                    CD21 = "0.00" & AddDelimiter()
-                Else
-                    CD18 = AddDelimiter() & ""
-                    dtCellDate = sheetDeductor.Cells(30, 1).DisplayText
-                    strFind1 = "/"
-                    strReplace1 = ""
-                    strDate1 = xplace(dtCellDate.ToString("ddMMyyyy"), strFind1, strReplace1)
-                    strFind2 = "\"
-                    strReplace2 = ""
-                    strDate2 = xplace(strDate1, strFind2, strReplace2)
-                    strFind3 = "-"
-                    strReplace3 = ""
-                    CD19 = xplace(strDate2, strFind3, strReplace3) & AddDelimiter()
-                    CD20 = AddDelimiter() & ""
-                    CD21 = "0.00" & AddDelimiter()
-                End If
+                CD18 = AddDelimiter() & ""
+                ' Implicit conversion of the cell's shown text to a Date. Text that cannot be
+                ' converted raises an error that is skipped, leaving dtCellDate unchanged.
+                dtCellDate = sheetDeductor.Cells(30, 1).DisplayText
+                strFind1 = "/"
+                strReplace1 = ""
+                ' The "ddMMyyyy" pattern yields eight digits: two for the day, two for the
+                ' month and four for the year. The following replacements strip any slash,
+                ' backslash or hyphen still present.
+                strDate1 = xplace(dtCellDate.ToString("ddMMyyyy"), strFind1, strReplace1)
+                strFind2 = "\"
+                strReplace2 = ""
+                strDate2 = xplace(strDate1, strFind2, strReplace2)
+                strFind3 = "-"
+                strReplace3 = ""
+                CD19 = xplace(strDate2, strFind3, strReplace3) & AddDelimiter()
+                CD20 = AddDelimiter() & ""
+                CD21 = "0.00" & AddDelimiter()
                 CD22 = Trim("0.00") & AddDelimiter()
                 CD23 = AddDelimiter() & ""
                 CD24 = AddDelimiter() & ""

@@ -191,11 +191,7 @@ Partial Public Class Frm_ExcelUtility
             For i = 0 To UBound(aNilChallan)
                 For j = i + 1 To UBound(aNilChallan)
                     If sectionValue(j) = sectionValue(i) Then
-                        If j < UBound(aNilChallan) Then
-                            sectionValue(j) = ""
-                        Else
-                            sectionValue(j) = ""
-                        End If
+                        sectionValue(j) = ""
                     End If
                 Next j
             Next i
