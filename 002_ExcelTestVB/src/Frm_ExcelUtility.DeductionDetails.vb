@@ -433,7 +433,6 @@ Partial Public Class Frm_ExcelUtility
         sw_txt.Write(strText_sb)
         setNilChallanEntry = strText_sb.ToString
         FinishWaiting()
-        Exit Function
 
     End Function
 
@@ -490,7 +489,6 @@ Partial Public Class Frm_ExcelUtility
             strText_sb.Append(setTotalChallan(j, arySection, iLineno, iChallanSerialNo, savewhere, BH))
         End If
         setNilChallanEntry_old = strText_sb.ToString
-        Exit Function
 
     End Function
 
@@ -513,8 +511,6 @@ Partial Public Class Frm_ExcelUtility
             iDeductee = iNilDeducteeCount
         End If
         getTotalDeducteeforChallan = iDeductee
-
-        Exit Function
 
     End Function
 
@@ -539,7 +535,6 @@ Partial Public Class Frm_ExcelUtility
             Next
         End If
         getTotalDeducteeforChallan_Old = iDeductee
-        Exit Function
 
     End Function
 #End Region

@@ -49,7 +49,6 @@ Partial Public Class Frm_ExcelUtility
                 ' still loaded.
                 If Trim(SheetSalary.Cells(iSalaryRow, 0).DisplayText.ToString) = "" And Trim(SheetSalary.Cells(iSalaryRow, 3).DisplayText.ToString) = "" Then Exit For
                 Dim dr1 As DataRow = DT_SalaryDetails.NewRow
-                Dim PANNo As String = SheetSalary.Cells(iSalaryRow, 93).DisplayText.Trim.ToUpper
                 ' Val parses the displayed text only up to the first character it cannot read and
                 ' gives 0 for blank or text cells. The number formats must therefore not insert
                 ' group separators: "1,50,000" reads as 1.

@@ -91,7 +91,6 @@ Partial Public Class Frm_ExcelUtility
 
                 Dim NewRowSal As DataRow = DT_SalarySection194P.NewRow
 
-                Dim EmpCat As String = SheetSalary194P.Cells(iSal, 4).DisplayText.Trim.ToUpper
                 ' Val takes the leading number of the displayed text, so a blank or non-numeric
                 ' serial is stored as 0.
                 NewRowSal("EmpSerial") = Val(SheetSalary194P.Cells(iSal, 0).DisplayText)

@@ -16,7 +16,6 @@ Partial Public Class Frm_ExcelUtility
     ''' </summary>
     Private Function dateformatstring(d As String) As String
 
-        d = "5/7/2019"
         Dim c As String = Nothing
         Return c
     End Function

@@ -470,7 +470,6 @@ Ch1:
                             Dim ChallanID As String
 
                             ChallanID = ""
-                            ChallanID = ""
                             ChallanID = Trim(UCase(DBNullToStr(sheet.Cells(r, 25).DisplayText))) & ""
                             ChallanID = Trim(ChallanID)
                             ChallanID = ChallanID & " " & Trim(UCase(DBNullToStr(sheet.Cells(r, 26).DisplayText)))

@@ -425,7 +425,6 @@ Partial Public Class Frm_ExcelUtility
             ' Any exception skips the assignments above. The function then returns Nothing instead
             ' of partial lines, and salaryiLineCount keeps whatever value it held before the
             ' failure.
-            Dim tt = ex
         End Try
         Return sReturn
     End Function
