@@ -113,7 +113,7 @@ Partial Public Class Frm_ExcelUtility
                 CD19 = xplace(strDate2, strFind3, strReplace3) & AddDelimiter()
                 CD20 = AddDelimiter() & ""
                 CD21 = "0.00" & AddDelimiter()
-                CD22 = Trim("0.00") & AddDelimiter()
+                CD22 = "0.00" & AddDelimiter()
                 CD23 = AddDelimiter() & ""
                 CD24 = AddDelimiter() & ""
                 CD25 = AddDelimiter() & ""
@@ -219,20 +219,20 @@ Partial Public Class Frm_ExcelUtility
                     End If
                 End If
                 ' Pre-2026 lines carry zero amounts in most of CD22 to CD35; CD28 alone is empty.
-                CD22 = Trim("0.00") & AddDelimiter()
-                CD23 = Trim("0.00") & AddDelimiter()
-                CD24 = Trim("0.00") & AddDelimiter()
-                CD25 = Trim("0.00") & AddDelimiter()
-                CD26 = Trim("0.00") & AddDelimiter()
-                CD27 = Trim("0.00") & AddDelimiter()
+                CD22 = "0.00" & AddDelimiter()
+                CD23 = "0.00" & AddDelimiter()
+                CD24 = "0.00" & AddDelimiter()
+                CD25 = "0.00" & AddDelimiter()
+                CD26 = "0.00" & AddDelimiter()
+                CD27 = "0.00" & AddDelimiter()
                 CD28 = AddDelimiter() & ""
-                CD29 = Trim("0.00") & AddDelimiter()
-                CD30 = Trim("0.00") & AddDelimiter()
-                CD31 = Trim("0.00") & AddDelimiter()
-                CD32 = Trim("0.00") & AddDelimiter()
-                CD33 = Trim("0.00") & AddDelimiter()
-                CD34 = Trim("0.00") & AddDelimiter()
-                CD35 = Trim("0.00") & AddDelimiter()
+                CD29 = "0.00" & AddDelimiter()
+                CD30 = "0.00" & AddDelimiter()
+                CD31 = "0.00" & AddDelimiter()
+                CD32 = "0.00" & AddDelimiter()
+                CD33 = "0.00" & AddDelimiter()
+                CD34 = "0.00" & AddDelimiter()
+                CD35 = "0.00" & AddDelimiter()
                 CD36 = AddDelimiter() & ""
                 CD37 = AddDelimiter() & ""
                 CD38 = AddDelimiter() & ""
@@ -240,7 +240,7 @@ Partial Public Class Frm_ExcelUtility
                 ' After 2011, CD39 is a "0.00" field; for 2011 and earlier it is empty. CD40 is an
                 ' empty field in both cases.
                 If AccYear > 2011 Then
-                    CD39 = Trim("0.00") & AddDelimiter()
+                    CD39 = "0.00" & AddDelimiter()
                     CD40 = AddDelimiter() & ""
                 Else
                     CD39 = AddDelimiter() & ""

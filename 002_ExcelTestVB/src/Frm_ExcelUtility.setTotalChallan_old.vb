@@ -69,20 +69,20 @@ Partial Public Class Frm_ExcelUtility
             End If
 
             ' Every amount field is written as 0.00, except DD28, which is left empty.
-            DD22 = Trim("0.00") & AddDelimiter()
-            DD23 = Trim("0.00") & AddDelimiter()
-            DD24 = Trim("0.00") & AddDelimiter()
-            DD25 = Trim("0.00") & AddDelimiter()
-            DD26 = Trim("0.00") & AddDelimiter()
-            DD27 = Trim("0.00") & AddDelimiter()
+            DD22 = "0.00" & AddDelimiter()
+            DD23 = "0.00" & AddDelimiter()
+            DD24 = "0.00" & AddDelimiter()
+            DD25 = "0.00" & AddDelimiter()
+            DD26 = "0.00" & AddDelimiter()
+            DD27 = "0.00" & AddDelimiter()
             DD28 = AddDelimiter()
-            DD29 = Trim("0.00") & AddDelimiter()
-            DD30 = Trim("0.00") & AddDelimiter()
-            DD31 = Trim("0.00") & AddDelimiter()
-            DD32 = Trim("0.00") & AddDelimiter()
-            DD33 = Trim("0.00") & AddDelimiter()
-            DD34 = Trim("0.00") & AddDelimiter()
-            DD35 = Trim("0.00") & AddDelimiter()
+            DD29 = "0.00" & AddDelimiter()
+            DD30 = "0.00" & AddDelimiter()
+            DD31 = "0.00" & AddDelimiter()
+            DD32 = "0.00" & AddDelimiter()
+            DD33 = "0.00" & AddDelimiter()
+            DD34 = "0.00" & AddDelimiter()
+            DD35 = "0.00" & AddDelimiter()
 
             CD36 = AddDelimiter()
             CD37 = AddDelimiter()
@@ -90,7 +90,7 @@ Partial Public Class Frm_ExcelUtility
             CD39 = ""
             ' CD39 is 0.00 only when AccYear is above 2011, and empty otherwise.
             If CDbl(AccYear) > 2011 Then
-                CD39 = Trim("0.00") & AddDelimiter()
+                CD39 = "0.00" & AddDelimiter()
                 CD40 = AddDelimiter() 'Total Deducted Through Book Entry.........
             Else
                 CD39 = AddDelimiter()
