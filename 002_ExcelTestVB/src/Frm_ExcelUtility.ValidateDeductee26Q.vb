@@ -381,12 +381,12 @@ Partial Public Class Frm_ExcelUtility
                                     ' Formula check shared by most columns. A cell whose formula
                                     ' starts with "=" triggers a one-time OK message giving the
                                     ' one-based row and column, the deductee name and the PAN. The
-                                    ' result is compared with "7": one path leaves the column
+                                    ' result is compared with DialogResult.No: one path leaves the column
                                     ' loop, the other sets LastButtonClickOK and marks the cell.
                                     ' Once that flag is set, no further formula is reported in
                                     ' this run.
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -417,7 +417,7 @@ Partial Public Class Frm_ExcelUtility
                                 If TotalDeducteeCount < 100000 Then
 
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
 
                                             LastButtonClickOK = False
                                             Exit For
@@ -446,7 +446,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
 
                                             LastButtonClickOK = False
                                             Exit For
@@ -577,7 +577,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -610,7 +610,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -635,7 +635,7 @@ Partial Public Class Frm_ExcelUtility
                                 dr("Surcharge") = DBNullTodecimal(values(n))
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -661,7 +661,7 @@ Partial Public Class Frm_ExcelUtility
                                 dr("EducationCess") = DBNullTodecimal(values(n))
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -719,7 +719,7 @@ Partial Public Class Frm_ExcelUtility
                                 dr("TotalTaxDeducted") = DBNullTodecimal(values(n))
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -789,7 +789,7 @@ Partial Public Class Frm_ExcelUtility
                                     ' it reads the cell's own formula and text, because the cell
                                     ' may have been cleared just above.
                                     If Strings.Left(sheet.Cells(i, n).Formula.ToString(), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
@@ -818,7 +818,7 @@ Partial Public Class Frm_ExcelUtility
                                 End If
                                 If TotalDeducteeCount < 100000 Then
                                     If Strings.Left(AllFormaula(n), 1) = "=" And Not LastButtonClickOK Then
-                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                                        If MessageBox.Show("Formula is not allowed in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(values(4 + NewSectionColno)) & " , PAN No : " & Trim(values(2 + NewSectionColno)) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                                             LastButtonClickOK = False
                                             Exit For
                                         Else
