@@ -799,8 +799,6 @@ Partial Public Class Frm_ExcelUtility
                                         End If
                                     End If
                                 End If
-                                If sheet.Cells(i, 14 + NewSectionColno).DisplayText.ToString() <> "" Then
-                                End If
 
                             Case 15 + NewSectionColno 'TDS Deposit
                                 ' The deposited tax goes through CheckAmount26Q,
@@ -1186,11 +1184,6 @@ Partial Public Class Frm_ExcelUtility
 
                                         ElseIf AccYear > 2011 Then
 
-                                            If strSection = "194J" Then
-                                                If CurrentVal = "S" Or CurrentVal = "Z" Or CurrentVal = "" Then
-
-                                                End If
-                                            End If
                                         Else
                                             ' At the lowest AccYears of this chain, reason "S" on
                                             ' "194J" is flagged.
@@ -1286,13 +1279,6 @@ Partial Public Class Frm_ExcelUtility
                                         End If
 
                                         If AccYear > 2012 Then
-                                            If strSection <> "" Then
-                                                If strSection <> "194J" Then
-                                                    If CurrentVal = "Z" Or CurrentVal = "" Then
-
-                                                    End If
-                                                End If
-                                            End If
                                         ElseIf strSection <> "" Then
                                             ' When AccYear is not above the threshold of the
                                             ' enclosing If, reason "Z" on any row with a section
@@ -1526,9 +1512,6 @@ Partial Public Class Frm_ExcelUtility
                                             AddErrorInList(strSheetname, i + 1, values(n), "Invalid Amount , Please fill amount either in column (W) or (X) for respective section", sheet.Cells(i, n).GetReferenceA1.ToString, "0")
                                         ElseIf values(22 + NewSectionColno) = "" And values(23 + NewSectionColno) <> "" And values(0) = "194NF" Then
                                         ElseIf values(22 + NewSectionColno) <> "" And values(23 + NewSectionColno) = "" And values(0) = "194NF" Then
-                                        Else
-                                            If values(n) = "" And values(0) = "194N" Then
-                                            End If
                                         End If
                                         Dim dlTaxrate1 As Double = 0.00
                                         Double.TryParse(values(8 + NewSectionColno), dlTaxrate1)
