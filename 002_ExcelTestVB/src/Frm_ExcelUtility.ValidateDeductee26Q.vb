@@ -887,13 +887,13 @@ Partial Public Class Frm_ExcelUtility
                                 Double.TryParse(values(n), dlChallanNo)
 
                                 ' A serial that parses to zero is flagged when both the expected
-                                ' tax and the rate are positive. dlDeductedAmount holds the rate
+                                ' tax and the rate are positive. dlEnteredRate holds the rate
                                 ' column.
                                 If dlChallanNo = 0.00 Then
                                     If dlCheckTDs > 0 Then
-                                        Dim dlDeductedAmount As Double = 0.0
-                                        Double.TryParse(values(8 + NewSectionColno), dlDeductedAmount)
-                                        If dlDeductedAmount > 0 Then
+                                        Dim dlEnteredRate As Double = 0.0
+                                        Double.TryParse(values(8 + NewSectionColno), dlEnteredRate)
+                                        If dlEnteredRate > 0 Then
 
 
                                             sheet.Cells(i, n).FillColor = Color.Red
@@ -904,15 +904,15 @@ Partial Public Class Frm_ExcelUtility
                                     End If
                                 End If
 
-                                Dim dlTDSDeposited As Double = 0.0
-                                Dim dlAmount As Double = 0.0
-                                ' dlTDSDeposited reads this challan column itself, and dlAmount
+                                Dim dlChallanSerial As Double = 0.0
+                                Dim dlRate As Double = 0.0
+                                ' dlChallanSerial reads this challan column itself, and dlRate
                                 ' reads the rate. When both are zero, ReturnNilChallan is set to
                                 ' True. Nothing in this method sets it back to False, so one such
                                 ' row leaves it True for the rest of the run.
-                                Double.TryParse(values(18 + NewSectionColno), dlTDSDeposited)
-                                Double.TryParse(values(8 + NewSectionColno), dlAmount)
-                                If dlTDSDeposited = 0 And dlAmount = 0 Then
+                                Double.TryParse(values(18 + NewSectionColno), dlChallanSerial)
+                                Double.TryParse(values(8 + NewSectionColno), dlRate)
+                                If dlChallanSerial = 0 And dlRate = 0 Then
                                     ReturnNilChallan = True
                                 End If
 
