@@ -99,12 +99,11 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194JB" Or section = "194-JB" Then
                 TDSRate = 20.0
             ElseIf section = "194J" Then
-                ' Rate is an Integer, so Val turns it back into the same number. A rate below 5
-                ' gives 4 and a rate of 10 or more gives 20; for example, Rate 7 meets neither
-                ' test and the result stays 0.
-                If Val(Rate) < 5 Then
+                ' A rate below 5 gives 4 and a rate of 10 or more gives 20; for example, Rate 7
+                ' meets neither test and the result stays 0.
+                If Rate < 5 Then
                     TDSRate = 4.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
                 End If
             ElseIf section = "194A" Then
@@ -112,33 +111,33 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194IA" Or section = "194-IA" Then
                 ' A rate below 2 gives 2. The second test, greater than 1, then catches every rate
                 ' of 2 or more, so Rate 3 gives 4.
-                If Val(Rate) < 2 Then
+                If Rate < 2 Then
                     TDSRate = 2.0
-                ElseIf Val(Rate) > 1 Then
+                ElseIf Rate > 1 Then
                     TDSRate = 4.0
                 End If
             ElseIf section = "194IB" Or section = "194-IB" Then
                 ' In this table a rate below 10 gives 10 and 10 or more gives 20. The later table
                 ' gives 4 instead of 10 for the lower case.
-                If Val(Rate) < 10 Then
+                If Rate < 10 Then
                     TDSRate = 10.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
 
                 End If
             ElseIf section = "194C" Then
                 ' A rate below 2 gives 5 and 2 or more gives 4. So Rate 1 yields 5 and Rate 2
                 ' yields 4.
-                If Val(Rate) < 2 Then
+                If Rate < 2 Then
                     TDSRate = 5.0
-                ElseIf Val(Rate) > 1 Then
+                ElseIf Rate > 1 Then
                     TDSRate = 4.0
                 End If
             ElseIf section = "194I" Then
                 ' Rate 9 gives 4 and Rate 10 gives 20.
-                If Val(Rate) < 10 Then
+                If Rate < 10 Then
                     TDSRate = 4.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
                 End If
             End If
@@ -208,35 +207,35 @@ Partial Public Class Frm_ExcelUtility
             ElseIf section = "194JB" Or section = "194-JB" Then
                 TDSRate = 20.0
             ElseIf section = "194J" Then
-                If Val(Rate) < 5 Then
+                If Rate < 5 Then
                     TDSRate = 4.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
                 End If
             ElseIf section = "194A" Then
                 TDSRate = 20.0
             ElseIf section = "194IA" Or section = "194-IA" Then
-                If Val(Rate) < 2 Then
+                If Rate < 2 Then
                     TDSRate = 2.0
-                ElseIf Val(Rate) > 1 Then
+                ElseIf Rate > 1 Then
                     TDSRate = 4.0
                 End If
             ElseIf section = "194IB" Or section = "194-IB" Then
-                If Val(Rate) < 10 Then
+                If Rate < 10 Then
                     TDSRate = 4.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
                 End If
             ElseIf section = "194C" Then
-                If Val(Rate) < 2 Then
+                If Rate < 2 Then
                     TDSRate = 5.0
-                ElseIf Val(Rate) > 1 Then
+                ElseIf Rate > 1 Then
                     TDSRate = 4.0
                 End If
             ElseIf section = "194I" Then
-                If Val(Rate) < 10 Then
+                If Rate < 10 Then
                     TDSRate = 4.0
-                ElseIf Val(Rate) >= 10.0 Then
+                ElseIf Rate >= 10.0 Then
                     TDSRate = 20.0
                 End If
             End If
