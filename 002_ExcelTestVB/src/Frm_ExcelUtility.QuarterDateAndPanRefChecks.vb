@@ -160,8 +160,8 @@ Partial Public Class Frm_ExcelUtility
     ''' </summary>
     Sub CheckHigherRatePan(ByVal r As Double, ByVal c As Double)
         CurrentVal = UtilityFunction.DBNullToStr(SheetSalary.Cells(r, c).DisplayText)
-        CurrentVal = MdlMain.xplace(CurrentVal, " ", Trim(""))
-        CurrentVal = MdlMain.xplace(Trim(CurrentVal), "-", Trim(""))
+        CurrentVal = MdlMain.xplace(CurrentVal, " ", "")
+        CurrentVal = MdlMain.xplace(Trim(CurrentVal), "-", "")
         CurrentVal = UCase(CurrentVal)
         ' A blank ID is replaced with PANNOTAVBL and flagged "Y" without any error entry.
         If Len(CurrentVal) = 0 Then
