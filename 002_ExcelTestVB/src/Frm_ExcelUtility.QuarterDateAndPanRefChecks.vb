@@ -122,7 +122,6 @@ Partial Public Class Frm_ExcelUtility
         Catch ex As Exception
 
         End Try
-        Exit Sub
     End Sub
     ''' <summary>
     ''' This follows the rule of CheckPanRef, but the status comes from column index 3 and both
@@ -151,7 +150,6 @@ Partial Public Class Frm_ExcelUtility
         Catch ex As Exception
 
         End Try
-        Exit Sub
     End Sub
     ''' <summary>
     ''' This works on SheetSalary. The ID text is passed through MdlMain.xplace for spaces and for
