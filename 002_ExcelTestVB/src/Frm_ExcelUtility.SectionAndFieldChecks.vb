@@ -224,10 +224,6 @@ Partial Public Class Frm_ExcelUtility
     End Function
 
     Private Function IsValidDate(StrDate As String) As Boolean
-        Dim fr As String = "(((0|1)[0-9]|2[0-9]|3[0-1])\/(0[1-9]|1[0-2])\/((19|20)\d\d))$"
-        Dim RE As New Regex(fr)
-        If (RE.IsMatch(StrDate.Trim) = False) Then
-        End If
         Dim dt As Date
         ' Only the exact dd/MM/yyyy form passes. "05/07/2020" is accepted, but "5/7/2020" and
         ' "31/02/2020" are rejected. With DateTimeStyles.None, surrounding spaces also make
