@@ -44,7 +44,7 @@ Partial Public Class Frm_ExcelUtility
                 sheet.Cells(r, c).FillColor = Color.Red
                 ' Cell indices are zero-based, so r + 1 is the row number shown to the user. The
                 ' Exit Sub below means a cell gets at most one error.
-                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                 Exit Sub
             End If
         Else
@@ -55,26 +55,26 @@ Partial Public Class Frm_ExcelUtility
                 ' non-date cell is flagged as invalid.
                 If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2019 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2019 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LBA" Then
                 If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) > CDate("01/04/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2020 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2020 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LBA(A)" Or StrSection = "194LBA(B)" Or StrSection = "194LBA(C)" Or StrSection = "194LBA-A" Or StrSection = "194LBA-B" Or StrSection = "194LBA-C" Then
                 ' These variants are checked by financial year only, not by payment date.
                 If Val(AccYear) < 2020 Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194T" Then
                 If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/04/2025") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2025 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/04/2025 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LC" Then
@@ -82,21 +82,21 @@ Partial Public Class Frm_ExcelUtility
                 ' old and new codes never both pass for the same year.
                 If Val(AccYear) > 2022 Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable till FY.2022-23, Please see other code   ", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable till FY.2022-23, Please see other code   ", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "194LC1" Or StrSection = "194LC2" Or StrSection = "194LC3" Then
                 If Val(AccYear) > 2022 Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable till FY.2022-23, Please see other code   ", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable till FY.2022-23, Please see other code   ", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "LC1" Or StrSection = "LC2" Then
                 If Val(AccYear) < 2023 Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable from FY.2023-24 onward ", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. This Section is Applicable from FY.2023-24 onward ", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
@@ -105,39 +105,39 @@ Partial Public Class Frm_ExcelUtility
                 ' 30/06/2023 fails and one dated 01/07/2023 passes.
                 If Not IsDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) OrElse CDate(Trim(sheet.Cells(r, 6 + NewSectionColno).DisplayText.ToString)) < CDate("01/07/2023") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2023 Onward", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section. Applicable w.e.f - 01/07/2023 Onward", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "196D(1A)" Then
                 If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/11/2020") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194N" Or StrSection = "194-N" Then
                 If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/09/2019") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
 
             ElseIf StrSection = "194LBB" Then
                 If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194LBC" Then
                 If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2016") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "192A" Then
                 If Not IsDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) OrElse CDate(UCase(DBNullToStr(sheet.Cells(r, 6 + NewSectionColno).DisplayText))) < CDate("01/06/2015") Then
                     sheet.Cells(r, c).FillColor = Color.Red
-                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                    AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                     Exit Sub
                 End If
             ElseIf StrSection = "194NF" Or StrSection = "194LC" Or StrSection = "194LD" Or StrSection = "194N" Or StrSection = "194-N" Or StrSection = "194LB" Or StrSection = "194E" Or StrSection = "195" Or StrSection = "196A" Or StrSection = "196B" Or StrSection = "196C" Or StrSection = "196D" Then
@@ -145,7 +145,7 @@ Partial Public Class Frm_ExcelUtility
             Else
                 ' Any section not named in an earlier branch is rejected.
                 sheet.Cells(r, c).FillColor = Color.Red
-                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", CType(sheet.Cells(r, c), Range).GetReferenceA1.ToString, 0)
+                AddErrorInList(strSheetname, r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Section.", sheet.Cells(r, c).GetReferenceA1.ToString, 0)
                 Exit Sub
             End If
         End If
