@@ -17,13 +17,13 @@ Partial Public Class Frm_ExcelUtility
         For j As Double = 4 To e
 
             ' The first row with a blank second column ends the scan. The result then stays True.
-            If UCase(Trim(CStr(sheetChallan.Cells(j, 1).Value.ToString))) = "" Then
+            If UCase(Trim(sheetChallan.Cells(j, 1).Value.ToString)) = "" Then
                 Exit Function
             End If
 
             ' One "N" in any letter case makes the whole result False. Any other value, including
             ' blank, passes.
-            If UCase(Trim(CStr(sheetChallan.Cells(j, c).Value.ToString))) = "N" Then
+            If UCase(Trim(sheetChallan.Cells(j, c).Value.ToString)) = "N" Then
                 CheckBookEntryForAIN = False
                 Exit Function
             End If
@@ -36,8 +36,8 @@ Partial Public Class Frm_ExcelUtility
 
         Dim GSTN As String
         Dim tanno, PAN As String
-        tanno = Trim(CStr(sheetDeductor.Cells(1, 1).Value.ToString))
-        GSTN = Trim(CStr(sheetDeductor.Cells(r, 2).Value.ToString))
+        tanno = Trim(sheetDeductor.Cells(1, 1).Value.ToString)
+        GSTN = Trim(sheetDeductor.Cells(r, 2).Value.ToString)
         If Len(GSTN) = 15 Then
             ' Characters 3 to 12 of the 15 must equal cell B2 exactly, since Cells(1, 1) is
             ' zero-based.
@@ -46,12 +46,12 @@ Partial Public Class Frm_ExcelUtility
             If PAN <> tanno Then
                 sheetDeductor.Cells(r, c).FillColor = System.Drawing.Color.Red
                 ' Adding 1 to the zero-based index gives the row number shown in the sheet.
-                AddErrorInList("Deductor Detail", r + 1, CStr(sheet.Cells(r, c).Value.ToString), "Invalid GSTN.", CStr(sheet.Cells(r, c).GetReferenceA1.ToString), "0")
+                AddErrorInList("Deductor Detail", r + 1, sheet.Cells(r, c).Value.ToString, "Invalid GSTN.", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
             End If
 
         Else
             sheetDeductor.Cells(r, c).FillColor = System.Drawing.Color.Red
-            AddErrorInList("Deductor Detail", r + 1, CStr(sheet.Cells(r, c).Value.ToString), "Invalid GSTN.", CStr(sheet.Cells(r, c).GetReferenceA1.ToString), "0")
+            AddErrorInList("Deductor Detail", r + 1, sheet.Cells(r, c).Value.ToString, "Invalid GSTN.", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
         End If
 
         Catch ex As Exception
