@@ -257,7 +257,7 @@ Partial Public Class Frm_ExcelUtility
             End If
 
             CreateLog("Step B", "Before boolPermit20242025 ", "Generatefile")
-            '1262: Blank Quarterly file should not be allowed to generate
+            ' A blank quarterly file (no challan, deductee or salary record) is not generated.
             If dlTotalNoChallan = 0 And dlTotalNoDeductee = 0 And dlTotalNoSalary = 0 Then
                 MsgBox("Nil Challan with no deductee records is not allowed.")
                 Exit Sub
@@ -434,7 +434,6 @@ Partial Public Class Frm_ExcelUtility
                                                 If (dtChallanList IsNot Nothing) Then
                                                     If (dtChallanList.Rows.Count > 0) Then
                                                         For intCtr As Integer = 0 To dtChallanList.Rows.Count - 1
-                                                            ''Added for Task_1262_sr_enh
                                                             If File.Exists(Application.StartupPath & "\webapp.ini") Then
                                                                 Dim strTime = Date.Now.Hour & ":" & Now.Minute & ":" & Now.Second
                                                                 Dim objChallanUpdate As ChallanUpdate = New ChallanUpdate()
@@ -447,7 +446,6 @@ Partial Public Class Frm_ExcelUtility
                                                                 Dim strTime = Date.Now.Hour & ":" & Now.Minute & ":" & Now.Second
                                                                 ExecuteNonQuery("UPDATE DowloadedChallan SET  UnconsumedAmt  = " & dtChallanList.Rows(intCtr)("UnconsumedAmt") & " , UpdateDtUnconsumed = CURRENT_DATE() + 0, UpdateTimeUnconsumed='" & strTime & "'" &
                                       "  WHERE BSRCode=" & dtChallanList.Rows(intCtr)("BSRCode") & " and ChallanNumber=" & dtChallanList.Rows(intCtr)("ChallanNumber") & " and Amount=" & dtChallanList.Rows(intCtr)("Amount") & " and dateOfPayment=" & dtChallanList.Rows(intCtr)("dateOfPayment") & " and Tanno='" & dtChallanList.Rows(intCtr)("Tanno") & "' and FinancialYear='" & dtChallanList.Rows(intCtr)("FinancialYear") & "'", DatabaseComp_Main, TdsFilePath)
-                                                                'Added for Task_1262_sr_end
                                                             Else
                                                                 ExecuteNonQuery("UPDATE DowloadedChallan Set UnconsumedAmt = " & dtChallanList.Rows(intCtr)("UnconsumedAmt") & " , UpdateDtUnconsumed= '" & Date.Now.Date & " " & Date.Now.Hour & ":" & Now.Minute & ":" & Now.Second & "'" &
                                       "  WHERE BSRCode=" & dtChallanList.Rows(intCtr)("BSRCode") & " and ChallanNumber=" & dtChallanList.Rows(intCtr)("ChallanNumber") & " and Amount=" & dtChallanList.Rows(intCtr)("Amount") & " and dateOfPayment=#" & Format(dtChallanList.Rows(intCtr)("dateOfPayment"), "MM/dd/yyyy") & "# and Tanno='" & dtChallanList.Rows(intCtr)("Tanno") & "' and FinancialYear='" & dtChallanList.Rows(intCtr)("FinancialYear") & "'", DatabaseComp_Main, TdsFilePath)
