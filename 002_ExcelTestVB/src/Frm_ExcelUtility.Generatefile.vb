@@ -556,7 +556,7 @@ Partial Public Class Frm_ExcelUtility
                                 drNew("BankChallanNo") = ChallanNo
 
                                 CalTot = Val(sheet.Cells(r, 12).DisplayText.ToString)
-                                StrChallanDate = sheet.Cells(r, 14).DisplayText.ToString.ToString
+                                StrChallanDate = sheet.Cells(r, 14).DisplayText
                             ElseIf FormName = "27EQ" Then
                                 If sheet.Cells(r, 18).DisplayText.ToString.Trim.Length = 0 Then
                                     ChallanNo = 0
@@ -569,7 +569,7 @@ Partial Public Class Frm_ExcelUtility
                                 drNew("ChallanSRNo") = Val(sheet.Cells(r, 19).DisplayText.ToString)
 
                                 CalTot = Val(sheet.Cells(r, 17).DisplayText.ToString)
-                                StrChallanDate = sheet.Cells(r, 16).DisplayText.ToString.ToString
+                                StrChallanDate = sheet.Cells(r, 16).DisplayText
                             Else
                                 If sheet.Cells(r, 17).DisplayText.ToString.Trim.Length = 0 Then
                                     ChallanNo = 0
@@ -581,7 +581,7 @@ Partial Public Class Frm_ExcelUtility
                                 drNew("ChallanSRNo") = Val(sheet.Cells(r, 18).DisplayText.ToString)
 
                                 CalTot = Val(sheet.Cells(r, 15).DisplayText.ToString)
-                                StrChallanDate = sheet.Cells(r, 14).DisplayText.ToString.ToString
+                                StrChallanDate = sheet.Cells(r, 14).DisplayText
                             End If
                             drNew("TotalDeposit") = CalTot
                             drNew("ChallanDate") = StrChallanDate
@@ -612,7 +612,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 TotDedAmnt = Val(NullCheckString(dtChallanDeposit.Compute("sum(TotalDeposit)", "ChallanSRNo = " & challan)))
 
-                                StrChallanDate = sheetChallan.Cells(intTotChallan, 10).DisplayText.ToString.ToString
+                                StrChallanDate = sheetChallan.Cells(intTotChallan, 10).DisplayText
 
                             Else
 
@@ -627,7 +627,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 TotDedAmnt = Val(NullCheckString(dtChallanDeposit.Compute("sum(TotalDeposit)", "ChallanSRNo = " & challan)))
 
-                                StrChallanDate = sheetChallan.Cells(intTotChallan, 11).DisplayText.ToString.ToString
+                                StrChallanDate = sheetChallan.Cells(intTotChallan, 11).DisplayText
 
                             End If
 
