@@ -902,7 +902,7 @@ Partial Public Class Frm_ExcelUtility
                         If Val(AccYear) > 2009 Then
                             ParentHwnd = GetWindowHandleByTitle("TDS/TCS File Validation Utility - Version " & GetFVUVersion())
                             If ParentHwnd.ToInt32 > 0 Then
-                                ShowWindow(CInt(ParentHwnd), 1)
+                                ShowWindow(CInt(ParentHwnd), SW_SHOWNORMAL)
                                 SetForegroundWindow(ParentHwnd)
                                 Exit Do
                             End If
@@ -912,7 +912,7 @@ Partial Public Class Frm_ExcelUtility
 
                             If ParentHwnd.ToInt32 > 0 Then
 
-                                ShowWindow(CInt(ParentHwnd), 1)
+                                ShowWindow(CInt(ParentHwnd), SW_SHOWNORMAL)
                                 SetForegroundWindow(ParentHwnd)
                                 Exit Do
                             End If
