@@ -14,7 +14,7 @@ Partial Public Class Frm_ExcelUtility
     Private Sub Verify_Challan27Q()
         CreateChallanDetails_table()
 
-        Dim DRdeductee As DataRow
+        Dim drChallan As DataRow
         Dim j As Double = 2
         Dim i As Double = 1
         Dim AmountTemp As Double
@@ -239,40 +239,40 @@ Partial Public Class Frm_ExcelUtility
             ' Rows with errors other than the serial number are still counted and copied to the
             ' table.
             iChallanInfo = iChallanInfo + 1
-            DRdeductee = DT_ChallanDetails.NewRow
-            DRdeductee("SerialNo") = Val(sheetChallan.Cells.Item(j, 0).DisplayText)
+            drChallan = DT_ChallanDetails.NewRow
+            drChallan("SerialNo") = Val(sheetChallan.Cells.Item(j, 0).DisplayText)
             If FormName = "27EQ" Then
                 ' For 27EQ the section comes from column 25, the collection code, not column 1.
-                DRdeductee("section") = sheetChallan.Cells.Item(j, 25).DisplayText
+                drChallan("section") = sheetChallan.Cells.Item(j, 25).DisplayText
             Else
-                DRdeductee("section") = sheetChallan.Cells.Item(j, 1).DisplayText
+                drChallan("section") = sheetChallan.Cells.Item(j, 1).DisplayText
             End If
-            DRdeductee("TDSInChallan") = Val(sheetChallan.Cells.Item(j, 2).DisplayText)
-            DRdeductee("Surcharge") = Val(sheetChallan.Cells.Item(j, 3).DisplayText)
-            DRdeductee("EducationCess") = Val(sheetChallan.Cells.Item(j, 4).DisplayText)
-            DRdeductee("InterestInChallan") = Val(sheetChallan.Cells.Item(j, 5).DisplayText)
-            DRdeductee("OtherAmountInChallan") = Val(sheetChallan.Cells.Item(j, 6).DisplayText)
-            DRdeductee("Latefee") = Val(sheetChallan.Cells.Item(j, 7).DisplayText)
+            drChallan("TDSInChallan") = Val(sheetChallan.Cells.Item(j, 2).DisplayText)
+            drChallan("Surcharge") = Val(sheetChallan.Cells.Item(j, 3).DisplayText)
+            drChallan("EducationCess") = Val(sheetChallan.Cells.Item(j, 4).DisplayText)
+            drChallan("InterestInChallan") = Val(sheetChallan.Cells.Item(j, 5).DisplayText)
+            drChallan("OtherAmountInChallan") = Val(sheetChallan.Cells.Item(j, 6).DisplayText)
+            drChallan("Latefee") = Val(sheetChallan.Cells.Item(j, 7).DisplayText)
 
-            DRdeductee("TotalTAxDepositedInChallan") = Val(sheetChallan.Cells.Item(j, 8).DisplayText)
-            DRdeductee("Cheque_DDNo") = sheetChallan.Cells.Item(j, 9).DisplayText
-            DRdeductee("BSRCode") = sheetChallan.Cells.Item(j, 10).DisplayText
-            DRdeductee("DAteOnWhichTAxDeposited") = sheetChallan.Cells.Item(j, 11).DisplayText
-            DRdeductee("WhetherTdsDepositedbyBookEntry") = sheetChallan.Cells.Item(j, 12).DisplayText
-            DRdeductee("BankChallanNo") = sheetChallan.Cells.Item(j, 13).DisplayText & ""
-            DRdeductee("TransferVoucherNo") = sheetChallan.Cells.Item(j, 14).DisplayText & ""
-            DRdeductee("Remarks") = sheetChallan.Cells.Item(j, 15).DisplayText & ""
-            DRdeductee("Minorhead") = sheetChallan.Cells.Item(j, 16).DisplayText & ""
-            DRdeductee("NoOfDeductee") = Val(sheetChallan.Cells.Item(j, 17).DisplayText & "")
-            DRdeductee("TDSAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 18).DisplayText & "")
-            DRdeductee("SurchargeAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 19).DisplayText & "")
-            DRdeductee("EducationCessAsPerDeducteeDetails") = Val(sheetChallan.Cells.Item(j, 20).DisplayText & "")
-            DRdeductee("InterestAmount") = Val(sheetChallan.Cells.Item(j, 21).DisplayText & "")
-            DRdeductee("OtherAmount") = Val(sheetChallan.Cells.Item(j, 22).DisplayText & "")
-            DRdeductee("TotalTaxDeductedasPerDeductee") = Val(sheetChallan.Cells.Item(j, 23).DisplayText & "")
-            DRdeductee("TotalTaxDepositedAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 24).DisplayText & "")
+            drChallan("TotalTAxDepositedInChallan") = Val(sheetChallan.Cells.Item(j, 8).DisplayText)
+            drChallan("Cheque_DDNo") = sheetChallan.Cells.Item(j, 9).DisplayText
+            drChallan("BSRCode") = sheetChallan.Cells.Item(j, 10).DisplayText
+            drChallan("DAteOnWhichTAxDeposited") = sheetChallan.Cells.Item(j, 11).DisplayText
+            drChallan("WhetherTdsDepositedbyBookEntry") = sheetChallan.Cells.Item(j, 12).DisplayText
+            drChallan("BankChallanNo") = sheetChallan.Cells.Item(j, 13).DisplayText & ""
+            drChallan("TransferVoucherNo") = sheetChallan.Cells.Item(j, 14).DisplayText & ""
+            drChallan("Remarks") = sheetChallan.Cells.Item(j, 15).DisplayText & ""
+            drChallan("Minorhead") = sheetChallan.Cells.Item(j, 16).DisplayText & ""
+            drChallan("NoOfDeductee") = Val(sheetChallan.Cells.Item(j, 17).DisplayText & "")
+            drChallan("TDSAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 18).DisplayText & "")
+            drChallan("SurchargeAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 19).DisplayText & "")
+            drChallan("EducationCessAsPerDeducteeDetails") = Val(sheetChallan.Cells.Item(j, 20).DisplayText & "")
+            drChallan("InterestAmount") = Val(sheetChallan.Cells.Item(j, 21).DisplayText & "")
+            drChallan("OtherAmount") = Val(sheetChallan.Cells.Item(j, 22).DisplayText & "")
+            drChallan("TotalTaxDeductedasPerDeductee") = Val(sheetChallan.Cells.Item(j, 23).DisplayText & "")
+            drChallan("TotalTaxDepositedAsPerDeductee") = Val(sheetChallan.Cells.Item(j, 24).DisplayText & "")
 
-            DT_ChallanDetails.Rows.Add(DRdeductee)
+            DT_ChallanDetails.Rows.Add(drChallan)
 
         Next
         ' AcceptChanges marks the added rows as Unchanged, so their RowState no longer shows them
