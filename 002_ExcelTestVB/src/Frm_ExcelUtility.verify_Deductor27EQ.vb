@@ -354,19 +354,19 @@ Partial Public Class Frm_ExcelUtility
                         If Val(sheetDeductor.Cells(r, c).DisplayText.ToString) <= 0 Then
                             sheetDeductor.Cells(r, c).Value = 0
                         End If
-                        sheetDeductor.Cells(r, c).Value = Val(dlDeducteeTotal)
+                        sheetDeductor.Cells(r, c).Value = dlDeducteeTotal
 
                     Case 33
                         If Val(sheetDeductor.Cells(r, c).DisplayText.ToString) <= 0 Then
                             sheetDeductor.Cells(r, c).Value = 0
                         End If
-                        sheetDeductor.Cells(r, c).Value = Val(dlTotalAmountofPayment)
+                        sheetDeductor.Cells(r, c).Value = dlTotalAmountofPayment
 
                     Case 34
                         If Val(sheetDeductor.Cells(r, c).DisplayText.ToString) <= 0 Then
                             sheetDeductor.Cells(r, c).Value = 0
                         End If
-                        sheetDeductor.Cells(r, c).Value = Val(dlChallanTotal)
+                        sheetDeductor.Cells(r, c).Value = dlChallanTotal
 
                     Case 35
                         If Val(sheetDeductor.Cells(r, c).DisplayText.ToString) <= 0 Then
@@ -376,16 +376,16 @@ Partial Public Class Frm_ExcelUtility
                         ' Only the "27EQ" form writes the challan count as it is. Any other
                         ' FormName adds one, so "3" is written as 4.
                         If MdlMain.FormName = "27EQ" Then
-                            sheetDeductor.Cells(r, c).Value = Val(dlTotalNoChallan)
+                            sheetDeductor.Cells(r, c).Value = dlTotalNoChallan
                         Else
-                            sheetDeductor.Cells(r, c).Value = Val(dlTotalNoChallan) + 1
+                            sheetDeductor.Cells(r, c).Value = dlTotalNoChallan + 1
                         End If
 
                     Case 36
                         If Val(sheetDeductor.Cells(r, c).DisplayText.ToString) <= 0 Then
                             sheetDeductor.Cells(r, c).Value = 0
                         End If
-                        sheetDeductor.Cells(r, c).Value = Val(dlTotalNoDeductee)
+                        sheetDeductor.Cells(r, c).Value = dlTotalNoDeductee
 
                     Case 38
                         ' Code "A" needs a PAO code. Codes outside A, S, D, E, G, H, L and N must
