@@ -136,7 +136,7 @@ Partial Public Class Frm_ExcelUtility
                     cboDeductee.Focus()
                     Exit Sub
                 Else
-                    Call SearchDeducteebyFilter(cboDeductee.Text.Substring(0, Len(cboDeductee.Text)), "PARTY NAME")
+                    Call SearchDeducteebyFilter(cboDeductee.Text, "PARTY NAME")
                 End If
             ElseIf rdoPAN.Checked = True Then
                 If txtPan.Text = "" Then
@@ -155,7 +155,7 @@ Partial Public Class Frm_ExcelUtility
                     cboChallanNo.Focus()
                     Exit Sub
                 Else
-                    Call SearchDeducteebyFilter(cboChallanNo.Text.Substring(0, Len(cboChallanNo.Text)), "CHALLANNO")
+                    Call SearchDeducteebyFilter(cboChallanNo.Text, "CHALLANNO")
                 End If
             End If
         Catch ex As Exception
@@ -203,7 +203,7 @@ Partial Public Class Frm_ExcelUtility
                 cboChallanNo.Focus()
                 Exit Sub
             Else
-                Call SearchDeducteebyFilter(cboChallanNo.Text.Substring(0, Len(cboChallanNo.Text)), "CHALLANNO")
+                Call SearchDeducteebyFilter(cboChallanNo.Text, "CHALLANNO")
             End If
         End If
 
