@@ -87,7 +87,7 @@ Partial Public Class Frm_ExcelUtility
             ' SalaryFormula works like DeducteeFormula: after the first message box it stays True,
             ' so later salary formula cells are only coloured and listed.
             If Microsoft.VisualBasic.Left(str, 1) = "=" And Not SalaryFormula Then 'for 26Q done Twice that's why I call Global variable to stop showing message box 
-                If MessageBox.Show("Formula is not allowed in Salary Details - Row No:" & r + 1 & ",Column no : " & c + 1 & ", Employee name: " & Trim(SheetSalary.Cells(r, 3).DisplayText) & " , PAN No : " & Trim(SheetSalary.Cells(r, 1).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = "7" Then
+                If MessageBox.Show("Formula is not allowed in Salary Details - Row No:" & r + 1 & ",Column no : " & c + 1 & ", Employee name: " & Trim(SheetSalary.Cells(r, 3).DisplayText) & " , PAN No : " & Trim(SheetSalary.Cells(r, 1).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) = DialogResult.No Then
                     SalaryFormula = False
                 End If
                 SalaryFormula = True
