@@ -35,9 +35,6 @@ Partial Public Class Frm_ExcelUtility
                     dl = MessageBox.Show("Formula is not allowed in Salary Details - Row No:" & r + 1 & ",Column no : " & c + 1 & ", Employee name: " & Trim(sheet.Cells(r, 3).DisplayText) & " , PAN No : " & Trim(sheet.Cells(r, 1).DisplayText) & " . Please Retype your excel value ", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
                 End If
 
-                If dl = "7" Then
-                    DeducteeFormula = False
-                End If
                 DeducteeFormula = True
                 sheet.Cells.Item(r, c).FillColor = Color.Red
                 AddErrorInList("Deductee Detail", r + 1, sheet.Cells(r, c).DisplayText.ToString, "Invalid Amount , Formula is not allowed", sheet.Cells(r, c).GetReferenceA1.ToString, "0")
@@ -159,10 +156,6 @@ Partial Public Class Frm_ExcelUtility
                 End If
             End If
         ElseIf UCase(CellValue(0)) = "194N" Then
-            If IsDate(Trim(CellValue(6 + NewSectionColno))) AndAlso Date.Compare(CDate(Trim(CellValue(6 + NewSectionColno))), CDate("01/09/2019")) >= 0 Then
-
-            End If
-
             ' Section 194N leaves the method here, so no rate check runs for it.
             Return
 
@@ -198,9 +191,6 @@ Partial Public Class Frm_ExcelUtility
             End If
 
         ElseIf UCase(sheet.Cells.Item(r, 0).DisplayText) = "194N" Then
-            If IsDate(Trim(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText.ToString)) AndAlso Date.Compare(CDate(Trim(sheet.Cells.Item(r, 6 + NewSectionColno).DisplayText.ToString)), CDate("01/09/2019")) >= 0 Then
-
-            End If
             Return
         Else
 

@@ -90,10 +90,6 @@ Partial Public Class Frm_ExcelUtility
                             AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 9).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 9).GetReferenceA1().ToString(), 0)
                             Exit Sub
                         End If
-
-                        If (DepositDate <> "") Then
-
-                        End If
                     End If
                 Else
                     ' This branch covers rows whose first-column value is not in DT. When book
@@ -171,10 +167,6 @@ Partial Public Class Frm_ExcelUtility
                         sheetChallan.Cells(r, 10).FillColor = Color.Red
                         AddErrorInList("Challan Details", r + 1, sheetChallan.Cells(r, 10).DisplayText.ToString(), "Invalid BSRCode .", sheetChallan.Cells(r, 10).GetReferenceA1().ToString(), 0)
                         Exit Sub
-                    End If
-
-                    If (DepositDate <> "") Then
-
                     End If
                 ElseIf (BookEntry = "Y") Then
 
