@@ -169,19 +169,7 @@ Partial Public Class Frm_ExcelUtility
 
                                 ' Columns 2 to 7 all get the same rounding check.
                                 Case 2, 3, 4, 5, 6, 7
-                                    If c = 2 Then
-                                        CheckAmountroundoff(R, c)
-                                    ElseIf c = 3 Then
-                                        CheckAmountroundoff(R, c)
-                                    ElseIf c = 4 Then
-                                        CheckAmountroundoff(R, c)
-                                    ElseIf c = 5 Then
-                                        CheckAmountroundoff(R, c)
-                                    ElseIf c = 6 Then
-                                        CheckAmountroundoff(R, c)
-                                    ElseIf c = 7 Then
-                                        CheckAmountroundoff(R, c)
-                                    End If
+                                    CheckAmountroundoff(R, c)
                                 Case 8
                                     ' Column 8 is checked first, then added to dlChallanTotal.
                                     ' Appending "" lets Val get a string even when DisplayText is

@@ -109,19 +109,7 @@ Partial Public Class Frm_ExcelUtility
 
 
                     Case 2, 3, 4, 5, 6, 7 'tds in challan, surcharge in challan,  edu cess in challan, Other Amount in Challan, Interest in Challan,late fee
-                        If i = 2 Then
-                            CheckAmountroundoff(j, i)
-                        ElseIf i = 3 Then
-                            CheckAmountroundoff(j, i)
-                        ElseIf i = 4 Then
-                            CheckAmountroundoff(j, i)
-                        ElseIf i = 5 Then
-                            CheckAmountroundoff(j, i)
-                        ElseIf i = 6 Then
-                            CheckAmountroundoff(j, i)
-                        ElseIf i = 7 Then
-                            CheckAmountroundoff(j, i)
-                        End If
+                        CheckAmountroundoff(j, i)
                     Case 8 ' tax deposited 
                         CheckAmountChallan(j, i)
                         checkTaxDeposit(j, i)
