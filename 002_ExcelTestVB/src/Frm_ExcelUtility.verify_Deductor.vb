@@ -254,13 +254,8 @@ Partial Public Class Frm_ExcelUtility
                         ' whether or not a GSTN was entered.
                         sheetDeductor.Cells.Item(rowCount, 2).SetValue(Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()).ToUpper())
                     Case 19 'Email
-                        If Len(Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString())) > 25 Then
-                            Exit Select
-                        End If
 
                     Case 20 'Telephone Number.
-                        Dim result As Integer = Len(Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString()))
-
                         If Val(AccYear) >= 2026 Then
                             If Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()) = "" Then
                                 sheetDeductor.Cells.Item(rowCount, 2).SetValue(("91"))
@@ -268,13 +263,8 @@ Partial Public Class Frm_ExcelUtility
                         End If
 
                     Case 21 'Extention Number.
-                        If Len(Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString())) > 25 Then
-                            Exit Select
-                        End If
 
                     Case 22 'Pincode.
-                        Dim result As Integer = Len(Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString()))
-
                         If Val(AccYear) >= 2026 Then
                             If Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()) = "" Then
                                 sheetDeductor.Cells.Item(rowCount, 2).SetValue(("INDIA"))

@@ -253,11 +253,7 @@ Partial Public Class Frm_ExcelUtility
                         sheetDeductor.Cells(r, 2).SetValue(Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString).ToUpper)
 
                     Case 19
-                        If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 25 Then
-                        End If
                     Case 20
-                        If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 25 Then
-                        End If
                         ' For years from 2026 on, a blank column C defaults to "91", as in row 9.
                         If Val(AccYear) >= 2026 Then
                             If Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString) = "" Then
@@ -266,11 +262,7 @@ Partial Public Class Frm_ExcelUtility
                         End If
 
                     Case 21
-                        If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 25 Then
-                        End If
                     Case 22
-                        If Len(Trim(sheetDeductor.Cells(r, c).DisplayText.ToString)) <= 10 Then
-                        End If
                         ' For years from 2026 on, a blank column C defaults to "INDIA", as in row
                         ' 11.
                         If Val(AccYear) >= 2026 Then
