@@ -231,15 +231,12 @@ Partial Public Class Frm_ExcelUtility
     ''' </summary>
     Sub ClearDeducteeFilter()
 
-        With SpreadsheetControl1.Document
-
-            SpreadsheetControl1.BeginUpdate()
-            sheet.AutoFilter.Disable()
-            sheetChallan.AutoFilter.Disable()
-            ' Processes pending window messages before the control resumes drawing.
-            System.Windows.Forms.Application.DoEvents()
-            SpreadsheetControl1.EndUpdate()
-        End With
+        SpreadsheetControl1.BeginUpdate()
+        sheet.AutoFilter.Disable()
+        sheetChallan.AutoFilter.Disable()
+        ' Processes pending window messages before the control resumes drawing.
+        System.Windows.Forms.Application.DoEvents()
+        SpreadsheetControl1.EndUpdate()
     End Sub
     ''' <summary>
     ''' Sets up layout, timers and the background worker when the form opens.

@@ -85,7 +85,6 @@ Partial Public Class Frm_ExcelUtility
                 sheetDeductor.Cells(25, 2).SetValue(NullCheckString(row.Item("RespTelePhone")))
                 sheetDeductor.Cells(26, j).SetValue(NullCheckString(row.Item("Other2")))
                 sheetDeductor.Cells(27, j).SetValue(NullCheckString(row.Item("Other3")))
-                sheetDeductor.Cells(25, j).SetValue(NullCheckString(row.Item("RespSTD")))
 
                 ' The PAO code, DDO code and Ainno (rows 38, 39 and 49) are filled only for
                 ' central or state government. The comparison ignores case and surrounding spaces.
