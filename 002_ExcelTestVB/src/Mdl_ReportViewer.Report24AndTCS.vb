@@ -94,7 +94,6 @@ Module Mdl_ReportViewer
             AddZero = If(Len(str_Renamed) >= num, Mid(str_Renamed, 1, num), Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         Else
             str_Renamed = Replace(str_Renamed, ".", "")
-            AddZero = Mid(Replace(str_Renamed, ".", ""), 1, num)
             AddZero = If(Len(str_Renamed) >= num, Mid(str_Renamed, 1, num), Replace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         End If
     End Function

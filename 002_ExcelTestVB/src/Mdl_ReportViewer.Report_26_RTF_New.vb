@@ -469,7 +469,7 @@ Partial Module Mdl_ReportViewer
             For Each Row As DataRow In DS.Tables("Report26challan").Rows
                 Dim sd1 As DataSet
                 Dim dtDDS As DataTable
-                Dim taxdeductedbookEntry As Double, PAymentStr As Double
+                Dim taxdeductedbookEntry As Double
 
                 Dim SerialNoNowInner As Integer = 0
                 Dim SerialNoNow2 As Integer = 0
@@ -495,7 +495,6 @@ Partial Module Mdl_ReportViewer
 
                     ' In VB, "" & DBNull gives "" and Val("") gives 0, so a challan with no
                     ' matching deductees yields zero totals instead of an error.
-                    PAymentStr = Val("" & sd1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & nRowChallan))
                     taxdeductedbookEntry = Val("" & sd1.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & nRowChallan))
                     Total_sur = Val("" & sd1.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & nRowChallan))
                     Total_Ecess = Val("" & sd1.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & nRowChallan))

@@ -530,8 +530,6 @@ Partial Module Mdl_ReportViewer
 
                     LastRowOfdataTotalTax = 0
 
-                    Val("" & DR1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & firstflag))
-
                     ' Per-challan deducted totals come from this annexure's rows. Total tax is TDS
                     ' + surcharge + cess, e.g. 1000 + 0 + 40 = 1040, which fills the
                     ' cstm_totaltaxdeducted* and cstm_totaltaxdeposited bookmarks.

@@ -28,7 +28,6 @@ Partial Module Mdl_ReportViewer
         Dim Surcharge As Double
         Dim EducationCess As Double
         Dim totaldeducted As Double
-        Dim dedecrta As Double
         Dim dblAmountWithdrawal As Double
         Dim dblTotalAmountWithdrawal As Double
         Dim DeducteeRecCount As Integer = 0
@@ -82,10 +81,6 @@ Partial Module Mdl_ReportViewer
         'code standerdisatoin 06 Dec
         Dim deactivedeductee() As DataRow 'get all the deductee name who not have any challan
         deactivedeductee = DT_DeducteeDetails.Select("Rate = 0")
-        If deactivedeductee.Length > 0 Then
-            Array.ForEach(Of DataRow)(deactivedeductee.ToArray, Sub(rw)
-                                                                End Sub)
-        End If
 
         'get challan wise deductee 22 jan 2019
         Dim transferchallan As New DataTable
@@ -126,14 +121,6 @@ Partial Module Mdl_ReportViewer
                                                                rw("TransferChallanNo") = NullCheckString(rw("TransferChallanNo")) + "##" + chrow("TransferChallanNo")
                                                            End Sub)
 
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("Latefee") = rw("Latefee")
-                                                           End Sub)
-
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("TotalTAX") = rw("TotalTAX")
-                                                           End Sub)
-
 
                     Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
                                                                rw("BSRCodeChallan") = NullCheckString(rw("BSRCodeChallan")) + "##" + NullCheckString(chrow("BSRCodeChallan"))
@@ -144,10 +131,6 @@ Partial Module Mdl_ReportViewer
                                                                rw("DateoftaxdepositedChallan") = NullCheckString(rw("DateoftaxdepositedChallan")) + "##" + NullCheckString(chrow("DateoftaxdepositedChallan"))
                                                            End Sub)
 
-
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("ChallanInterest") = rw("ChallanInterest")
-                                                           End Sub)
 
                 End If
             Next
@@ -187,14 +170,6 @@ Partial Module Mdl_ReportViewer
                                                                rw("TransferChallanNo") = NullCheckString(rw("TransferChallanNo"))
                                                            End Sub)
 
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("Latefee") = rw("Latefee")
-                                                           End Sub)
-
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("TotalTAX") = rw("TotalTAX")
-                                                           End Sub)
-
 
                     Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
                                                                rw("BSRCodeChallan") = NullCheckString(rw("BSRCodeChallan"))
@@ -206,10 +181,6 @@ Partial Module Mdl_ReportViewer
                                                                rw("DateoftaxdepositedChallan") = chrow("DateoftaxdepositedChallan")
                                                            End Sub)
 
-
-                    Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("ChallanInterest") = rw("ChallanInterest")
-                                                           End Sub)
 
                 End If
             Next
@@ -584,7 +555,6 @@ Partial Module Mdl_ReportViewer
                     Else
                         totaldeducted = 0
                         ' Val("" & x) turns a DBNull sum into 0.
-                        dedecrta = Val("" & ds12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & Counterofcallan))
                         ' cshalf is overwritten here with this challan's TDS. The summary page
                         ' already used the all-challan total, so it must stay filled and saved
                         ' before this loop starts.

@@ -880,11 +880,7 @@ Partial Module Mdl_ReportViewer
 
                                         SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(dsreportchallanheading.Tables(0).Rows(i).Item("AckNoForm15CA").ToString))
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_dateofpayment" Then
-                                        If Glb_TDSType = "MULTIUSER" Then
-                                            SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), dsreportchallanheading.Tables("Report26Deductee").Rows(i).Item("dateofpayment"))
-                                        Else
-                                            SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), dsreportchallanheading.Tables("Report26Deductee").Rows(i).Item("dateofpayment"))
-                                        End If
+                                        SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), dsreportchallanheading.Tables("Report26Deductee").Rows(i).Item("dateofpayment"))
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_dateofdeduction" Then
                                         If Glb_TDSType = "MULTIUSER" Then
                                             SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), dsreportchallanheading.Tables("Report26Deductee").Rows(i).Item("Dateofdeduction"))

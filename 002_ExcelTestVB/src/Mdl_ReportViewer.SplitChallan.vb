@@ -16,10 +16,8 @@ Partial Module Mdl_ReportViewer
                 Directory.Delete(Application.StartupPath & "\TDS_Report\Report_26Q_Return\DeducteeFiles\", True)
             End If
             Directory.CreateDirectory(Application.StartupPath & "\TDS_Report\Report_26Q_Return\DeducteeFiles\")
-            Dim TaxDeducted1, TaxDeducted2, TaxDeducted3, SurchargeDeducted3, CessDeducted3 As Double
+            Dim TaxDeducted2, TaxDeducted3, CessDeducted3 As Double
             Dim TaxDeductedTotal As Double
-            TaxDeducted1 = 0
-            TaxDeducted2 = Val("" & DS12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & srno))
             ' Compute returns DBNull when no row matches the challan. "" & DBNull gives "", and
             ' Val turns that into 0.
             TaxDeducted2 = Val("" & DS12.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & srno))
@@ -47,8 +45,8 @@ Partial Module Mdl_ReportViewer
                 rowsBatch = DS12.Tables(0).AsEnumerable().Skip(xSkipRows).Take(xRowcount).ToArray()
                 ' The guard is needed because CopyToDataTable throws on an empty sequence.
                 If rowsBatch.Length > 0 Then
-                    ' Create a new datatable by cloning the original datatable
-                    Dim newTbl As DataTable = DS12.Tables(0).Clone()
+                    ' Create a new datatable from the selected rows
+                    Dim newTbl As DataTable
                     newTbl = rowsBatch.CopyToDataTable()
                     ' Add a new datatable with the selected rows to the dataset
                     ds.Tables.Add(newTbl)

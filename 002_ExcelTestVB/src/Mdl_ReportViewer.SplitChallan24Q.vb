@@ -106,8 +106,6 @@ Partial Module Mdl_ReportViewer
                 ' tables.
                 If DT.Length > 0 Then
                     Dim dtStuffsFile As DataTable
-                    dtStuffsFile = DS12.Tables(0).Clone()
-
                     dtStuffsFile = DT.CopyToDataTable()
                     DsSplitAttachment.Tables.Add(dtStuffsFile)
 
