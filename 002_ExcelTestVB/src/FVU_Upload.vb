@@ -147,7 +147,6 @@ Module FVU_Upload
             Dim dizi As String = sheetDeductor.Cells(15, intColumn).DisplayText.ToString
             Dim DeductorPanNo As String = sheetDeductor.Cells(16, intColumn).DisplayText.ToString
             Dim ResPan As String = sheetDeductor.Cells(16, 2).DisplayText.ToString
-            DeductorPanNo = sheetDeductor.Cells(16, intColumn).DisplayText.ToString
             Dim AvailableId As Integer = GetCompanyID(TdsFilePath)
 
             If AccYear.Length = 0 Then

@@ -540,8 +540,6 @@ Public Class frm_DepartmentLogin
                 End If
 
                 FinishWaiting()
-                If IsShowSuccessMsg = True Then
-                End If
 
             Else
                 If IsShowSuccessMsg = True Then

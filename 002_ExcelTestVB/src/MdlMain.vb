@@ -312,7 +312,6 @@ Module MdlMain
             varPath = False
         End If
         Return varPath
-        Exit Function
 err:
     End Function
     Public Function CheckActiveTDS(ByVal AccYear As String) As Boolean

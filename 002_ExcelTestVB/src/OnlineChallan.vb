@@ -163,10 +163,6 @@ Public Class OnlineChallan
         Try
 
             Dim localpath As String = Path
-            Try
-            Catch ex_port As Exception
-                CreateLog(ex_port, "Class1", "DownloadCSI")
-            End Try
             StartWaiting("List is being loading...")
             Application.DoEvents()
 
@@ -311,10 +307,6 @@ Public Class OnlineChallan
 
         Try
 
-            Try
-            Catch ex_port As Exception
-                CreateLog(ex_port, "Class1", "DownloadCSI")
-            End Try
             StartWaiting("List is being loading...")
             Application.DoEvents()
 

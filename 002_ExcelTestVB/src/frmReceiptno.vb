@@ -199,10 +199,6 @@ Public Class FrmReceiptno
         strReceiptQTR = nQuarter
         Try
 
-            DS = New DataSet
-            Dim chkresch As Boolean = OptcompanyYes.Checked
-            Dim chkcompch As Boolean = OptResYes.Checked
-
             frmReceiptclose = True
 
             If OptYes.Checked = True And txtReceipt.Text = "" Then

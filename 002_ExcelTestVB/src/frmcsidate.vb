@@ -371,8 +371,6 @@ Public Class frmcsidate
                                     If result.HasValue Then
 
                                         updatePass = result.Value
-                                        If updatePass = 1 Then
-                                        End If
                                     End If
                                 Else
                                     MessageBox.Show("webapp.ini does not have enough values.")
@@ -408,8 +406,6 @@ Public Class frmcsidate
                 If Convert.ToDouble(AccYear) >= 2026 Then
                     CSIfromdate = New Date(2026, 4, 1)
                 Else
-                    CSIfromdate = DateAdd(DateInterval.Month, -23, DTPicker2.Value)
-
                     CSIfromdate = DTPicker2.Value.AddMonths(-23)
                 End If
 

@@ -644,7 +644,6 @@ Module mdlData
                           ";Password=" & strPassword & _
                            ";max pool size = 100;"
                     Dim connmysql As New MySql.Data.MySqlClient.MySqlConnection(strConnection)
-                    connmysql = New MySql.Data.MySqlClient.MySqlConnection(strConnection)
                     If connmysql.State = ConnectionState.Closed Then
                         ' Opening the connection is the existence test. The server rejects an
                         ' unknown database name, and the Catch then returns False.
