@@ -272,9 +272,7 @@ Partial Module Mdl_ReportViewer
     ''' The result is negative when day2 is before Day1.
     ''' </summary>
     Private Function GetDayDiff(ByVal Day1 As Date, ByVal day2 As Date) As Integer
-        Dim total_Days_Diff = CInt(DateDiff(DateInterval.Day, Day1, day2, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
-
-        Return total_Days_Diff
+        Return CInt(DateDiff(DateInterval.Day, Day1, day2, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
     End Function
 
     ''' <summary>

@@ -33,9 +33,9 @@ Partial Module Mdl_ReportViewer
 
         ' ToTable(True) keeps only distinct rows, so identical challan rows appear once. The sort
         ' fixes the order in which annexures are built.
-        DT_Quater = CType(New DataView(DT_ChallanDetails) With {
+        DT_Quater = (New DataView(DT_ChallanDetails) With {
             .Sort = "SerialNo,DateoftaxdepositedChallan Asc"
-            }, Global.System.Data.DataView).ToTable(True)
+            }).ToTable(True)
 
         DT_Quater.TableName = "Report26Challan"
         ' This becomes DS.Tables(0), and later code reads challans by that index. The deductees
@@ -511,10 +511,10 @@ Partial Module Mdl_ReportViewer
                     Dim DT_Deductee2 As DataTable
                     'Filtering Data As Per Sorting For Actual Report 
 
-                    DT_Deductee2 = CType(New DataView(DT_DeducteeDetails) With {
+                    DT_Deductee2 = (New DataView(DT_DeducteeDetails) With {
                         .Sort = "DeducteeName,SectionCode,Rate Asc",
                         .RowFilter = "ChallanSerialNo=" & firstflag
-                        }, Global.System.Data.DataView).ToTable(True)
+                        }).ToTable(True)
 
                     DeducteeRecordCount += DT_Deductee2.Rows.Count
 
