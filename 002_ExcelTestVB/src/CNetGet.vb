@@ -201,7 +201,7 @@ Public Class CNetGet
                         If isFileOpen Then
                             FilePut(CInt(fileHandle), Left(buffer.Value, bytesRetrieved))
                         Else
-                            sContents = CStr(sContents & Left(buffer.Value, bytesRetrieved))
+                            sContents = sContents & Left(buffer.Value, bytesRetrieved)
                         End If
                     Else
                         connectionOpen = False

@@ -163,7 +163,7 @@ Module FVU_Upload
 
             query = ""
             query = "INSERT INTO mstCompany (id,OrgCode,OrgName,DisplayName,Block1,Build2,PostOffice3,SubDivi4,Town,OrgType,AYearFrom,AYearTo,PANNo,TANNo,chkOrgAddChange,RespName,UserName," & strPwdfld & ",FinancialYear,IsCompDel,ResPan,ITDPassword)"
-            query = query & "VALUES(" & Val(AvailableId) & ",'" & Val(AvailableId).ToString & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Block.Trim.ToUpper.Replace(",", "")) & "','" & EscapeSql(Trade) & "','" & EscapeSql(Bno) & "','" & EscapeSql(post.Trim.ToUpper) & "','" & EscapeSql(State.Trim.ToUpper) & "',"
+            query = query & "VALUES(" & AvailableId & ",'" & AvailableId.ToString & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Block.Trim.ToUpper.Replace(",", "")) & "','" & EscapeSql(Trade) & "','" & EscapeSql(Bno) & "','" & EscapeSql(post.Trim.ToUpper) & "','" & EscapeSql(State.Trim.ToUpper) & "',"
             query = query & "'" & EscapeSql(dizi) & "'," & StrDateFormtQuery(CDate("01/04/2025")) & "," & StrDateFormtQuery(CDate("31/03/2026")) & ",'" & EscapeSql(DeductorNM.Trim.ToUpper) & "','" & EscapeSql(Global_TANNo.Trim.ToUpper) & "','N','" & EscapeSql(DeductorPanNo) & "',"
             query = query & "'admin',''," & Val(AccYear) & ",0,'" & EscapeSql(ResPan.Trim.ToUpper) & "','" & EscapeSql(Itdpwd) & "')"
 
@@ -318,13 +318,13 @@ Create:
                         End If
                     Else
                         Dim errorstr As String = PARAMS(10).ToString
-                        MessageBox.Show("Unable to upload, Error : " & errorstr.ToString)
+                        MessageBox.Show("Unable to upload, Error : " & errorstr)
 
                     End If
 
                 Else
                     Dim errorstr As String = PARAMS(4).ToString
-                    MessageBox.Show("Unable to Login department, Error : " & errorstr.ToString)
+                    MessageBox.Show("Unable to Login department, Error : " & errorstr)
 
                     Dim dl As New frm_ITLoginDetail
                     dl.txtUserid.Text = mdlData.Global_TANNo

@@ -163,14 +163,14 @@ Public Class Frm_ChallanDetails
                     Else
                         Dim strerror As String = params(3).ToString()
                         Call FinishWaiting()
-                        MessageBox.Show("Unable to get Challan List" & ", Error : " & strerror.ToString)
+                        MessageBox.Show("Unable to get Challan List" & ", Error : " & strerror)
                         Exit Function
                     End If
                 Else
 
                     Dim strerror As String = params(4).ToString()
                     Call FinishWaiting()
-                    MessageBox.Show("Unable to Login department" & ", Error : " & strerror.ToString)
+                    MessageBox.Show("Unable to Login department" & ", Error : " & strerror)
 
                     Dim objfrmITLogin As New frm_ITLoginDetail()
                     objfrmITLogin.txtUserid.Text = Global_TAN
@@ -1279,20 +1279,20 @@ Public Class Frm_ChallanDetails
                         pDate = GetDateToNumber(NullCheckString(dr1("Date of Payment")).Trim)
                         tDate = GetDateToNumber(NullCheckString(dr1("Tender Date")).Trim)
                         BankBranchCode1 = NullCheckString(dr1("brnNum")).Trim.Replace("'", "''")
-                        bsr = Val(NullCheckString(dr1("BSR code")).Trim.ToString)
-                        Challan = Val(NullCheckString(dr1("Challan Number")).Trim.ToString)
+                        bsr = Val(NullCheckString(dr1("BSR code")).Trim)
+                        Challan = Val(NullCheckString(dr1("Challan Number")).Trim)
                         ' paymentTime is used only if it holds at least 10 characters.
-                        If (pDate = "0" And NullCheckString(dr1("paymentTime")).Trim.ToString.Length >= 10) Then
+                        If (pDate = "0" And NullCheckString(dr1("paymentTime")).Trim.Length >= 10) Then
                             pDate = GetDateToNumber(NullCheckString(dr1("paymentTime")).Trim)
                         End If
-                        If (tDate = "0" And NullCheckString(dr1("paymentTime")).Trim.ToString.Length >= 10) Then
+                        If (tDate = "0" And NullCheckString(dr1("paymentTime")).Trim.Length >= 10) Then
                             tDate = GetDateToNumber(NullCheckString(dr1("paymentTime")).Trim)
                         End If
                         If bsr = 0 Then
-                            bsr = CDbl(NullCheckString(dr1("CIN")).Trim.ToString.Substring(0, 7))
+                            bsr = CDbl(NullCheckString(dr1("CIN")).Trim.Substring(0, 7))
                         End If
                         If Challan = 0 Then
-                            Challan = CDbl(NullCheckString(dr1("CIN")).Trim.ToString.Substring(15, 5))
+                            Challan = CDbl(NullCheckString(dr1("CIN")).Trim.Substring(15, 5))
                         End If
                         Dim t As String = DateTime.Now.Hour & ":" & Now.Minute & ":" & Now.Second
                         BName = NullCheckString(dr1("Bank Name")).Trim.Replace("'", "''")

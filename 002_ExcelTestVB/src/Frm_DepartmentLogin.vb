@@ -20,8 +20,7 @@ Public Class frm_DepartmentLogin
     ''' Always returns True, so LoadCertificate always shows the login dialog when not signed in.
     ''' </summary>
     Public Function IsCredential()
-        Dim IsReturn = True
-        Return IsReturn
+        Return True
     End Function
     Dim str_Url As String = ""
     Dim username As String = ""
@@ -244,7 +243,7 @@ Public Class frm_DepartmentLogin
                     ' The result table takes its columns from the first non-empty response. Later
                     ' rows are added by position, so every response must share that column order.
                     If MdlMain.DTCertificate.Columns.Count = 0 Then
-                        MdlMain.DTCertificate = CType(dtCertificate.Copy, DataTable)
+                        MdlMain.DTCertificate = dtCertificate.Copy
                         MdlMain.DTCertificate.Rows.Clear()
                     End If
                     MdlMain.DTCertificate.Rows.Add(CertificateRow.ItemArray)
@@ -332,7 +331,7 @@ Public Class frm_DepartmentLogin
                         ' The result table takes its columns from the first non-empty response.
                         ' Rows are added by position, so responses must share that column order.
                         If MdlMain.DTCertificate.Columns.Count = 0 Then
-                            MdlMain.DTCertificate = CType(dtCertificate.Copy, DataTable)
+                            MdlMain.DTCertificate = dtCertificate.Copy
                             MdlMain.DTCertificate.Rows.Clear()
                         End If
                         MdlMain.DTCertificate.Rows.Add(CertificateRow.ItemArray)

@@ -464,10 +464,9 @@ err:
     End Function
 
     Public Function xplace(ByRef WhatStr As String, ByRef findStr As String, ByRef repStr As String)
-        Dim replacementResult As String =
+        xplace =
             Replace(WhatStr, findStr,
                     repStr, 1, -1, CompareMethod.Text)
-        xplace = replacementResult
     End Function
     '************************ Function to Pre Add Zero ***************************************'
     Public Function PreAddZero(ByVal str As String, ByVal num As Integer) As String

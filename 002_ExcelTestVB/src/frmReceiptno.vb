@@ -374,8 +374,8 @@ GETNEWPASS:
                         ' Income tax department portal end
                     End If
                 Else
-                    Tanno = DS.Tables(0).Rows(0).Item("TANNo") & "".ToString
-                    passwordIT = DS.Tables(0).Rows(0).Item("ITDPassword") & "".ToString
+                    Tanno = DS.Tables(0).Rows(0).Item("TANNo") & ""
+                    passwordIT = DS.Tables(0).Rows(0).Item("ITDPassword") & ""
 
                     ' Income tax department portal start
                     If File.Exists(Application.StartupPath & "\webapp.ini") Then

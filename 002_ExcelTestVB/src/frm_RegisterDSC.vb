@@ -26,7 +26,7 @@ Public Class frm_RegisterDSC
 
     Private Sub cmb_token_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmb_token.SelectedIndexChanged
         Try
-            Dim plainText = cmb_token.Text.ToString()
+            Dim plainText = cmb_token.Text
             If cmb_token.Text <> "" Then
                 LoadCertificates(plainText)
             End If
@@ -476,8 +476,8 @@ Public Class frm_RegisterDSC
                         End If
                     End If
                 Else
-                    loginId = CStr(ds.Tables(0).Rows(0).Item("TANNo") & "").ToString
-                    loginPassword = CStr(ds.Tables(0).Rows(0).Item("ITDPassword") & "").ToString
+                    loginId = ds.Tables(0).Rows(0).Item("TANNo") & ""
+                    loginPassword = ds.Tables(0).Rows(0).Item("ITDPassword") & ""
                 End If
             End If
             Dim IMEI As String = ""

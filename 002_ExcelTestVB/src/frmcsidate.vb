@@ -336,14 +336,14 @@ Public Class frmcsidate
 
                         FinishWaiting()
                         CreateLog("Step 4 -B", Me.Name, "SignIn : " & isSignin)
-                        MessageBox.Show("Unable to download csi, Error : " & ErrMsg.ToString)
+                        MessageBox.Show("Unable to download csi, Error : " & ErrMsg)
                         Exit Sub
                     End If
                     FinishWaiting()
                 Else
                     Dim ErrMsg As String = args4(4).ToString()
 
-                    MessageBox.Show("Unable to Login department, Error : " & ErrMsg.ToString)
+                    MessageBox.Show("Unable to Login department, Error : " & ErrMsg)
                     If ErrMsg.Trim.ToLower = "Invalid Password, Please retry.".ToLower Then
                         Dim objIncomeTaxDetail As New frm_ITLoginDetail()
                         objIncomeTaxDetail.txtUserid.Text = TANNoForCSI
