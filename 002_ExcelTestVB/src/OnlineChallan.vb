@@ -71,7 +71,7 @@ Public Class OnlineChallan
                 End If
             End If
 
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
             CreateLog("Step 2 Security Check", "OnlineChallan", "LoadCaptcha")
             ' The index page is requested first so the cookie container holds the session cookies
             ' before the captcha is fetched.
@@ -188,7 +188,7 @@ Public Class OnlineChallan
                     proxyBypass.Credentials = CredentialCache.DefaultCredentials
                 End If
             End If
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
             If IsFirstTimeCSI = "" Then
                 ' This completes the request still held from LoadCaptcha, which keeps that
                 ' session's cookies in use.
@@ -227,7 +227,7 @@ Public Class OnlineChallan
             Application.DoEvents()
             ' Reset here so every call repeats the opening post.
             IsFirstTimeCSI = ""
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
             str_url = "https://tin.tin.nsdl.com/oltas/servlet/TanSearch"
             webRequest = DirectCast(System.Net.WebRequest.Create(str_url), HttpWebRequest)
             webRequest.Method = "POST"
@@ -332,7 +332,7 @@ Public Class OnlineChallan
                     proxyBypass.Credentials = CredentialCache.DefaultCredentials
                 End If
             End If
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
             If IsFirstTimeCSI = "" Then
                 webResponse = DirectCast(webRequest.GetResponse(), HttpWebResponse)
                 str_url = "https://tin.tin.nsdl.com/oltas/servlet/TanSearch"
@@ -364,7 +364,7 @@ Public Class OnlineChallan
             End If
             Application.DoEvents()
             IsFirstTimeCSI = ""
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
             str_url = "https://tin.tin.nsdl.com/oltas/servlet/TanSearch"
             webRequest = DirectCast(System.Net.WebRequest.Create(str_url), HttpWebRequest)
             webRequest.Method = "POST"

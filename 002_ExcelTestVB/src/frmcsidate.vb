@@ -487,9 +487,9 @@ Public Class frmcsidate
     End Sub
 
     Public Sub SetCapsLockKey(ByVal newState As Boolean)
-        If (GetKeyState(20) <> 0) <> newState Then
-            keybd_event(&H14, 0, 0, 0)
-            keybd_event(&H14, 0, &H2, 0)
+        If (GetKeyState(VK_CAPITAL) <> 0) <> newState Then
+            keybd_event(VK_CAPITAL, 0, 0, 0)
+            keybd_event(VK_CAPITAL, 0, KEYEVENTF_KEYUP, 0)
         End If
     End Sub
 
