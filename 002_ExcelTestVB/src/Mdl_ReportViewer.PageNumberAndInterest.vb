@@ -54,10 +54,10 @@ Partial Module Mdl_ReportViewer
                 strPagenumber = counta
 
                 myRange = oApp.Selection.Range
-                Dim jni As Microsoft.Office.Interop.Word.Section = SrcDoc.Sections.Item(myRange.Sections.Item(1).Index)
-                Dim footer = jni.Footers.Item(Microsoft.Office.Interop.Word.WdHeaderFooterIndex.wdHeaderFooterPrimary)
+                Dim docSection As Microsoft.Office.Interop.Word.Section = SrcDoc.Sections.Item(myRange.Sections.Item(1).Index)
+                Dim footer = docSection.Footers.Item(Microsoft.Office.Interop.Word.WdHeaderFooterIndex.wdHeaderFooterPrimary)
 
-                Dim header = jni.Headers.Item(Microsoft.Office.Interop.Word.WdHeaderFooterIndex.wdHeaderFooterPrimary)
+                Dim header = docSection.Headers.Item(Microsoft.Office.Interop.Word.WdHeaderFooterIndex.wdHeaderFooterPrimary)
                 header.Range.Font.Color = Microsoft.Office.Interop.Word.WdColor.wdColorWhite
                 header.Range.Delete()
                 ' Unlinking keeps these edits out of the previous section's footer. Numbering
@@ -69,24 +69,24 @@ Partial Module Mdl_ReportViewer
                 Dim sectPages As Object = Microsoft.Office.Interop.Word.WdFieldType.wdFieldSectionPages
 
                 Dim page As Object = Microsoft.Office.Interop.Word.WdFieldType.wdFieldPage
-                Dim gt = footer.Range
+                Dim footerRange = footer.Range
 
                 ' The range is not collapsed, so this PAGE field replaces whatever the primary
                 ' footer held.
-                Dim fld = gt.Fields.Add(gt, page, start, False)
+                Dim fld = footerRange.Fields.Add(footerRange, page, start, False)
 
 
-                ' InsertBefore and InsertAfter widen gt, so after the next line it spans the text,
+                ' InsertBefore and InsertAfter widen footerRange, so after the next line it spans the text,
                 ' the PAGE field and " of ".
-                gt.InsertBefore(" Printed from  Web-e-Tds Gold Q+ (A product of Brasatia Galretec Ltd.)                                                                           ")
+                footerRange.InsertBefore(" Printed from  Web-e-Tds Gold Q+ (A product of Brasatia Galretec Ltd.)                                                                           ")
 
-                gt.InsertAfter(" of ")
+                footerRange.InsertAfter(" of ")
                 ' Without the collapse, the next field would replace the whole footer built so
                 ' far.
-                gt.Collapse(Microsoft.Office.Interop.Word.WdCollapseDirection.wdCollapseEnd)
+                footerRange.Collapse(Microsoft.Office.Interop.Word.WdCollapseDirection.wdCollapseEnd)
                 ' SECTIONPAGES counts only this section's pages, e.g. "3 of 7" on page 3 of a
                 ' seven-page section.
-                Dim fld1 = gt.Fields.Add(gt, sectPages, start, False)
+                Dim fld1 = footerRange.Fields.Add(footerRange, sectPages, start, False)
 
 
                 Dim saveChanges = Microsoft.Office.Interop.Word.WdSaveOptions.wdSaveChanges
@@ -145,15 +145,15 @@ Partial Module Mdl_ReportViewer
                 System.Windows.Forms.Application.DoEvents()
             End If
             dblInterest = 0
-            Dim AmountPaid As String = CDate(DteOfDeduction).ToString("dd/MM/yyyy")
+            Dim DteOfDeductionText As String = CDate(DteOfDeduction).ToString("dd/MM/yyyy")
 
 
             FinalAmountPaid = (CStr(Year(CDate(DteOfDeduction))) & CStr(Mid(DteOfDeduction, 4, 2)) & Left(DteOfDeduction, 2))
             Dim monthAmt As Double
-            monthAmt = Mid(AmountPaid, 4, 2)
-            Dim DateFrom As Double
+            monthAmt = Mid(DteOfDeductionText, 4, 2)
+            Dim dblTdsAmount As Double
 
-            DateFrom = Val(rateAmount)
+            dblTdsAmount = Val(rateAmount)
 
             ' CStr formats with the current culture. The slicing below expects dd/MM/yyyy with the
             ' four-digit year last.
@@ -165,7 +165,7 @@ Partial Module Mdl_ReportViewer
             FinalDeduction = CInt(Right(DeductionDate, 4) & Mid(DeductionDate, 4, 2) & Left(DeductionDate, 2))
             FinalAmountPaid = CInt(Right(PaidDate, 4) & Mid(PaidDate, 4, 2) & Left(PaidDate, 2))
             Dim monthAmt1 As Double
-            monthAmt1 = Mid(AmountPaid, 4, 2)
+            monthAmt1 = Mid(DteOfDeductionText, 4, 2)
 
             ' GetMonthDiff returns at least 1 whenever both dates fall in the same month. The
             ' day-based branch is therefore reached only when a smaller value comes back.
@@ -184,7 +184,7 @@ Partial Module Mdl_ReportViewer
             IntCalcArr(i).Interest2per = 0
 
             IntCalcArr(i).SerialNo = i
-            IntCalcArr(i).TDSAmount = DateFrom
+            IntCalcArr(i).TDSAmount = dblTdsAmount
             ' A day count becomes months, with a started 30-day block counted as a whole month: 45
             ' days gives 2, and 60 days gives 2.
             If monthDelay1 = 0 Then
@@ -199,10 +199,10 @@ Partial Module Mdl_ReportViewer
             End If
 
             ' Rounds the amount down to a multiple of 100, e.g. 12,345 becomes 12,300.
-            DateFrom = DateFrom - (DateFrom Mod 100)
+            dblTdsAmount = dblTdsAmount - (dblTdsAmount Mod 100)
             num = MonthDelayDays
             ' Worked case: 12,300 at 1% for 3 months gives 369.
-            dblInterest = Math.Round((((DateFrom * (1 / 100)) * num)))
+            dblInterest = Math.Round((((dblTdsAmount * (1 / 100)) * num)))
             IntCalcArr(i).Interest1per = Math.Round(dblInterest)
 
             IntCalcArr(i).TotalInt = Math.Round(dblInterest)

@@ -26,8 +26,8 @@ Partial Module Mdl_ReportViewer
         Dim Tot_TotalAmt As Double = 0
         Dim Total_sur As Double = 0
         Dim Total_Ecess As Double = 0
-        Dim Tot_surD As Double = 0
-        Dim Tot_Amt As Double = 0
+        Dim PaymentTotal As Double = 0
+        Dim CashWithdrawalTotal As Double = 0
 
         Dim DTView64 = New DataView(DT_ChallanDetails)
         DTView64.Sort = "SerialNo,DAteOnWhichTAxDeposited Asc"
@@ -61,28 +61,28 @@ Partial Module Mdl_ReportViewer
         End If
         ' File.Delete sits outside any Try, so a locked file ends the method with an exception to
         ' the caller.
-        Dim lsv As String = Application.StartupPath & "\TDS_Report\Report_26Q_Return"
+        Dim ReturnFolder As String = Application.StartupPath & "\TDS_Report\Report_26Q_Return"
 
-        If Directory.EnumerateFiles(lsv).Count > 0 Then
-            Dim filePaths As String() = Directory.GetFiles(lsv)
+        If Directory.EnumerateFiles(ReturnFolder).Count > 0 Then
+            Dim filePaths As String() = Directory.GetFiles(ReturnFolder)
             For Each fi As String In filePaths
                 File.Delete(fi)
             Next
         End If
 
-        Dim lsv_2 As String = Application.StartupPath & "\TDS_Report\Report_26Q_Return_2"
+        Dim Return2Folder As String = Application.StartupPath & "\TDS_Report\Report_26Q_Return_2"
 
-        If Directory.EnumerateFiles(lsv_2).Count > 0 Then
-            Dim filePaths As String() = Directory.GetFiles(lsv_2)
+        If Directory.EnumerateFiles(Return2Folder).Count > 0 Then
+            Dim filePaths As String() = Directory.GetFiles(Return2Folder)
             For Each fi As String In filePaths
                 File.Delete(fi)
             Next
         End If
 
-        Dim lsv_3 As String = Application.StartupPath & "\TDS_Report\FinalReport"
+        Dim FinalReportFolder As String = Application.StartupPath & "\TDS_Report\FinalReport"
 
-        If Directory.EnumerateFiles(lsv_3).Count > 0 Then
-            Dim filePaths As String() = Directory.GetFiles(lsv_3)
+        If Directory.EnumerateFiles(FinalReportFolder).Count > 0 Then
+            Dim filePaths As String() = Directory.GetFiles(FinalReportFolder)
             For Each fi As String In filePaths
                 File.Delete(fi)
             Next
@@ -272,20 +272,20 @@ Partial Module Mdl_ReportViewer
                             ElseIf ar(0).ToString.ToLower = "cstm_email1" Then
                                 SetbkmkValue(ar(1), strResEmail)
                             ElseIf ar(0).ToString.ToLower = "cstm_gdn" Then
-                                Dim st_Organisation As String
-                                Dim st_Type As String
+                                Dim OrgType As String
+                                Dim GovernmentName As String
                                 ' Central government prints OrgName, state government prints
                                 ' ComState, and other organisation types print blank.
-                                st_Organisation = DS.Tables(2).Rows(0).Item("OrgType")
-                                st_Type = ""
-                                If UCase(st_Organisation) = UCase("Central Government") Then
-                                    st_Type = NullCheckString(DS.Tables(2).Rows(0).Item("OrgName"))
-                                ElseIf UCase(st_Organisation) = UCase("State Government") Then
-                                    st_Type = NullCheckString(DS.Tables(2).Rows(0).Item("ComState"))
+                                OrgType = DS.Tables(2).Rows(0).Item("OrgType")
+                                GovernmentName = ""
+                                If UCase(OrgType) = UCase("Central Government") Then
+                                    GovernmentName = NullCheckString(DS.Tables(2).Rows(0).Item("OrgName"))
+                                ElseIf UCase(OrgType) = UCase("State Government") Then
+                                    GovernmentName = NullCheckString(DS.Tables(2).Rows(0).Item("ComState"))
                                 Else
-                                    st_Type = ""
+                                    GovernmentName = ""
                                 End If
-                                SetbkmkValue(ar(1), st_Type)
+                                SetbkmkValue(ar(1), GovernmentName)
                             ElseIf ar(0).ToString.ToLower = "cstm_datefi" Then
                                 Dim strDate As String = ""
                                 ' mdl_Qtr must be uppercase Q1 to Q4; any other value leaves the
@@ -459,9 +459,9 @@ Partial Module Mdl_ReportViewer
             Next
             AppendSchedule(ObjTDSReturn, tdschallanObj)
             AddPageBreak(ObjTDSReturn)
-            Dim deductor_reference_no As New Hashtable()
+            Dim AnnexureBookmarkCounts As New Hashtable()
             Dim nRowChallan As Integer = 0
-            Dim deductorCountINner As Integer = 0
+            Dim ChallanRowNumber As Integer = 0
             Dim RecordCount As Integer = -1
             Dim RecordCount_Challan As Integer = -1
 
@@ -469,7 +469,7 @@ Partial Module Mdl_ReportViewer
             For Each Row As DataRow In DS.Tables("Report26challan").Rows
                 Dim sd1 As DataSet
                 Dim dtDDS As DataTable
-                Dim taxdeductedbookEntry As Double
+                Dim TdsTotal As Double
 
                 Dim SerialNoNowInner As Integer = 0
                 Dim SerialNoNow2 As Integer = 0
@@ -478,7 +478,7 @@ Partial Module Mdl_ReportViewer
                 ' it always equals the index of Row in DS.Tables(0). The challan-level bookmarks
                 ' in the annexure read that index.
                 RecordCount_Challan = RecordCount_Challan + 1
-                deductorCountINner += 1
+                ChallanRowNumber += 1
                 ' A new annexure starts only when the serial number changes. Because the challan
                 ' table is sorted by SerialNo, repeated serials, such as one challan on several
                 ' dates, share the annexure built for their first row. nRowChallan starts at 0, so
@@ -495,18 +495,18 @@ Partial Module Mdl_ReportViewer
 
                     ' In VB, "" & DBNull gives "" and Val("") gives 0, so a challan with no
                     ' matching deductees yields zero totals instead of an error.
-                    taxdeductedbookEntry = Val("" & sd1.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & nRowChallan))
+                    TdsTotal = Val("" & sd1.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & nRowChallan))
                     Total_sur = Val("" & sd1.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & nRowChallan))
                     Total_Ecess = Val("" & sd1.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & nRowChallan))
 
                     ' Total deducted for the challan is TDS plus surcharge plus cess. For example,
                     ' 1000 + 0 + 40 gives 1040.
-                    Tot_TotalAmt = taxdeductedbookEntry + Total_sur + Total_Ecess
+                    Tot_TotalAmt = TdsTotal + Total_sur + Total_Ecess
                     ' Payments under 194N are totalled separately from all other sections. The
                     ' annexure prints them in the cash-withdrawal column and shows 0 in the
                     ' ordinary amount column.
-                    Tot_Amt = Val("" & sd1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & nRowChallan & "and SectionCode= '194N'"))
-                    Tot_surD = Val("" & sd1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & nRowChallan & "and SectionCode <>'194N'"))
+                    CashWithdrawalTotal = Val("" & sd1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & nRowChallan & "and SectionCode= '194N'"))
+                    PaymentTotal = Val("" & sd1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & nRowChallan & "and SectionCode <>'194N'"))
                     SerialNoNow2 = 0
                     Dim tdstransferchallan As RtfTree
                     Dim tdstransferchallanfile As String = ""
@@ -514,7 +514,7 @@ Partial Module Mdl_ReportViewer
                     Dim code As String = ""
                     Dim sum As Double = 0
                     ' Counters are reset per challan, so each annexure starts at deductee row 0.
-                    deductor_reference_no = New Hashtable()
+                    AnnexureBookmarkCounts = New Hashtable()
                     Try
                         If Directory.Exists(Application.StartupPath & "\RTFReporting") = False Then
                             Directory.CreateDirectory(Application.StartupPath & "\RTFReporting")
@@ -541,13 +541,13 @@ Partial Module Mdl_ReportViewer
 
                                 Dim nRow As Integer = -1
 
-                                If deductor_reference_no(ar(0)) IsNot Nothing Then
-                                    nRow = deductor_reference_no(ar(0))
-                                    deductor_reference_no(ar(0)) = nRow + 1
-                                    nRow = deductor_reference_no(ar(0))
+                                If AnnexureBookmarkCounts(ar(0)) IsNot Nothing Then
+                                    nRow = AnnexureBookmarkCounts(ar(0))
+                                    AnnexureBookmarkCounts(ar(0)) = nRow + 1
+                                    nRow = AnnexureBookmarkCounts(ar(0))
                                 Else
-                                    deductor_reference_no.Add(ar(0), 0)
-                                    nRow = deductor_reference_no(ar(0))
+                                    AnnexureBookmarkCounts.Add(ar(0), 0)
+                                    nRow = AnnexureBookmarkCounts(ar(0))
                                 End If
 
                                 ' Running 1-based deductee number within this challan's annexure,
@@ -575,7 +575,7 @@ Partial Module Mdl_ReportViewer
                                 ElseIf ar(0).ToString.ToLower = "cstm_rtotal1" Then
                                 Else
                                     If ar(0).ToString.ToLower = "cstm_tds" Then
-                                        SetbkmkValue(ar(1), taxdeductedbookEntry)
+                                        SetbkmkValue(ar(1), TdsTotal)
                                     ElseIf ar(0).ToString.ToLower = "cstm_surcharge" Then
                                         SetbkmkValue(ar(1), Total_sur)
                                     ElseIf ar(0).ToString.ToLower = "cstm_educationcess" Then
@@ -642,11 +642,11 @@ Partial Module Mdl_ReportViewer
                                         ' so 2, 2.0 and "2.00" all match. For example, Val("2")
                                         ' gives "2.0000". Both conditions are evaluated in full
                                         ' because And does not short-circuit.
-                                        Dim Cashwithdrawl As Boolean = code = "94I" And NullCheckString(Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("Rate")).ToString("0.0000")) = "2.0000"
-                                        Dim Un_Cashwithdrawl As Boolean = code = "94I" And NullCheckString(Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("Rate")).ToString("0.0000")) = "10.0000"
-                                        If Cashwithdrawl Then
+                                        Dim IsRentOnMachinery As Boolean = code = "94I" And NullCheckString(Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("Rate")).ToString("0.0000")) = "2.0000"
+                                        Dim IsRentOnLandAndBuilding As Boolean = code = "94I" And NullCheckString(Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("Rate")).ToString("0.0000")) = "10.0000"
+                                        If IsRentOnMachinery Then
                                             SetbkmkValue(ar(1), NullCheckString("4IA"))
-                                        ElseIf Un_Cashwithdrawl Then
+                                        ElseIf IsRentOnLandAndBuilding Then
                                             SetbkmkValue(ar(1), NullCheckString("4IB"))
                                         Else
                                             SetbkmkValue(ar(1), NullCheckString(code))
@@ -688,7 +688,7 @@ Partial Module Mdl_ReportViewer
                                             SetbkmkValue(ar(1), NullCheckString(Val(sd1.Tables("Report26Deductee").Rows(nRow).Item("Rate")).ToString("0.00")))
                                         End If
                                     ElseIf ar(0).ToString.ToLower = "amountofpayment" Then
-                                        ' This mirrors the Tot_Amt and Tot_surD split: a 194N
+                                        ' This mirrors the CashWithdrawalTotal and PaymentTotal split: a 194N
                                         ' amount is reported only as a cash withdrawal.
                                         If code = "94N" Then
                                             SetbkmkValue(ar(1), "0")
@@ -697,9 +697,9 @@ Partial Module Mdl_ReportViewer
                                         End If
 
                                     ElseIf ar(0).ToString.ToLower = "cstm_amountofpayment" Then
-                                        SetbkmkValue(ar(1), Tot_surD)
+                                        SetbkmkValue(ar(1), PaymentTotal)
                                     ElseIf ar(0).ToString.ToLower = "cstm_totalamountofcashwithdraw" Then
-                                        SetbkmkValue(ar(1), NullCheckString(Tot_Amt))
+                                        SetbkmkValue(ar(1), NullCheckString(CashWithdrawalTotal))
                                     ElseIf ar(0).ToString.ToLower = "cstm_totaltaxdeducted" Then
                                         SetbkmkValue(ar(1), NullCheckString(Tot_TotalAmt))
                                     ElseIf ar(0).ToString.ToLower = "cstm_totaltaxdeposited" Then
@@ -739,7 +739,7 @@ Partial Module Mdl_ReportViewer
                                     ElseIf ar(0).ToString.ToLower = "cstm_count".ToLower Then
                                         ' Counts challan rows visited so far, including repeated
                                         ' serials, not deductees.
-                                        SetbkmkValue(ar(1), deductorCountINner)
+                                        SetbkmkValue(ar(1), ChallanRowNumber)
                                     ElseIf ar(0).ToString.ToLower = "cstm_dedref".ToLower Then
                                         ' This uses its own counter, which advances once per
                                         ' cstm_dedref occurrence and not per nRow. A reference

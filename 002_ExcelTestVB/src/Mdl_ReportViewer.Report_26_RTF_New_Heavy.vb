@@ -29,19 +29,19 @@ Partial Module Mdl_ReportViewer
 
         Dim EntryRecordCount As Integer = 0
         Dim DeducteeRecordCount As Integer = 0
-        Dim DT_Quater As DataTable
+        Dim DT_Challans As DataTable
 
         ' ToTable(True) keeps only distinct rows, so identical challan rows appear once. The sort
         ' fixes the order in which annexures are built.
-        DT_Quater = (New DataView(DT_ChallanDetails) With {
+        DT_Challans = (New DataView(DT_ChallanDetails) With {
             .Sort = "SerialNo,DateoftaxdepositedChallan Asc"
             }).ToTable(True)
 
-        DT_Quater.TableName = "Report26Challan"
+        DT_Challans.TableName = "Report26Challan"
         ' This becomes DS.Tables(0), and later code reads challans by that index. The deductees
         ' are the second table and the deductor is DS.Tables(2), so the order of the three Adds
         ' matters.
-        DS.Tables.Add(DT_Quater.Copy)
+        DS.Tables.Add(DT_Challans.Copy)
 
         If Not Directory.Exists(Application.StartupPath + " \TDS_Report\Report_26Q_Return") Then
             Try
@@ -114,16 +114,16 @@ Partial Module Mdl_ReportViewer
                     ' total tax and late fee onto every deductee row carrying its serial, so
                     ' annexure rows can print challan data. Val makes the filter numeric, e.g.
                     ' "ChallanSerialNo =3".
-                    Dim DRTempDortemp() = DT_DeducteeDetails.Select("ChallanSerialNo =" & Val(DRM.Item("SerialNo")))
+                    Dim ChallanDeductees() = DT_DeducteeDetails.Select("ChallanSerialNo =" & Val(DRM.Item("SerialNo")))
 
-                    If DRTempDortemp.Length > 0 Then
+                    If ChallanDeductees.Length > 0 Then
 
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("TransferChallanNo") = DRM.Item("TransferChallanNo"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("DateoftaxdepositedChallan") = DRM.Item("Dateoftaxdeposited"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("ChallanInterest") = DRM.Item("Interest"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("BSRCodeChallan") = DRM.Item("BSRCode"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("TotalTAX") = DRM.Item("TOTALTAX"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("Latefee") = DRM.Item("Latefee"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("TransferChallanNo") = DRM.Item("TransferChallanNo"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("DateoftaxdepositedChallan") = DRM.Item("Dateoftaxdeposited"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("ChallanInterest") = DRM.Item("Interest"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("BSRCodeChallan") = DRM.Item("BSRCode"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("TotalTAX") = DRM.Item("TOTALTAX"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("Latefee") = DRM.Item("Latefee"))
                     End If
                 Next
                 ' Later lookups use DS.Tables("Report26Deductee") and
@@ -152,16 +152,16 @@ Partial Module Mdl_ReportViewer
                 End If
 
                 For Each DRM As DataRow In DT_ChallanDetails.Rows
-                    Dim DRTempDortemp() = DT_DeducteeDetails.Select("ChallanSerialNo =" & Val(DRM.Item("SerialNo")))
+                    Dim ChallanDeductees() = DT_DeducteeDetails.Select("ChallanSerialNo =" & Val(DRM.Item("SerialNo")))
 
-                    If DRTempDortemp.Length > 0 Then
+                    If ChallanDeductees.Length > 0 Then
 
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("TransferChallanNo") = DRM.Item("TransferChallanNo"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("DateoftaxdepositedChallan") = DRM.Item("Dateoftaxdeposited"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("ChallanInterest") = DRM.Item("Interest"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("BSRCodeChallan") = DRM.Item("BSRCode"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("TotalTAX") = DRM.Item("TOTALTAX"))
-                        Array.ForEach(DRTempDortemp.AsEnumerable().ToArray(), Sub(DR) DR.Item("Latefee") = DRM.Item("Latefee"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("TransferChallanNo") = DRM.Item("TransferChallanNo"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("DateoftaxdepositedChallan") = DRM.Item("Dateoftaxdeposited"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("ChallanInterest") = DRM.Item("Interest"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("BSRCodeChallan") = DRM.Item("BSRCode"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("TotalTAX") = DRM.Item("TOTALTAX"))
+                        Array.ForEach(ChallanDeductees.AsEnumerable().ToArray(), Sub(DR) DR.Item("Latefee") = DRM.Item("Latefee"))
                     End If
                 Next
                 DT_DeducteeDetails.TableName = "Report26Deductee"
@@ -177,16 +177,16 @@ Partial Module Mdl_ReportViewer
         DS.Tables.Add(DT_DeducteeDetails.Copy)
 
         EntryRecordCount = DT_DeducteeDetails.Select().Length
-        Dim LastRowOfDataTDS, LastRowOfdataInterest, LastRowOfdataOthers, LastRowOfdataTotal, LastRowOfdataTotalTax, LastRowOfdataTDSDeducted, LastRowOfdataSurchargeDeducted, LastRowOfdataCessDeducted, LastRowOfdataSurchargeDeposited, SectionAmount As Double
+        Dim TdsTotal, InterestTotal, OtherTotal, LateFeeTotal, TotalTax, ChallanTdsDeducted, ChallanSurchargeDeducted, ChallanCessDeducted, PaymentTotal, CashWithdrawalTotal As Double
         DS.Tables.Add(DT_DeductorDetails.Copy)
 
         ' Totals over all challans are computed once for the challan summary page. The
         ' "cstm_surcharge" bookmark there receives the Latefee total.
-        LastRowOfDataTDS = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TDS)", "")))
-        LastRowOfdataInterest = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanInterest)", "")))
-        LastRowOfdataOthers = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanOthers)", "")))
-        LastRowOfdataTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(Latefee)", "")))
-        LastRowOfdataTotalTax = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TotalTAX)", "")))
+        TdsTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TDS)", "")))
+        InterestTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanInterest)", "")))
+        OtherTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanOthers)", "")))
+        LateFeeTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(Latefee)", "")))
+        TotalTax = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TotalTAX)", "")))
 
         CreateLog("Master Data Filled in DataSet Report", "mdl_ReportViewer", "Report_26_RTF_New_Heavy")
 
@@ -273,22 +273,22 @@ Partial Module Mdl_ReportViewer
                             SetbkmkValue(arrBkmkValue.Item(1), strResEmail)
                         ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_gdn" Then
 
-                            Dim orgName1 As String = DS.Tables(2).Rows(0).Item("OrgType")
-                            Dim Gdone1 As String = ""
+                            Dim OrgType As String = DS.Tables(2).Rows(0).Item("OrgType")
+                            Dim GovernmentName As String = ""
 
                             ' Central government deductors print OrgName and state government
                             ' deductors print ComState; all others print blank. The comparison is
                             ' case-insensitive.
-                            If UCase(orgName1) = UCase("Central Government") Then
-                                Gdone1 = NullCheckString(DS.Tables(2).Rows(0).Item("OrgName"))
-                            ElseIf UCase(orgName1) = UCase("State Government") Then
-                                Gdone1 = NullCheckString(DS.Tables(2).Rows(0).Item("ComState"))
+                            If UCase(OrgType) = UCase("Central Government") Then
+                                GovernmentName = NullCheckString(DS.Tables(2).Rows(0).Item("OrgName"))
+                            ElseIf UCase(OrgType) = UCase("State Government") Then
+                                GovernmentName = NullCheckString(DS.Tables(2).Rows(0).Item("ComState"))
                             Else
-                                Gdone1 = ""
+                                GovernmentName = ""
 
                             End If
 
-                            SetbkmkValue(arrBkmkValue.Item(1), Gdone1)
+                            SetbkmkValue(arrBkmkValue.Item(1), GovernmentName)
 
                         ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_datefi" Then
 
@@ -375,7 +375,7 @@ Partial Module Mdl_ReportViewer
             End Try
 
             AddRows("1", objTDSReportMain2, DS.Tables(0).Rows.Count - 1)
-            Dim htForDeductorAddr As Hashtable = New Hashtable
+            Dim SummaryBookmarkCounts As Hashtable = New Hashtable
             For Each objResultNode As RtfTreeNode In objTDSReportMain2.RootNode.SelectNodes("bkmkstart")
                 Try
                     Dim arrBkmkValue As ArrayList = GetBkmkName(objResultNode)
@@ -391,13 +391,13 @@ Partial Module Mdl_ReportViewer
                     ' "cstm_bsrcode" bookmark takes challan row 2. This relies on bookmarks being
                     ' met in document order, one per table row. An occurrence past the last row
                     ' throws in Rows(currentRow) and is left unfilled by the Catch.
-                    If (htForDeductorAddr(arrBkmkValue.Item(0)) IsNot Nothing) Then
-                        currentRow = htForDeductorAddr(arrBkmkValue.Item(0))
-                        htForDeductorAddr(arrBkmkValue.Item(0)) = currentRow + 1
-                        currentRow = htForDeductorAddr(arrBkmkValue.Item(0))
+                    If (SummaryBookmarkCounts(arrBkmkValue.Item(0)) IsNot Nothing) Then
+                        currentRow = SummaryBookmarkCounts(arrBkmkValue.Item(0))
+                        SummaryBookmarkCounts(arrBkmkValue.Item(0)) = currentRow + 1
+                        currentRow = SummaryBookmarkCounts(arrBkmkValue.Item(0))
                     Else
-                        htForDeductorAddr.Add(arrBkmkValue.Item(0), 0)
-                        currentRow = htForDeductorAddr(arrBkmkValue.Item(0))
+                        SummaryBookmarkCounts.Add(arrBkmkValue.Item(0), 0)
+                        currentRow = SummaryBookmarkCounts(arrBkmkValue.Item(0))
                     End If
                     ' ------------------------------------------------------------------
 
@@ -420,7 +420,7 @@ Partial Module Mdl_ReportViewer
                         If DS.Tables(0).Columns.Contains(arrBkmkValue.Item(0)) = False Then
 
                             If arrBkmkValue.Item(0).ToString.ToLower = "cstm_tds" Then
-                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfDataTDS))
+                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(TdsTotal))
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_dateoftaxdeposited" Then
                                 ' A deposit date stored as 0 (the column is Double in the
                                 ' multi-user branch) prints blank instead of "0".
@@ -430,13 +430,13 @@ Partial Module Mdl_ReportViewer
                                     SetbkmkValue(arrBkmkValue.Item(1), "")
                                 End If
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_interest" Then
-                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataInterest))
+                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(InterestTotal))
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_other" Then
-                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataOthers))
+                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(OtherTotal))
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaltax" Then
-                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataTotalTax))
+                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(TotalTax))
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_surcharge" Then
-                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataTotal))
+                                SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LateFeeTotal))
                             ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_respname" Then
                                 SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(DS.Tables(2).Rows(0).Item("RespName")))
                             ElseIf (arrBkmkValue.Item(0).ToString.ToLower = "cstm_town") Then
@@ -483,11 +483,11 @@ Partial Module Mdl_ReportViewer
 
 
             Dim test As New ArrayList
-            Dim firstflag As Integer = 0
-            Dim htForDeductor As Hashtable = New Hashtable
+            Dim CurrentChallanSerial As Integer = 0
+            Dim AnnexureBookmarkCounts As Hashtable = New Hashtable
             Dim FileCount As Integer = 0
             Dim RowNo As Integer = -1
-            Dim filecountfix As Integer = 0
+            Dim ChallanRowNumber As Integer = 0
             Dim FileCount1 As Integer = 0
             Dim TotalChallanFind As Double = DS.Tables("Report26challan").Rows.Count
             Dim currentChallan As Double = 0
@@ -498,22 +498,22 @@ Partial Module Mdl_ReportViewer
             For Each drs1 As DataRow In DS.Tables("Report26challan").Rows
 
                 RowNo = RowNo + 1
-                Dim test12 As Integer = 0
-                filecountfix = filecountfix + 1
+                Dim DedRefRow As Integer = 0
+                ChallanRowNumber = ChallanRowNumber + 1
                 ' Rows are sorted by SerialNo, so repeats of one serial are adjacent and only the
-                ' first builds an annexure. RowNo and filecountfix still advance on every row.
+                ' first builds an annexure. RowNo and ChallanRowNumber still advance on every row.
                 ' RowNo is the index of drs1 in DS.Tables(0), which is the same table, so
                 ' challan-level bookmarks below read the current challan. A serial of 0 never
                 ' differs from the starting flag and gets no annexure.
-                If (drs1.Item("serialno") <> firstflag) Then
-                    firstflag = drs1.Item("serialno")
+                If (drs1.Item("serialno") <> CurrentChallanSerial) Then
+                    CurrentChallanSerial = drs1.Item("serialno")
                     currentChallan = currentChallan + 1
                     Dim DT_Deductee2 As DataTable
                     'Filtering Data As Per Sorting For Actual Report 
 
                     DT_Deductee2 = (New DataView(DT_DeducteeDetails) With {
                         .Sort = "DeducteeName,SectionCode,Rate Asc",
-                        .RowFilter = "ChallanSerialNo=" & firstflag
+                        .RowFilter = "ChallanSerialNo=" & CurrentChallanSerial
                         }).ToTable(True)
 
                     DeducteeRecordCount += DT_Deductee2.Rows.Count
@@ -528,21 +528,21 @@ Partial Module Mdl_ReportViewer
                     Dim DR1 As New DataSet
                     DR1.Tables.Add(DT_Deductee2.Copy)
 
-                    LastRowOfdataTotalTax = 0
+                    TotalTax = 0
 
                     ' Per-challan deducted totals come from this annexure's rows. Total tax is TDS
                     ' + surcharge + cess, e.g. 1000 + 0 + 40 = 1040, which fills the
                     ' cstm_totaltaxdeducted* and cstm_totaltaxdeposited bookmarks.
-                    LastRowOfdataTDSDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & firstflag))
-                    LastRowOfdataSurchargeDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & firstflag))
-                    LastRowOfdataCessDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & firstflag))
-                    LastRowOfdataTotalTax = LastRowOfdataTDSDeducted + LastRowOfdataSurchargeDeducted + LastRowOfdataCessDeducted
+                    ChallanTdsDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & CurrentChallanSerial))
+                    ChallanSurchargeDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & CurrentChallanSerial))
+                    ChallanCessDeducted = Val("" & DR1.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & CurrentChallanSerial))
+                    TotalTax = ChallanTdsDeducted + ChallanSurchargeDeducted + ChallanCessDeducted
 
                     ' Payments under 194N are totalled apart. Their sum fills
                     ' "cstm_totalamountofcashwithdraw" and the other sections' sum fills
                     ' "cstm_amountofpayment".
-                    SectionAmount = Val("" & DR1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & firstflag & "and SectionCode= '194N'"))
-                    LastRowOfdataSurchargeDeposited = Val("" & DR1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & firstflag & "and SectionCode <>'194N'"))
+                    CashWithdrawalTotal = Val("" & DR1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & CurrentChallanSerial & "and SectionCode= '194N'"))
+                    PaymentTotal = Val("" & DR1.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & CurrentChallanSerial & "and SectionCode <>'194N'"))
 
                     Dim Rtotal1 As Integer = 0
                     Dim objTDSAnnexure = New RtfTree()
@@ -551,7 +551,7 @@ Partial Module Mdl_ReportViewer
                     Dim TOTALDEDUCT As Double = 0
                     ' A fresh counter table per challan makes every annexure start again at
                     ' deductee row 0.
-                    htForDeductor = New Hashtable()
+                    AnnexureBookmarkCounts = New Hashtable()
 
                     Try
                         If Not Directory.Exists(Application.StartupPath + "\RTFReporting") Then
@@ -578,13 +578,13 @@ Partial Module Mdl_ReportViewer
                             End If
                             ' ------------------------------------------------------------------
                             Dim currentRow As Integer = -1
-                            If (htForDeductor(arrBkmkValue.Item(0)) IsNot Nothing) Then
-                                currentRow = htForDeductor(arrBkmkValue.Item(0))
-                                htForDeductor(arrBkmkValue.Item(0)) = currentRow + 1
-                                currentRow = htForDeductor(arrBkmkValue.Item(0))
+                            If (AnnexureBookmarkCounts(arrBkmkValue.Item(0)) IsNot Nothing) Then
+                                currentRow = AnnexureBookmarkCounts(arrBkmkValue.Item(0))
+                                AnnexureBookmarkCounts(arrBkmkValue.Item(0)) = currentRow + 1
+                                currentRow = AnnexureBookmarkCounts(arrBkmkValue.Item(0))
                             Else
-                                htForDeductor.Add(arrBkmkValue.Item(0), 0)
-                                currentRow = htForDeductor(arrBkmkValue.Item(0))
+                                AnnexureBookmarkCounts.Add(arrBkmkValue.Item(0), 0)
+                                currentRow = AnnexureBookmarkCounts(arrBkmkValue.Item(0))
                             End If
 
                             ' ------------------------------------------------------------------
@@ -611,15 +611,15 @@ Partial Module Mdl_ReportViewer
                                 SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(DS.Tables(0).Rows(RowNo).Item("totaltax").ToString))
                             ElseIf Not arrBkmkValue.Item(0).ToString.ToLower = "cstm_rtotal1" Then
                                 If arrBkmkValue.Item(0).ToString.ToLower = "cstm_tds" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataTDSDeducted)
+                                    SetbkmkValue(arrBkmkValue.Item(1), ChallanTdsDeducted)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_surcharge" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataSurchargeDeducted)
+                                    SetbkmkValue(arrBkmkValue.Item(1), ChallanSurchargeDeducted)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_educationcess" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataCessDeducted)
+                                    SetbkmkValue(arrBkmkValue.Item(1), ChallanCessDeducted)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaltaxdeducted2" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataTotalTax)
+                                    SetbkmkValue(arrBkmkValue.Item(1), TotalTax)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaltaxdeducted3" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataTotalTax)
+                                    SetbkmkValue(arrBkmkValue.Item(1), TotalTax)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaldeposit" Then
                                     Dim subtotalforchallanDedTot As Double = 0
 
@@ -742,14 +742,14 @@ Partial Module Mdl_ReportViewer
                                         SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(DR1.Tables("Report26Deductee").Rows(currentRow).Item("amountofpayment")))
                                     End If
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_amountofpayment" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), LastRowOfdataSurchargeDeposited)
+                                    SetbkmkValue(arrBkmkValue.Item(1), PaymentTotal)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totalamountofcashwithdraw" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(SectionAmount))
+                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(CashWithdrawalTotal))
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaltaxdeducted" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataTotalTax))
+                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(TotalTax))
 
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_totaltaxdeposited" Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(LastRowOfdataTotalTax))
+                                    SetbkmkValue(arrBkmkValue.Item(1), NullCheckString(TotalTax))
 
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_dateofdeposite" Then
                                     If NullCheckString(DR1.Tables("Report26Deductee").Rows(currentRow).Item("DateoftaxdepositedChallan")) <> "0" Then
@@ -772,15 +772,15 @@ Partial Module Mdl_ReportViewer
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_tottaxded1" Then
                                     SetbkmkValue(arrBkmkValue.Item(1), DR1.Tables("Report26Deductee").Rows(currentRow).Item("TDSDEducted"))
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_count".ToLower Then
-                                    SetbkmkValue(arrBkmkValue.Item(1), filecountfix)
+                                    SetbkmkValue(arrBkmkValue.Item(1), ChallanRowNumber)
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_dedref".ToLower Then
 
-                                    ' test12 counts "cstm_dedref" bookmarks in this annexure and
+                                    ' DedRefRow counts "cstm_dedref" bookmarks in this annexure and
                                     ' picks the row at that position among this challan's
                                     ' deductees. A reference (the ID passed through AddZero with
                                     ' 10) is printed only for the three placeholder PANs. Going
                                     ' past the last row throws and leaves the bookmark unfilled.
-                                    Dim drSelectt As DataRow = DR1.Tables("Report26Deductee").Rows(test12)
+                                    Dim drSelectt As DataRow = DR1.Tables("Report26Deductee").Rows(DedRefRow)
 
                                     If drSelectt("PAN").ToString.ToUpper = "PANNOTAVBL".ToUpper Or drSelectt("PAN").ToString.ToUpper = "PANAPPLIED".ToUpper Or drSelectt("PAN").ToString.ToUpper = "PANINVALID".ToUpper Then
                                         SetbkmkValue(arrBkmkValue.Item(1), AddZero(drSelectt("ID"), 10))
@@ -789,7 +789,7 @@ Partial Module Mdl_ReportViewer
 
                                     End If
 
-                                    test12 = test12 + 1
+                                    DedRefRow = DedRefRow + 1
 
                                 ElseIf arrBkmkValue.Item(0).ToString.ToLower = "cstm_tottaxded2" Then
                                     SetbkmkValue(arrBkmkValue.Item(1), DR1.Tables("Report26Deductee").Rows(currentRow).Item("TDSDEducted"))

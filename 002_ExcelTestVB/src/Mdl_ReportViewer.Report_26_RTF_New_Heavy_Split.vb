@@ -19,9 +19,9 @@ Partial Module Mdl_ReportViewer
         Dim destinationDirectory As String = ""
         Dim filecount As Integer = 0
 
-        Dim cshalf As Double
-        Dim cshalfInterest As Double
-        Dim cshalfOther As Double
+        Dim TdsTotal As Double
+        Dim InterestTotal As Double
+        Dim OtherTotal As Double
         Dim LateFee As Double
 
         Dim totaltax As Double
@@ -29,7 +29,7 @@ Partial Module Mdl_ReportViewer
         Dim EducationCess As Double
         Dim totaldeducted As Double
         Dim dblAmountWithdrawal As Double
-        Dim dblTotalAmountWithdrawal As Double
+        Dim dblPaymentTotal As Double
         Dim DeducteeRecCount As Integer = 0
         Dim totaldeducteercd As Integer = 0
         mdl_ReportViewer.filecountwithoutsplit = 0
@@ -199,9 +199,9 @@ Partial Module Mdl_ReportViewer
 
         ' These totals cover all challans and feed the cstm_tds, cstm_interest, cstm_other,
         ' cstm_totaltax and cstm_surcharge bookmarks on the summary page.
-        cshalf = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TDS)", "")))
-        cshalfInterest = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanInterest)", "")))
-        cshalfOther = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanOthers)", "")))
+        TdsTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TDS)", "")))
+        InterestTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanInterest)", "")))
+        OtherTotal = Val(NullCheckString(DT_ChallanDetails.Compute("sum(ChallanOthers)", "")))
         LateFee = Val(NullCheckString(DT_ChallanDetails.Compute("sum(Latefee)", "")))
         totaltax = Val(NullCheckString(DT_ChallanDetails.Compute("sum(TotalTAX)", "")))
 
@@ -373,7 +373,7 @@ Partial Module Mdl_ReportViewer
             ' The occurrence counter below then indexes Tables(0) rows 0..Count-1.
             AddRows("1", objSchTT, mdl_ReportViewer.DS.Tables(0).Rows.Count - 1)
 
-            Dim strDictTT As New Hashtable
+            Dim SummaryBookmarkCounts As New Hashtable
 
             For Each bkmkst In objSchTT.RootNode.SelectNodes("bkmkstart")
                 Try
@@ -390,13 +390,13 @@ Partial Module Mdl_ReportViewer
                     ' given name gets 0, the next 1, and so on. A name that appears more times
                     ' than there are challan rows throws on Rows(intCount), and the Try below
                     ' skips it.
-                    If strDictTT.Item(a(0)) IsNot Nothing Then
-                        intCount = strDictTT.Item(a(0))
-                        strDictTT.Item(a(0)) = intCount + 1
-                        intCount = strDictTT.Item(a(0))
+                    If SummaryBookmarkCounts.Item(a(0)) IsNot Nothing Then
+                        intCount = SummaryBookmarkCounts.Item(a(0))
+                        SummaryBookmarkCounts.Item(a(0)) = intCount + 1
+                        intCount = SummaryBookmarkCounts.Item(a(0))
                     Else
-                        strDictTT.Add(a(0), 0)
-                        intCount = strDictTT.Item(a(0))
+                        SummaryBookmarkCounts.Add(a(0), 0)
+                        intCount = SummaryBookmarkCounts.Item(a(0))
                     End If
                     'code standerdisation 06 Dec
                     If a(0).ToString().ToLower() = "cstm_rtotal0" Then
@@ -417,7 +417,7 @@ Partial Module Mdl_ReportViewer
                     ElseIf mdl_ReportViewer.DS.Tables(0).Columns.Contains(a(0)) Then
                         SetbkmkValue(a(1), NullCheckString(mdl_ReportViewer.DS.Tables(0).Rows(intCount).Item(a(0))))
                     ElseIf a(0).ToString().ToLower() = "cstm_tds" Then
-                        SetbkmkValue(a(1), NullCheckString(cshalf))
+                        SetbkmkValue(a(1), NullCheckString(TdsTotal))
                     ElseIf a(0).ToString().ToLower() = "cstm_dateoftaxdeposited" Then
                         ' A value of "0" is treated as no deposit date and printed blank.
                         If NullCheckString(mdl_ReportViewer.DS.Tables(0).Rows(intCount).Item("DateoftaxdepositedChallan")) <> "0" Then
@@ -426,9 +426,9 @@ Partial Module Mdl_ReportViewer
                             SetbkmkValue(a(1), "")
                         End If
                     ElseIf a(0).ToString().ToLower() = "cstm_interest" Then
-                        SetbkmkValue(a(1), NullCheckString(cshalfInterest))
+                        SetbkmkValue(a(1), NullCheckString(InterestTotal))
                     ElseIf a(0).ToString().ToLower() = "cstm_other" Then
-                        SetbkmkValue(a(1), NullCheckString(cshalfOther))
+                        SetbkmkValue(a(1), NullCheckString(OtherTotal))
                     ElseIf a(0).ToString().ToLower() = "cstm_totaltax" Then
                         SetbkmkValue(a(1), NullCheckString(totaltax))
                     ElseIf a(0).ToString().ToLower() = "cstm_surcharge" Then
@@ -475,7 +475,7 @@ Partial Module Mdl_ReportViewer
             Dim Counterofcallan As Integer = 0
 
             Dim hstbl As New Hashtable
-            Dim deducteecountforcallan As Integer = 0
+            Dim ChallanRowNumber As Integer = 0
             Dim dcr As Integer = -1
             Dim deducteecountforcallanwithoutsplit As Integer = 0
             Dim objSchChallan As Net.Sgoliver.NRtfTree.Core.RtfTree
@@ -484,12 +484,12 @@ Partial Module Mdl_ReportViewer
             ' "Report26Challan".
             Dim chdb As Double = DS.Tables("Report26challan").Rows.Count
             Dim perdone As Double = 0
-            Dim Msgcancel = ""
+            Dim ProgressMessage = ""
 
             For Each dr As DataRow In DS.Tables("Report26challan").Rows
                 dcr = dcr + 1
                 Dim cal_Tot_Dedcts = 0
-                deducteecountforcallan = deducteecountforcallan + 1
+                ChallanRowNumber = ChallanRowNumber + 1
                 ' Only the first row of each SerialNo is rendered; later rows with the same serial
                 ' are skipped. dcr still advances so it keeps pointing at the current row of
                 ' DS.Tables(0). A SerialNo of 0 equals the starting value and is never rendered.
@@ -505,14 +505,14 @@ Partial Module Mdl_ReportViewer
                     totaldeducteercd = totaldeducteercd + dtdeductee.Rows.Count
                     CreateLog("challanDDRecordcount = " + CStr(totaldeducteercd) + " ## dtble.Rows.Count = " + CStr(dtdeductee.Rows.Count), "mdl_ReportViewer", "Report_26_RTF_New_Heavy_Split")
 
-                    Msgcancel = "Preparing..." & perdone & " Challan out of " & chdb & " and " & totaldeducteercd & " deductees out of " & DeducteeRecCount & "."
+                    ProgressMessage = "Preparing..." & perdone & " Challan out of " & chdb & " and " & totaldeducteercd & " deductees out of " & DeducteeRecCount & "."
 
                     ' DoEvents lets the waiting form repaint between challans; it can also process
                     ' other pending UI input.
                     Application.DoEvents()
-                    Glb_Generating_OutputMsg = Msgcancel
+                    Glb_Generating_OutputMsg = ProgressMessage
                     Application.DoEvents()
-                    StartWaiting(Msgcancel)
+                    StartWaiting(ProgressMessage)
 
                     ' sort serial no
                     Dim ds12 As New DataSet
@@ -522,7 +522,7 @@ Partial Module Mdl_ReportViewer
 
                     If ds12.Tables(0).Rows.Count > 1000 Then
                         ChallanNoCount = ChallanNoCount + 1
-                        Dim NewFilename As String = SplitChallan(DS, ds12, Counterofcallan, dcr, deducteecountforcallan, cal_Tot_Dedcts, Msgcancel)
+                        Dim NewFilename As String = SplitChallan(DS, ds12, Counterofcallan, dcr, ChallanRowNumber, cal_Tot_Dedcts, ProgressMessage)
 
                         Dim arrayPropFile As String() =
                        NewFilename.Split(New String() {","}, StringSplitOptions.RemoveEmptyEntries)
@@ -555,18 +555,18 @@ Partial Module Mdl_ReportViewer
                     Else
                         totaldeducted = 0
                         ' Val("" & x) turns a DBNull sum into 0.
-                        ' cshalf is overwritten here with this challan's TDS. The summary page
+                        ' TdsTotal is overwritten here with this challan's TDS. The summary page
                         ' already used the all-challan total, so it must stay filled and saved
                         ' before this loop starts.
-                        cshalf = Val("" & ds12.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & Counterofcallan))
+                        TdsTotal = Val("" & ds12.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & Counterofcallan))
                         Surcharge = Val("" & ds12.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & Counterofcallan))
                         EducationCess = Val("" & ds12.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & Counterofcallan))
                         ' For example, TDS 1000 + surcharge 100 + cess 44 gives 1144.
-                        totaldeducted = cshalf + Surcharge + EducationCess
+                        totaldeducted = TdsTotal + Surcharge + EducationCess
                         ' Section 194N amounts are summed separately from all other sections; they
                         ' print under cash withdrawal instead of amount of payment.
                         dblAmountWithdrawal = Val("" & ds12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & Counterofcallan & "and SectionCode= '194N'"))
-                        dblTotalAmountWithdrawal = Val("" & ds12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & Counterofcallan & "and SectionCode <>'194N'"))
+                        dblPaymentTotal = Val("" & ds12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & Counterofcallan & "and SectionCode <>'194N'"))
                         Dim dcr1 As Integer = 0
                         Dim objPanSchedule As New Net.Sgoliver.NRtfTree.Core.RtfTree
                         Dim strTFFileVi As String = ""
@@ -589,7 +589,7 @@ Partial Module Mdl_ReportViewer
 
                         ' As on the summary page, one less than the deductee count is passed
                         ' because the template already holds one row.
-                        AddRowsWithProgress("1", objPanSchedule, ds12.Tables(0).Rows.Count - 1, Msgcancel)
+                        AddRowsWithProgress("1", objPanSchedule, ds12.Tables(0).Rows.Count - 1, ProgressMessage)
                         CreateLog("Finish AddRows()", "mdl_ReportViewer", "Report_26_RTF_New_Heavy_Split")
 
                         For Each bkmkst In objPanSchedule.RootNode.SelectNodes("bkmkstart")
@@ -640,7 +640,7 @@ Partial Module Mdl_ReportViewer
                                     SetbkmkValue(a(1), NullCheckString(mdl_ReportViewer.DS.Tables(0).Rows(dcr).Item("totaltax").ToString()))
                                 ElseIf a(0).ToString().ToLower() = "cstm_rtotal1" Then
                                 ElseIf a(0).ToString().ToLower() = "cstm_tds" Then
-                                    SetbkmkValue(a(1), cshalf)
+                                    SetbkmkValue(a(1), TdsTotal)
                                 ElseIf a(0).ToString().ToLower() = "cstm_surcharge" Then
                                     SetbkmkValue(a(1), Surcharge)
                                 ElseIf a(0).ToString().ToLower() = "cstm_educationcess" Then
@@ -760,7 +760,7 @@ Partial Module Mdl_ReportViewer
                                         End If
 
                                     ElseIf a(0).ToString().ToLower() = "cstm_amountofpayment" Then
-                                        SetbkmkValue(a(1), dblTotalAmountWithdrawal)
+                                        SetbkmkValue(a(1), dblPaymentTotal)
                                     ElseIf a(0).ToString().ToLower() = "cstm_totalamountofcashwithdraw" Then
                                         SetbkmkValue(a(1), NullCheckString(dblAmountWithdrawal))
                                     ElseIf a(0).ToString().ToLower() = "cstm_totaltaxdeducted" Then
@@ -798,7 +798,7 @@ Partial Module Mdl_ReportViewer
                                     ElseIf a(0).ToString().ToLower() = "cstm_tottaxded1" Then
                                         SetbkmkValue(a(1), CStr(ds12.Tables("Report26Deductee").Rows(intCount).Item("TDSDEducted")))
                                     ElseIf a(0).ToString().ToLower() = "cstm_count".ToLower() Then
-                                        SetbkmkValue(a(1), CStr(deducteecountforcallan))
+                                        SetbkmkValue(a(1), CStr(ChallanRowNumber))
                                     ElseIf a(0).ToString().ToLower() = "cstm_dedref".ToLower() Then
 
                                         ' This uses its own counter, not intCount, and advances
@@ -856,9 +856,9 @@ Partial Module Mdl_ReportViewer
                     End If
                 End If
                 Application.DoEvents()
-                Msgcancel = "Preparing..." & perdone & " Challan out of " & chdb & " and " & totaldeducteercd & " deductees out of " & DeducteeRecCount & "."
+                ProgressMessage = "Preparing..." & perdone & " Challan out of " & chdb & " and " & totaldeducteercd & " deductees out of " & DeducteeRecCount & "."
 
-                StartWaiting(Msgcancel)
+                StartWaiting(ProgressMessage)
                 Application.DoEvents()
             Next
 
@@ -941,14 +941,14 @@ Partial Module Mdl_ReportViewer
                         File.Delete(PrtPath)
                     End If
 
-                    Dim unauthoriseinput1() As String = Directory.GetFiles(Application.StartupPath & "\TDS_Report\Report_26Q_Return")
+                    Dim pageFiles() As String = Directory.GetFiles(Application.StartupPath & "\TDS_Report\Report_26Q_Return")
 
 
                     ' Files are merged in the numeric order of their names: pages 0.rtf, 1.rtf …
                     ' 10.rtf, whereas a plain name sort would put 10.rtf before 2.rtf. GetFiles
                     ' does not recurse, so files in the DeducteeFiles subfolder are not part of
                     ' this merge.
-                    Merge(unauthoriseinput1.OrderBy(Function(d) Val(Path.GetFileNameWithoutExtension(d))).ToArray, PrtPath)
+                    Merge(pageFiles.OrderBy(Function(d) Val(Path.GetFileNameWithoutExtension(d))).ToArray, PrtPath)
                     Obj_Frm_ExcelUtility.Label7.Visible = False
 
                     ' The destination folder is only set when a challan was split. The merged
@@ -969,8 +969,8 @@ Partial Module Mdl_ReportViewer
                     ' All files in the chosen folder, including the split parts, are merged again
                     ' into the report path in last-write order.
                     If Directory.Exists(destinationDirectory) Then
-                        Dim unauthoriseinput As String() = Directory.GetFiles(destinationDirectory)
-                        Dim sortedArray1() As String = unauthoriseinput.OrderBy(Function(d) New FileInfo(d).LastWriteTime).ToArray
+                        Dim destinationFiles As String() = Directory.GetFiles(destinationDirectory)
+                        Dim sortedArray1() As String = destinationFiles.OrderBy(Function(d) New FileInfo(d).LastWriteTime).ToArray
 
 
 

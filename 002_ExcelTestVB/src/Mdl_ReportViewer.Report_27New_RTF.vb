@@ -550,8 +550,8 @@ Partial Module Mdl_ReportViewer
                         Dim DcSurcharge As Double = 0
                         Dim DcEducation As Double = 0
                         Dim DcTotal As Double = 0
-                        Dim amountreduct26 As Double = 0
-                        Dim NatureAmtamnthal As Double = 0
+                        Dim CashWithdrawalTotal As Double = 0
+                        Dim PaymentTotal As Double = 0
                         dsreportchallanheading = New DataSet()
                         ' This challan's deductees, distinct, sorted by name, section code and
                         ' rate. The counter i indexes rows in this order. The table carries the
@@ -568,14 +568,14 @@ Partial Module Mdl_ReportViewer
                         DcEducation = Val("" & dsreportchallanheading.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo =" & temp_Serial_No))
                         DcTotal = DcChallan + DcSurcharge + DcEducation
                         ' The table already holds only this challan, so this sums its 194N
-                        ' payments, and NatureAmtamnthal sums all other sections. Example: 50000
+                        ' payments, and PaymentTotal sums all other sections. Example: 50000
                         ' under 194N and 20000 under another section give 50000 here and 20000
                         ' there.
-                        amountreduct26 = Val("" & dsreportchallanheading.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "SectionCode= '194N'"))
+                        CashWithdrawalTotal = Val("" & dsreportchallanheading.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "SectionCode= '194N'"))
                         ' 194N rows of this challan in table order, used one per
                         ' cstm_amountofpayment194n bookmark through Int194n.
                         Dim Datadeductee As DataRow() = dsreportchallanheading.Tables("Report26Deductee").Select(" ChallanSerialNo =" & temp_Serial_No & "and SectionCode= '194N'")
-                        NatureAmtamnthal = Val("" & dsreportchallanheading.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo =" & temp_Serial_No & "and SectionCode <>'194N'"))
+                        PaymentTotal = Val("" & dsreportchallanheading.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo =" & temp_Serial_No & "and SectionCode <>'194N'"))
 
                         Dim Deducteerowcount As Integer = 0
                         Dim intdedreference As Integer = 0
@@ -843,10 +843,10 @@ Partial Module Mdl_ReportViewer
                                         End If
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_amountofpayment" Then
 
-                                        SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NatureAmtamnthal)
+                                        SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), PaymentTotal)
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_totalamountofcashwithdraw" Then
 
-                                        SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(amountreduct26))
+                                        SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(CashWithdrawalTotal))
 
                                     ElseIf _bkmk(0).ToString.ToLower = "cstm_totaltaxdeposited" Then
                                         SetbkmkValue(DirectCast(_bkmk(1), RtfTreeNode), NullCheckString(DcTotal))

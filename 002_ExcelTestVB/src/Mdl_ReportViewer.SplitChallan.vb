@@ -16,22 +16,22 @@ Partial Module Mdl_ReportViewer
                 Directory.Delete(Application.StartupPath & "\TDS_Report\Report_26Q_Return\DeducteeFiles\", True)
             End If
             Directory.CreateDirectory(Application.StartupPath & "\TDS_Report\Report_26Q_Return\DeducteeFiles\")
-            Dim TaxDeducted2, TaxDeducted3, CessDeducted3 As Double
+            Dim TdsTotal, SurchargeTotal, CessTotal As Double
             Dim TaxDeductedTotal As Double
             ' Compute returns DBNull when no row matches the challan. "" & DBNull gives "", and
             ' Val turns that into 0.
-            TaxDeducted2 = Val("" & DS12.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & srno))
-            TaxDeducted3 = Val("" & DS12.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & srno))
-            CessDeducted3 = Val("" & DS12.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & srno))
+            TdsTotal = Val("" & DS12.Tables("Report26Deductee").Compute("sum(TDSDeducted)", "ChallanSerialNo=" & srno))
+            SurchargeTotal = Val("" & DS12.Tables("Report26Deductee").Compute("sum(SurchargeDeducted)", "ChallanSerialNo=" & srno))
+            CessTotal = Val("" & DS12.Tables("Report26Deductee").Compute("sum(CessDeducted)", "ChallanSerialNo=" & srno))
             ' For example, TDS 1000, surcharge 0 and cess 40 give 1040.
-            TaxDeductedTotal = TaxDeducted2 + TaxDeducted3 + CessDeducted3
+            TaxDeductedTotal = TdsTotal + SurchargeTotal + CessTotal
 
-            Dim AmtPaymentTot As Double
-            Dim AmtCashwithdraw As Double
-            ' AmtPaymentTot sums only 194N rows, and AmtCashwithdraw sums every other section.
+            Dim CashWithdrawalTotal As Double
+            Dim PaymentTotal As Double
+            ' CashWithdrawalTotal sums only 194N rows, and PaymentTotal sums every other section.
             ' They feed cstm_totalamountofcashwithdraw and cstm_amountofpayment respectively.
-            AmtPaymentTot = Val("" & DS12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & srno & "and SectionCode= '194N'"))
-            AmtCashwithdraw = Val("" & DS12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & srno & "and SectionCode <>'194N'"))
+            CashWithdrawalTotal = Val("" & DS12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & srno & "and SectionCode= '194N'"))
+            PaymentTotal = Val("" & DS12.Tables("Report26Deductee").Compute("sum(AmountofPayment)", "ChallanSerialNo=" & srno & "and SectionCode <>'194N'"))
             Dim xRowcount As Integer = 1000
             Dim xSkipRows As Integer = 0
             Dim rowsBatch As DataRow() = Nothing
@@ -63,7 +63,7 @@ Partial Module Mdl_ReportViewer
                 Dim Srtffile As String = ""
                 Dim sectioncode As String = ""
                 Dim cmp_nm As String = ""
-                Dim ChallanInterst_total As Double = 0.0
+                Dim RowTaxDeducted As Double = 0.0
                 ' Counts how often each bookmark name has been seen in this part. The nth
                 ' occurrence of a name reads row n of the batch, starting at 0, so the third "PAN"
                 ' bookmark fills from row 2. The template must therefore hold one copy of each
@@ -144,11 +144,11 @@ Partial Module Mdl_ReportViewer
                             SetbkmkValue(bkmkValues(1), NullCheckString(DS_Data.Tables(0).Rows(ab).Item("totaltax").ToString))
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_rtotal1" Then
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_tds" Then
-                            SetbkmkValue(bkmkValues(1), TaxDeducted2)
+                            SetbkmkValue(bkmkValues(1), TdsTotal)
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_surcharge" Then
-                            SetbkmkValue(bkmkValues(1), TaxDeducted3)
+                            SetbkmkValue(bkmkValues(1), SurchargeTotal)
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_educationcess" Then
-                            SetbkmkValue(bkmkValues(1), CessDeducted3)
+                            SetbkmkValue(bkmkValues(1), CessTotal)
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_totaltaxdeducted2" Then
                             SetbkmkValue(bkmkValues(1), TaxDeductedTotal)
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_totaltaxdeducted3" Then
@@ -244,8 +244,8 @@ Partial Module Mdl_ReportViewer
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_totaltaxdeducted1" Then
                             ' This is a per-row total: for example, TDS 500, surcharge 0 and cess
                             ' 20 give 520.
-                            ChallanInterst_total = Val(ds.Tables(i).Rows(hashCounter).Item("TDSDeducted")) + Val(ds.Tables(i).Rows(hashCounter).Item("SurchargeDeducted")) + Val(ds.Tables(i).Rows(hashCounter).Item("CessDeducted"))
-                            SetbkmkValue(bkmkValues(1), NullCheckString(ChallanInterst_total))
+                            RowTaxDeducted = Val(ds.Tables(i).Rows(hashCounter).Item("TDSDeducted")) + Val(ds.Tables(i).Rows(hashCounter).Item("SurchargeDeducted")) + Val(ds.Tables(i).Rows(hashCounter).Item("CessDeducted"))
+                            SetbkmkValue(bkmkValues(1), NullCheckString(RowTaxDeducted))
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_rate1" Then
                             ' For 192A with a PAN placeholder, a fixed rate string is printed
                             ' instead of Rate.
@@ -263,13 +263,13 @@ Partial Module Mdl_ReportViewer
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_amountofpayment" Then
                             ' Totals appear only on the last part. Earlier parts get blanks.
                             If i = ds.Tables.Count - 1 Then
-                                SetbkmkValue(bkmkValues(1), AmtCashwithdraw)
+                                SetbkmkValue(bkmkValues(1), PaymentTotal)
                             Else
                                 SetbkmkValue(bkmkValues(1), "")
                             End If
                         ElseIf bkmkValues(0).ToString().ToLower() = "cstm_totalamountofcashwithdraw" Then
                             If i = ds.Tables.Count - 1 Then
-                                SetbkmkValue(bkmkValues(1), NullCheckString(AmtPaymentTot))
+                                SetbkmkValue(bkmkValues(1), NullCheckString(CashWithdrawalTotal))
                             Else
                                 SetbkmkValue(bkmkValues(1), "")
                             End If
