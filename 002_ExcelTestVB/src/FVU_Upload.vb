@@ -145,7 +145,7 @@ Module FVU_Upload
             Dim post As String = sheetDeductor.Cells(7, intColumn).DisplayText.ToString
             Dim State As String = sheetDeductor.Cells(8, intColumn).DisplayText.ToString
             Dim dizi As String = sheetDeductor.Cells(15, intColumn).DisplayText.ToString
-            Dim DeductorPanNo As String = sheetDeductor.Cells(16, intColumn).DisplayText.ToString
+            Dim RespName As String = sheetDeductor.Cells(16, intColumn).DisplayText.ToString
             Dim ResPan As String = sheetDeductor.Cells(16, 2).DisplayText.ToString
             Dim AvailableId As Integer = GetCompanyID(TdsFilePath)
 
@@ -164,7 +164,7 @@ Module FVU_Upload
             query = ""
             query = "INSERT INTO mstCompany (id,OrgCode,OrgName,DisplayName,Block1,Build2,PostOffice3,SubDivi4,Town,OrgType,AYearFrom,AYearTo,PANNo,TANNo,chkOrgAddChange,RespName,UserName," & strPwdfld & ",FinancialYear,IsCompDel,ResPan,ITDPassword)"
             query = query & "VALUES(" & AvailableId & ",'" & AvailableId.ToString & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Block.Trim.ToUpper.Replace(",", "")) & "','" & EscapeSql(Trade) & "','" & EscapeSql(Bno) & "','" & EscapeSql(post.Trim.ToUpper) & "','" & EscapeSql(State.Trim.ToUpper) & "',"
-            query = query & "'" & EscapeSql(dizi) & "'," & StrDateFormtQuery(CDate("01/04/2025")) & "," & StrDateFormtQuery(CDate("31/03/2026")) & ",'" & EscapeSql(DeductorNM.Trim.ToUpper) & "','" & EscapeSql(Global_TANNo.Trim.ToUpper) & "','N','" & EscapeSql(DeductorPanNo) & "',"
+            query = query & "'" & EscapeSql(dizi) & "'," & StrDateFormtQuery(CDate("01/04/2025")) & "," & StrDateFormtQuery(CDate("31/03/2026")) & ",'" & EscapeSql(DeductorNM.Trim.ToUpper) & "','" & EscapeSql(Global_TANNo.Trim.ToUpper) & "','N','" & EscapeSql(RespName) & "',"
             query = query & "'admin',''," & Val(AccYear) & ",0,'" & EscapeSql(ResPan.Trim.ToUpper) & "','" & EscapeSql(Itdpwd) & "')"
 
             ExecuteNonQuery(query, mdlData.DatabaseComp_Main, TdsFilePath)

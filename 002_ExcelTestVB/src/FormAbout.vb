@@ -31,23 +31,23 @@ Public Class FormAbout
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        Dim exploreVersion As String
-        Dim osrVersion As Object
-        exploreVersion = CreateObject("WScript.Shell").RegRead("HKEY_LOCAL_MACHINE\Software\Microsoft\Internet Explorer\Version")
-        osrVersion = CreateObject("InternetExplorer.Application")
+        Dim ieVersion As String
+        Dim ieBrowser As Object
+        ieVersion = CreateObject("WScript.Shell").RegRead("HKEY_LOCAL_MACHINE\Software\Microsoft\Internet Explorer\Version")
+        ieBrowser = CreateObject("InternetExplorer.Application")
 
         Dim localMachine As Object
         ' Only the first character of the registry version is compared as a number, so "9.0" gives
         ' 9 and opens the first update page.
-        If Strings.Left(exploreVersion, 1) >= 9 Then
-            localMachine = osrVersion
+        If Strings.Left(ieVersion, 1) >= 9 Then
+            localMachine = ieBrowser
             With localMachine
                 .navigate("http://taxsoft.example/SoftwareUpdate/Etds.aspx")
                 ShowWindow(.hwnd, 3)
                 .Visible = True
             End With
         Else
-            localMachine = osrVersion
+            localMachine = ieBrowser
             With localMachine
                 .navigate("http://www.taxsoft.example/SitePages/ServicePack/ETDS.aspx")
                 ShowWindow(.hwnd, 3)

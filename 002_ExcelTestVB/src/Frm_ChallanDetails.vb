@@ -307,8 +307,8 @@ Public Class Frm_ChallanDetails
     ''' </summary>
     Public Function AddZero(ByRef str_Renamed As String, ByRef num As Short) As String
         str_Renamed = Trim(xplace(str_Renamed, "-", ""))
-        Dim remainder As String
-        remainder = ""
+        Dim paddedValue As String
+        paddedValue = ""
         If Len(str_Renamed) < num Then
             If num > 12 Then
                 ' Only for widths above 12: the value gets exactly two decimals without digit
@@ -322,13 +322,13 @@ Public Class Frm_ChallanDetails
             str_Renamed = xplace(str_Renamed, ".", "")
             ' Padding is built from spaces that are then turned into zeros. Any space inside the
             ' value also becomes a zero.
-            remainder = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
+            paddedValue = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         Else
             str_Renamed = xplace(str_Renamed, ".", "")
             str_Renamed = Mid(xplace(str_Renamed, ".", ""), 1, num)
-            remainder = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
+            paddedValue = IIf(Len(str_Renamed) = num, str_Renamed, xplace(Space(num - Len(str_Renamed)) + str_Renamed, " ", "0"))
         End If
-        Return remainder
+        Return paddedValue
     End Function
     ''' <summary>
     ''' Asks TRACES for the unconsumed balance of each challan in the range and writes it back.

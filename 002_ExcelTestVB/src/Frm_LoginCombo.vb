@@ -381,10 +381,10 @@ L0:
                 Dim dataSet As DataSet = GetAllData(str_Url, username, password, CompId.ToString()).Result
 
                 Dim dt As DataTable = dataSet.Tables(0)
-                Dim dtComapnydata As DataTable = dataSet.Tables(1)
+                Dim dtStateCodes As DataTable = dataSet.Tables(1)
 
                 DS.Tables.Add(dt.Copy)
-                DS_statecode.Tables.Add(dtComapnydata.Copy)
+                DS_statecode.Tables.Add(dtStateCodes.Copy)
             Else
                 Dim str As String = "Select * from mstCompany where ID = " & CompId
 

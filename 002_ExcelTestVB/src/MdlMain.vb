@@ -897,8 +897,8 @@ err:
         Dim xmlDocfree As New XmlDocument
         xmlDoc.XmlResolver = Nothing
         xmlDocfree.XmlResolver = Nothing
-        Dim clientver As Double = 0
-        Dim serverver As Double = 0
+        Dim AvailableVersion As Double = 0
+        Dim InstalledVersion As Double = 0
         Try
             xmlDoc.Load(tempPath)
         Catch ex As Exception
@@ -918,18 +918,18 @@ err:
             Exit Sub
         End Try
 
-        Dim dr As XmlNodeList = xmlDoc.GetElementsByTagName("RegularExcel")
+        Dim AvailableNodes As XmlNodeList = xmlDoc.GetElementsByTagName("RegularExcel")
 
-        clientver = Double.Parse(dr(0).InnerText)
-        var_Temp = Double.Parse(dr(0).InnerText)
+        AvailableVersion = Double.Parse(AvailableNodes(0).InnerText)
+        var_Temp = Double.Parse(AvailableNodes(0).InnerText)
 
 
         If System.IO.File.Exists(FilePath) Then
-            Dim ds As XmlNodeList = xmlDocfree.GetElementsByTagName("RegularExcel")
-            serverver = Double.Parse(ds(0).InnerText)
-            varsion_config = Double.Parse(ds(0).InnerText)
+            Dim InstalledNodes As XmlNodeList = xmlDocfree.GetElementsByTagName("RegularExcel")
+            InstalledVersion = Double.Parse(InstalledNodes(0).InnerText)
+            varsion_config = Double.Parse(InstalledNodes(0).InnerText)
         End If
-        If clientver > serverver Then
+        If AvailableVersion > InstalledVersion Then
             IsUpdateNeeded = True
         End If
 

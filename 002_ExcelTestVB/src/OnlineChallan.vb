@@ -43,31 +43,31 @@ Public Class OnlineChallan
             GC.WaitForPendingFinalizers()
             Dim strUri As String
             strUri = "https://tin.tin.nsdl.com/oltas/index.html"
-            Dim Username As String = ""
+            Dim proxyHost As String = ""
             Dim Port As Integer = 0
             Dim proxyuname As String = ""
             Dim proxypwd As String = ""
             Dim Domain As String = ""
             ' If the settings file is missing, all values stay empty and no proxy is set on the
             ' requests.
-            getproxySetting(Application.StartupPath, Username, Port, proxyuname, proxypwd)
-            Dim proxyBypass As WebProxy
-            If Username.Trim.Length > 0 Then
-                Dim proxyUri As String = IIf(Username.ToLower.StartsWith("http"), "", "http://") & Username & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
+            getproxySetting(Application.StartupPath, proxyHost, Port, proxyuname, proxypwd)
+            Dim proxy As WebProxy
+            If proxyHost.Trim.Length > 0 Then
+                Dim proxyUri As String = IIf(proxyHost.ToLower.StartsWith("http"), "", "http://") & proxyHost & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
 
                 CreateLog("strURI = " + proxyUri, "FrmValidation", "TestNew")
                 ' The True argument sends local addresses around the proxy.
-                proxyBypass = New WebProxy(proxyUri, True)
+                proxy = New WebProxy(proxyUri, True)
                 ' Both user name and password must be present to use explicit credentials.
                 ' Otherwise the current Windows credentials are sent to the proxy.
                 If proxyuname <> "" And proxypwd <> "" Then
                     ' The password is written as stars, so only the user name reaches the log.
                     CreateLog("proxyuname = " + proxyuname + ",proxypwd = ****", "FrmValidation", "TestNew")
                     Dim credential As New NetworkCredential(proxyuname, proxypwd, Domain)
-                    proxyBypass.UseDefaultCredentials = False
-                    proxyBypass.Credentials = credential
+                    proxy.UseDefaultCredentials = False
+                    proxy.Credentials = credential
                 Else
-                    proxyBypass.Credentials = CredentialCache.DefaultCredentials
+                    proxy.Credentials = CredentialCache.DefaultCredentials
                 End If
             End If
 
@@ -78,8 +78,8 @@ Public Class OnlineChallan
             webRequest = DirectCast(System.Net.WebRequest.Create(strUri), HttpWebRequest)
             Me.webRequest.Method = "GET"
             Me.webRequest.CookieContainer = Me.cookies
-            If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                webRequest.Proxy = proxyBypass
+            If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                webRequest.Proxy = proxy
             End If
             ' Timeout is in milliseconds, so 10000 allows 10 seconds per request.
             Me.webRequest.Timeout = 10000
@@ -98,8 +98,8 @@ Public Class OnlineChallan
             Me.webRequest = DirectCast(System.Net.WebRequest.Create(strUri), HttpWebRequest)
             Me.webRequest.AllowAutoRedirect = True
             Me.webRequest.CookieContainer = Me.cookies
-            If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                webRequest.Proxy = proxyBypass
+            If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                webRequest.Proxy = proxy
             End If
             Me.webRequest.Timeout = 10000
 
@@ -166,26 +166,26 @@ Public Class OnlineChallan
             StartWaiting("List is being loading...")
             Application.DoEvents()
 
-            Dim Username As String = ""
+            Dim proxyHost As String = ""
             Dim Port As Integer = 0
             Dim proxyuname As String = ""
             Dim proxypwd As String = ""
             Dim Domain As String = ""
 
-            getproxySetting(Application.StartupPath, Username, Port, proxyuname, proxypwd)
-            Dim proxyBypass As WebProxy
-            If Username.Trim.Length > 0 Then
-                Dim strURI As String = IIf(Username.ToLower.StartsWith("http"), "", "http://") & Username & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
+            getproxySetting(Application.StartupPath, proxyHost, Port, proxyuname, proxypwd)
+            Dim proxy As WebProxy
+            If proxyHost.Trim.Length > 0 Then
+                Dim strURI As String = IIf(proxyHost.ToLower.StartsWith("http"), "", "http://") & proxyHost & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
 
                 CreateLog("strURI = " + strURI, "FrmValidation", "TestNew")
-                proxyBypass = New WebProxy(strURI, True)
+                proxy = New WebProxy(strURI, True)
                 If proxyuname <> "" And proxypwd <> "" Then
                     CreateLog("proxyuname = " + proxyuname + ",proxypwd = ****", "FrmValidation", "TestNew")
                     Dim credential As New NetworkCredential(proxyuname, proxypwd, Domain)
-                    proxyBypass.UseDefaultCredentials = False
-                    proxyBypass.Credentials = credential
+                    proxy.UseDefaultCredentials = False
+                    proxy.Credentials = credential
                 Else
-                    proxyBypass.Credentials = CredentialCache.DefaultCredentials
+                    proxy.Credentials = CredentialCache.DefaultCredentials
                 End If
             End If
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
@@ -196,8 +196,8 @@ Public Class OnlineChallan
                 str_url = "https://tin.tin.nsdl.com/oltas/servlet/TanSearch"
                 webRequest = DirectCast(System.Net.WebRequest.Create(str_url), HttpWebRequest)
                 webRequest.Method = "POST"
-                If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                    webRequest.Proxy = proxyBypass
+                If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                    webRequest.Proxy = proxy
                 End If
                 webRequest.ContentType = "application/x-www-form-urlencoded"
                 webRequest.CookieContainer = cookies
@@ -233,8 +233,8 @@ Public Class OnlineChallan
             webRequest.Method = "POST"
             webRequest.ContentType = "application/x-www-form-urlencoded"
             webRequest.CookieContainer = cookies
-            If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                webRequest.Proxy = proxyBypass
+            If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                webRequest.Proxy = proxy
             End If
 
             webRequest.KeepAlive = False
@@ -310,26 +310,26 @@ Public Class OnlineChallan
             StartWaiting("List is being loading...")
             Application.DoEvents()
 
-            Dim Username As String = ""
+            Dim proxyHost As String = ""
             Dim Port As Integer = 0
             Dim proxyuname As String = ""
             Dim proxypwd As String = ""
             Dim Domain As String = ""
 
-            getproxySetting(Application.StartupPath, Username, Port, proxyuname, proxypwd)
-            Dim proxyBypass As WebProxy
-            If Username.Trim.Length > 0 Then
-                Dim strURI As String = IIf(Username.ToLower.StartsWith("http"), "", "http://") & Username & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
+            getproxySetting(Application.StartupPath, proxyHost, Port, proxyuname, proxypwd)
+            Dim proxy As WebProxy
+            If proxyHost.Trim.Length > 0 Then
+                Dim strURI As String = IIf(proxyHost.ToLower.StartsWith("http"), "", "http://") & proxyHost & IIf(Port > 0, ":" + Port.ToString, "") 'Port = 8080
 
                 CreateLog("strURI = " + strURI, "FrmValidation", "TestNew")
-                proxyBypass = New WebProxy(strURI, True)
+                proxy = New WebProxy(strURI, True)
                 If proxyuname <> "" And proxypwd <> "" Then
                     CreateLog("proxyuname = " + proxyuname + ",proxypwd = ****", "FrmValidation", "TestNew")
                     Dim credential As New NetworkCredential(proxyuname, proxypwd, Domain)
-                    proxyBypass.UseDefaultCredentials = False
-                    proxyBypass.Credentials = credential
+                    proxy.UseDefaultCredentials = False
+                    proxy.Credentials = credential
                 Else
-                    proxyBypass.Credentials = CredentialCache.DefaultCredentials
+                    proxy.Credentials = CredentialCache.DefaultCredentials
                 End If
             End If
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
@@ -338,8 +338,8 @@ Public Class OnlineChallan
                 str_url = "https://tin.tin.nsdl.com/oltas/servlet/TanSearch"
                 webRequest = DirectCast(System.Net.WebRequest.Create(str_url), HttpWebRequest)
                 webRequest.Method = "POST"
-                If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                    webRequest.Proxy = proxyBypass
+                If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                    webRequest.Proxy = proxy
                 End If
                 webRequest.ContentType = "application/x-www-form-urlencoded"
                 webRequest.CookieContainer = cookies
@@ -370,8 +370,8 @@ Public Class OnlineChallan
             webRequest.Method = "POST"
             webRequest.ContentType = "application/x-www-form-urlencoded"
             webRequest.CookieContainer = cookies
-            If Username.Trim.Length > 0 AndAlso proxyBypass IsNot Nothing Then
-                webRequest.Proxy = proxyBypass
+            If proxyHost.Trim.Length > 0 AndAlso proxy IsNot Nothing Then
+                webRequest.Proxy = proxy
             End If
 
             webRequest.KeepAlive = False
@@ -547,14 +547,14 @@ Public Class OnlineChallan
     ''' </summary>
     Private Function getproxySetting(ByVal path As String, ByRef name As String, ByRef port As Integer, ByRef uname As String, ByRef pwd As String)
         Try
-            Dim xmlStringData As String
-            xmlStringData = path + "\\Settings\\proxySetting.xml"
-            If System.IO.File.Exists(xmlStringData) Then
+            Dim settingsFile As String
+            settingsFile = path + "\\Settings\\proxySetting.xml"
+            If System.IO.File.Exists(settingsFile) Then
                 Dim xmldoc As XmlDocument
                 xmldoc = New XmlDocument()
                 ' With no resolver, the loaded file cannot pull in external DTDs or entities.
                 xmldoc.XmlResolver = Nothing
-                xmldoc.Load(xmlStringData)
+                xmldoc.Load(settingsFile)
                 Try
                     name = xmldoc.SelectSingleNode("root/name").InnerXml
                 Catch ex As Exception

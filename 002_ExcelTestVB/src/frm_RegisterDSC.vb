@@ -26,9 +26,9 @@ Public Class frm_RegisterDSC
 
     Private Sub cmb_token_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmb_token.SelectedIndexChanged
         Try
-            Dim plainText = cmb_token.Text
+            Dim tokenName = cmb_token.Text
             If cmb_token.Text <> "" Then
-                LoadCertificates(plainText)
+                LoadCertificates(tokenName)
             End If
         Catch ex As Exception
 
@@ -403,8 +403,8 @@ Public Class frm_RegisterDSC
     Private Sub btn_Refresh_Click(sender As Object, e As EventArgs) Handles btn_Refresh.Click
         Me.lbl_name.Text = Global_CompanyName
         Me.lbl_pan.Text = Global_ResponsiblePAN
-        Dim lpr As New frm_wait
-        lpr.Show("")
+        Dim waitForm As New frm_wait
+        waitForm.Show("")
         Try
             Dim ds As New DataSet
             Dim loginId As String = ""
@@ -431,7 +431,7 @@ Public Class frm_RegisterDSC
                     ds.Tables.Add(dataTable)
                 Else
                     MessageBox.Show("webapp.ini does not have enough values.")
-                    lpr.Close()
+                    waitForm.Close()
                     Exit Sub
                 End If
             Else
@@ -464,7 +464,7 @@ Public Class frm_RegisterDSC
                                 End If
                             Else
                                 MessageBox.Show("webapp.ini does not have enough values.")
-                                lpr.Close()
+                                waitForm.Close()
                                 Exit Sub
                             End If
                             Dim responseTask1 = UpdateITDPassword(str_Url, username, password, Global_TANNo, loginPassword).Result
@@ -560,7 +560,7 @@ Public Class frm_RegisterDSC
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        lpr.Close()
+        waitForm.Close()
     End Sub
 
     Private Sub chk_Password_CheckedChanged(sender As Object, e As EventArgs) Handles chk_Password.CheckedChanged

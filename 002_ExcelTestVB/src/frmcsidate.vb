@@ -173,7 +173,7 @@ Public Class frmcsidate
         Try
             CreateLog("Step 1  ", Me.Name, "rdbtnIncomeTax.Checked ")
             Dim objDSCo As New DataSet
-            Dim inituser As String = ""
+            Dim itdPassword As String = ""
             Dim spath As String = MdlMain.SearchOSDrivePath()
             CreateLog("Step A  ", Me.Name, "rdbtnIncomeTax.Checked ")
             If rdbtnIncomeTax.Checked = True Then
@@ -220,7 +220,7 @@ Public Class frmcsidate
                     Dim objIncomeTaxDetail As New frm_ITLoginDetail()
                     objIncomeTaxDetail.txtUserid.Text = TANNoForCSI
                     If objIncomeTaxDetail.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                        inituser = objIncomeTaxDetail.txtpass.Text
+                        itdPassword = objIncomeTaxDetail.txtpass.Text
 
                     End If
                 Else
@@ -231,7 +231,7 @@ Public Class frmcsidate
                             Dim objIncomeTaxDetail As New frm_ITLoginDetail()
                             objIncomeTaxDetail.txtUserid.Text = TANNoForCSI
                             If objIncomeTaxDetail.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                                inituser = objIncomeTaxDetail.txtpass.Text
+                                itdPassword = objIncomeTaxDetail.txtpass.Text
                                 If System.IO.File.Exists(Application.StartupPath & "\webapp.ini") Then
                                     Dim initLines() As String = System.IO.File.ReadAllLines(Application.StartupPath & "\webapp.ini")
 
@@ -252,7 +252,7 @@ Public Class frmcsidate
                                         MessageBox.Show("webapp.ini does not have enough values.")
                                         Return
                                     End If
-                                    Dim result = UpdateITDPassword(str_Url, username, password, Global_TANNo, inituser).Result
+                                    Dim result = UpdateITDPassword(str_Url, username, password, Global_TANNo, itdPassword).Result
                                     Dim updatePass As Integer
                                     If result.HasValue Then
                                         updatePass = result.Value
@@ -260,14 +260,14 @@ Public Class frmcsidate
                                     End If
                                 Else
                                     ExecuteNonQuery(
-                      "update mstcompany set ITDPassword= '" & Replace(inituser, "'", "''") & "' where TANNo ='" & Replace(TANNoForCSI, "'", "''") & "'",
+                      "update mstcompany set ITDPassword= '" & Replace(itdPassword, "'", "''") & "' where TANNo ='" & Replace(TANNoForCSI, "'", "''") & "'",
                       DatabaseComp_Main, spath)
 
                                 End If
 
                             End If
                         Else
-                            inituser = objDSCo.Tables(0).Rows(0)("ITDPassword") & ""
+                            itdPassword = objDSCo.Tables(0).Rows(0)("ITDPassword") & ""
                         End If
                     Else
 
@@ -277,14 +277,14 @@ Public Class frmcsidate
                         Dim objfrmtantaxDednetails As New frm_ITLoginDetail()
                         objfrmtantaxDednetails.txtUserid.Text = TANNoForCSI
                         If objfrmtantaxDednetails.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                            inituser = objfrmtantaxDednetails.txtpass.Text
+                            itdPassword = objfrmtantaxDednetails.txtpass.Text
                         End If
                     End If
                 End If
                 objPostActivity_IncomTax = New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl",
                                                                                "IncomeTax.IncomeTaxNewSite", "TDS")
                 Dim Msg_ As String = ""
-                Dim args4 As Object() = {TANNoForCSI, inituser, "", "", Msg_}
+                Dim args4 As Object() = {TANNoForCSI, itdPassword, "", "", Msg_}
 
                 Dim isSignin As Boolean = objPostActivity_IncomTax.CallMethod("SignIn", args4)
 
@@ -298,7 +298,7 @@ Public Class frmcsidate
                     If IsUseWebTocall = True Then
                         Dim objPostActivity_CSIUSingBrowser As New BrasatiaPostActivity.PostActivity("BrasaTiaUserControl", "testRequest.SeleniumUtility", "TDS")
 
-                        Dim args5 As Object() = {TANNoForCSI, inituser, CSIfromdate.ToString("dd-MMM-yyyy"), DTPicker2.Value.ToString("dd-MMM-yyyy"), TDSCSIFile + "\TDSCSI.csi", Msg_}
+                        Dim args5 As Object() = {TANNoForCSI, itdPassword, CSIfromdate.ToString("dd-MMM-yyyy"), DTPicker2.Value.ToString("dd-MMM-yyyy"), TDSCSIFile + "\TDSCSI.csi", Msg_}
                         StartWaiting("Downloding...")
                         Application.DoEvents()
                         FinishWaiting()
@@ -348,7 +348,7 @@ Public Class frmcsidate
                         Dim objIncomeTaxDetail As New frm_ITLoginDetail()
                         objIncomeTaxDetail.txtUserid.Text = TANNoForCSI
                         If objIncomeTaxDetail.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                            inituser = objIncomeTaxDetail.txtpass.Text
+                            itdPassword = objIncomeTaxDetail.txtpass.Text
 
                             If System.IO.File.Exists(Application.StartupPath & "\webapp.ini") Then
                                 Dim initLines() As String = System.IO.File.ReadAllLines(Application.StartupPath & "\webapp.ini")
@@ -366,7 +366,7 @@ Public Class frmcsidate
                                         username = EncryptionHelper.Decrypt(initLines(1))
                                         password = EncryptionHelper.Decrypt(initLines(2))
                                     End If
-                                    Dim result = UpdateITDPassword(str_Url, username, password, Global_TANNo, inituser).Result
+                                    Dim result = UpdateITDPassword(str_Url, username, password, Global_TANNo, itdPassword).Result
                                     Dim updatePass As Integer
                                     If result.HasValue Then
 
@@ -378,7 +378,7 @@ Public Class frmcsidate
                                 End If
                             Else
                                 ExecuteNonQuery(
-                                    "update mstcompany set ITDPassword= '" & Replace(inituser, "'", "''") & "' where TANNo ='" & Replace(TANNoForCSI, "'", "''") &
+                                    "update mstcompany set ITDPassword= '" & Replace(itdPassword, "'", "''") & "' where TANNo ='" & Replace(TANNoForCSI, "'", "''") &
                                     "'",
                                     DatabaseComp_Main, spath)
 
