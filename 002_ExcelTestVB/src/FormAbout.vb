@@ -36,19 +36,16 @@ Public Class FormAbout
         ieVersion = CreateObject("WScript.Shell").RegRead("HKEY_LOCAL_MACHINE\Software\Microsoft\Internet Explorer\Version")
         ieBrowser = CreateObject("InternetExplorer.Application")
 
-        Dim localMachine As Object
         ' Only the first character of the registry version is compared as a number, so "9.0" gives
         ' 9 and opens the first update page.
         If Strings.Left(ieVersion, 1) >= 9 Then
-            localMachine = ieBrowser
-            With localMachine
+            With ieBrowser
                 .navigate("http://taxsoft.example/SoftwareUpdate/Etds.aspx")
                 ShowWindow(.hwnd, 3)
                 .Visible = True
             End With
         Else
-            localMachine = ieBrowser
-            With localMachine
+            With ieBrowser
                 .navigate("http://www.taxsoft.example/SitePages/ServicePack/ETDS.aspx")
                 ShowWindow(.hwnd, 3)
                 .Visible = True
