@@ -136,19 +136,20 @@ Public Class DatabaseTests
 
     ' Opens the web account form (File > Web Login) over a webapp.ini beside the program, where the
     ' form reads and writes it, lets the answer fill it in, and gives back the file's lines; the
-    ' file is there only while the form is.
+    ' file is there only while the form is. Without a webencrypt.ini its lines are encrypted, as
+    ' the program's readers of the file take them.
     Private Shared Function EditWebAccount(answer As Action(Of Form), messages As List(Of String)) As String()
         Dim file As String = Path.Combine(Application.StartupPath, "webapp.ini")
         Assert.False(IO.File.Exists(file))
         Dim main As New Frm_ExcelUtility()
-        IO.File.WriteAllLines(file, {"https://webapp.example/", "accounts", "old-secret"})
+        IO.File.WriteAllLines(file, {"https://webapp.example/", "accounts", "old-secret"}.Select(Function(l) EncryptionHelper.Encrypt(l)))
         Try
             Using dialogs As New Dialogs()
                 dialogs.Answer("Frm_WebCore", answer)
                 MainFormTests.Click(main, "WebLoginToolStripMenuItem_Click")
                 messages.AddRange(dialogs.Messages)
             End Using
-            Return IO.File.ReadAllLines(file)
+            Return IO.File.ReadAllLines(file).Select(Function(l) EncryptionHelper.Decrypt(l)).ToArray()
         Finally
             IO.File.Delete(file)
             main.Dispose()

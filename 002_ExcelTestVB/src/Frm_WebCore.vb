@@ -17,10 +17,13 @@ Public Class Frm_WebCore
                 Dim fInfo As IO.FileInfo
                 fInfo = New IO.FileInfo(strIniFile)
                 If fInfo.Length >= 0 Then
+                    ' The readers of webapp.ini take its lines as plain text only when webencrypt.ini
+                    ' exists, and decrypt them otherwise, so the lines are written the same way.
+                    Dim plainText As Boolean = IO.File.Exists(Application.StartupPath & "\webencrypt.ini")
                     Using sWriter As New IO.StreamWriter(strIniFile, False)
-                        sWriter.WriteLine(Txt_hostname.Text.Trim)
-                        sWriter.WriteLine(Txt_username.Text.Trim)
-                        sWriter.WriteLine(Txt_password.Text.Trim)
+                        sWriter.WriteLine(If(plainText, Txt_hostname.Text.Trim, EncryptionHelper.Encrypt(Txt_hostname.Text.Trim)))
+                        sWriter.WriteLine(If(plainText, Txt_username.Text.Trim, EncryptionHelper.Encrypt(Txt_username.Text.Trim)))
+                        sWriter.WriteLine(If(plainText, Txt_password.Text.Trim, EncryptionHelper.Encrypt(Txt_password.Text.Trim)))
                     End Using
                 End If
             End If
@@ -40,6 +43,9 @@ Public Class Frm_WebCore
             If IO.File.Exists(Application.StartupPath & "\webapp.ini") Then
                 Dim strwString() As String = IO.File.ReadAllLines(Application.StartupPath & "\webapp.ini")
                 If strwString.Length > 2 Then
+                    If Not IO.File.Exists(Application.StartupPath & "\webencrypt.ini") Then
+                        strwString = {EncryptionHelper.Decrypt(strwString(0)), EncryptionHelper.Decrypt(strwString(1)), EncryptionHelper.Decrypt(strwString(2))}
+                    End If
                     Txt_hostname.Text = If(strwString.Length > 0, strwString(0), "")
                     Txt_username.Text = If(strwString.Length > 0, strwString(1), "")
                     Txt_password.Text = If(strwString.Length > 0, strwString(2), "")
