@@ -234,8 +234,8 @@ Friend Class HostInstall
     End Sub
 
     ' The portal's company, with its ITD password stored for the TAN as the portal jobs look it up.
-    Public Sub AddPortalCompany(tan As String)
-        Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, 'Itd@2025')", tan)
+    Public Sub AddPortalCompany(tan As String, Optional itdPassword As String = "Itd@2025")
+        Execute("INSERT INTO mstCompany (ID, OrgCode, OrgName, DisplayName, TANNo, FinancialYear, IsCompDel, ITDPassword) VALUES (1, '1', 'SUNRISE', 'SUNRISE', @p0, 2025, 0, @p1)", tan, itdPassword)
     End Sub
 
     ' Each row's fields joined by spaces.

@@ -41,11 +41,12 @@ Public Class ReturnFilingTests
         Assert.Equal(File.ReadAllText(MainProgramTests.Sample(Path.Combine("portal", "DownloadCSI_" & Tan & ".csi"))), File.ReadAllText(Path.Combine(folder, "TDSCSI.csi")))
     End Sub
 
-    ' Opens the form's sample as the portal's deductor, puts the validated return (text file and
-    ' .fvu) in the folder and lets Timer2 hand it on; the upload is agreed to and FrmFVU_Uplaod's
-    ' Upload pressed.
-    Private Function ValidatedReturn(form As String, dialogs As Dialogs) As Frm_ExcelUtility
-        install.AddPortalCompany(Tan)
+    ' Opens the form's sample as the portal's deductor, stored with the ITD password given (with
+    ' none when Nothing), puts the validated return (text file and .fvu) in the folder and lets
+    ' Timer2 hand it on; the upload is agreed to and FrmFVU_Uplaod's Upload pressed, and a password
+    ' asked for is given.
+    Private Function ValidatedReturn(form As String, dialogs As Dialogs, Optional itdPassword As String = "Itd@2025") As Frm_ExcelUtility
+        If itdPassword IsNot Nothing Then install.AddPortalCompany(Tan, itdPassword)
         Dim main = MainProgramTests.Open("Regular" & form & ".xlsm", form)
         MdlMain.sheetDeductor.Cells(0, 1).SetValue(Tan)
         MdlMain.savewhere = Path.Combine(folder, "eTDS.txt")
@@ -53,6 +54,10 @@ Public Class ReturnFilingTests
         File.WriteAllText(Path.Combine(folder, "eTDS.fvu"), "validated")
         dialogs.MessageAnswer = DialogResult.Yes
         dialogs.Answer("FrmFVU_Uplaod", Sub(f) CType(f, FrmFVU_Uplaod).Button1.PerformClick())
+        dialogs.Answer("frm_ITLoginDetail", Sub(f)
+                                                DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
+                                                DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
+                                            End Sub)
         Return main
     End Function
 
@@ -93,6 +98,31 @@ Public Class ReturnFilingTests
             Assert.Equal({"Do you want to upload FVU file to portal? ", "Already Uploaded. Ack No : ACK260000067890 On 2025-07-20."}, dialogs.Messages)
             main.Dispose()
         End Using
+    End Sub
+
+    ' A company stored for the TAN without its ITD password: the password asked for is stored on
+    ' that company, and no second one is added.
+    <Fact>
+    Public Sub AnItdPasswordAskedForIsStoredOnTheCompany()
+        Using dialogs As New Dialogs()
+            Dim main = ValidatedReturn("27Q", dialogs, "")
+            MainFormTests.Click(main, "Timer2_Tick")
+            main.Dispose()
+        End Using
+        Assert.Equal({"1 Itd@2025"}, install.Rows("SELECT ID, ITDPassword FROM mstCompany"))
+    End Sub
+
+    ' With no company stored for the TAN, the one the upload adds holds the return's year (2024-25,
+    ' AccYear as such a workbook gives it).
+    <Fact>
+    Public Sub TheCompanyAddedForTheUploadHoldsTheReturnsYear()
+        Using dialogs As New Dialogs()
+            Dim main = ValidatedReturn("27Q", dialogs, Nothing)
+            MdlMain.AccYear = "2024"
+            MainFormTests.Click(main, "Timer2_Tick")
+            main.Dispose()
+        End Using
+        Assert.Equal({"20240401 20250331 2024 Itd@2025"}, install.Rows("SELECT AYearFrom, AYearTo, FinancialYear, ITDPassword FROM mstCompany"))
     End Sub
 
     ' ADP on the generated text file: the install's Web-TDSADP.exe is checked, and the copy beside

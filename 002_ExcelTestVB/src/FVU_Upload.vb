@@ -164,7 +164,7 @@ Module FVU_Upload
             query = ""
             query = "INSERT INTO mstCompany (id,OrgCode,OrgName,DisplayName,Block1,Build2,PostOffice3,SubDivi4,Town,OrgType,AYearFrom,AYearTo,PANNo,TANNo,chkOrgAddChange,RespName,UserName," & strPwdfld & ",FinancialYear,IsCompDel,ResPan,ITDPassword)"
             query = query & "VALUES(" & AvailableId & ",'" & AvailableId.ToString & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Global_CompanyName.Trim.ToUpper) & "','" & EscapeSql(Block.Trim.ToUpper.Replace(",", "")) & "','" & EscapeSql(Trade) & "','" & EscapeSql(Bno) & "','" & EscapeSql(post.Trim.ToUpper) & "','" & EscapeSql(State.Trim.ToUpper) & "',"
-            query = query & "'" & EscapeSql(dizi) & "'," & StrDateFormtQuery(CDate("01/04/2025")) & "," & StrDateFormtQuery(CDate("31/03/2026")) & ",'" & EscapeSql(DeductorNM.Trim.ToUpper) & "','" & EscapeSql(Global_TANNo.Trim.ToUpper) & "','N','" & EscapeSql(RespName) & "',"
+            query = query & "'" & EscapeSql(dizi) & "'," & StrDateFormtQuery(DateSerial(Val(AccYear), 4, 1)) & "," & StrDateFormtQuery(DateSerial(Val(AccYear) + 1, 3, 31)) & ",'" & EscapeSql(DeductorNM.Trim.ToUpper) & "','" & EscapeSql(Global_TANNo.Trim.ToUpper) & "','N','" & EscapeSql(RespName) & "',"
             query = query & "'admin',''," & Val(AccYear) & ",0,'" & EscapeSql(ResPan.Trim.ToUpper) & "','" & EscapeSql(Itdpwd) & "')"
 
             ExecuteNonQuery(query, mdlData.DatabaseComp_Main, TdsFilePath)
@@ -202,7 +202,7 @@ Create:
                         If dl.ShowDialog() = DialogResult.OK Then
                             TAN = Global_TANNo
                             ITDPwd = dl.txtpass.Text
-                            FillCompany(ITDPwd, TdsFilePath)
+                            mdlData.ExecuteNonQuery("update mstcompany set ITDPassword=@p0 where TANNo=@p1", mdlData.DatabaseComp_Main, TdsFilePath, ITDPwd, Global_TANNo)
                         End If
                     Else
                         TAN = Global_TANNo

@@ -830,7 +830,7 @@ Module mdlData
             CreateLog(ex, "mdlregistrationcheck", "openConnectionSingleuser Fail")
         End Try
     End Function
-    Public Function ExecuteNonQuery(ByVal sqlqry As String, ByVal dbname As String, ByVal path As String) As Boolean
+    Public Function ExecuteNonQuery(ByVal sqlqry As String, ByVal dbname As String, ByVal path As String, ParamArray values() As Object) As Boolean
 
         Dim res As Boolean
         Try
@@ -844,6 +844,10 @@ Module mdlData
                 commmysql.Connection = connmysql
                 commmysql.CommandType = CommandType.Text
                 commmysql.CommandText = sqlqry
+                ' The values stand in the statement as @p0, @p1, ... in order.
+                For i As Integer = 0 To values.Length - 1
+                    commmysql.Parameters.AddWithValue("@p" & i, values(i))
+                Next
                 ' ExecuteNonQuery returns a row count, and storing it in a Boolean makes any
                 ' non-zero count True. A statement that runs but changes no rows gives False, so
                 ' False here does not by itself mean the statement failed.
@@ -862,6 +866,9 @@ Module mdlData
                 commoledb.Connection = connoledb
                 commoledb.CommandType = CommandType.Text
                 commoledb.CommandText = sqlqry
+                For i As Integer = 0 To values.Length - 1
+                    commoledb.Parameters.AddWithValue("@p" & i, values(i))
+                Next
 
                 res = commoledb.ExecuteNonQuery
                 If connoledb.State = ConnectionState.Open Then
