@@ -35,6 +35,18 @@ Public Class PortalTests
         End Using
     End Sub
 
+    ' In a single-user install the second and third address lines FillDeductor takes from the
+    ' portal are cut to whole words within 50 characters, and the words the second leaves over go
+    ' in front of the third.
+    <Fact>
+    Public Sub AddressWordsPastFiftyCharactersGoInFrontOfTheNextLine()
+        Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        Dim rest As String = ""
+        Assert.Equal("BLOCK A WING 2 SUNRISE INDUSTRIAL ESTATE NEAR THE", main.Limit50TextLength("BLOCK A WING 2 SUNRISE INDUSTRIAL ESTATE NEAR THE OLD RAILWAY GOODS YARD", rest))
+        Assert.Equal("OLD RAILWAY GOODS YARD ANDHERI EAST", main.Limit50TextLength("ANDHERI EAST", rest))
+        main.Dispose()
+    End Sub
+
     ' Import Challan from ITD on a fresh start (no year yet): with the ITD password stored for the
     ' sheet's TAN, the portal's challans of the year are stored in DowloadedChallan and listed; the
     ' one ticked goes by SendChallan below the last challan of the Challan Details sheet.
