@@ -20,7 +20,8 @@ Public Class GenerateTests
         End Try
     End Function
 
-    ' Header, batch, challan and deductee records: their counts and totals match the sheets.
+    ' Header, batch, challan and deductee records: their counts and totals match the sheets, and
+    ' the challan sheet's headings stay as they were.
     <Theory>
     <InlineData("24Q", 2, 7)>
     <InlineData("26Q", 2, 10)>
@@ -42,6 +43,8 @@ Public Class GenerateTests
         Dim deducteeRecords = records.Where(Function(f) f(1) = "DD").ToList()
         Assert.Equal(deductees, deducteeRecords.Count)
         Assert.Equal(deducteeTax, deducteeRecords.Sum(Function(f) Val(f(13))))
+        Assert.Equal("Rs.", MdlMain.sheetChallan.Cells(2, 8).DisplayText)
+        If form = "24Q" Then Assert.Equal("0", MdlMain.sheetChallan.Cells(3, 9).DisplayText) ' its cash challan's blank cheque/DD number
     End Sub
 
     ' Validate text file: the FVU utility (java and its jar, found through cmd's "where java" on

@@ -35,8 +35,7 @@ Partial Public Class Frm_ExcelUtility
         ' entry and stays 1 for the rest of this call, so later book-entry challans get govsec
         ' False.
         Dim iFlagChallansrno As Integer = 0
-        ' Set to 2 and never advanced, so the cell write in the 24Q branch always targets row 2,
-        ' column 8 of the challan sheet, whichever challan triggers it.
+        ' The challan sheet row of the 24Q challan being written: 2 before the first, whose row is 3.
         Dim ActRowNO As Double = 0
         Dim dChallanCounter As Integer = 0
         Try
@@ -75,6 +74,7 @@ Partial Public Class Frm_ExcelUtility
                 ' running count. Distinct rows only, so a fully duplicated challan row is written
                 ' once.
                 For Each rowCh As DataRow In dtvCh.ToTable(True).Rows
+                    ActRowNO = ActRowNO + 1
 
                     ' Val turns a blank or non-numeric serial into 0.
                     iChlnSrno = Val(rowCh("SerialNo"))
@@ -271,11 +271,11 @@ Partial Public Class Frm_ExcelUtility
                         sblineTxt.Append(FormatNumber(IIf(Val(rowCh("OtherAmount")) = 0, 0, Val(rowCh("OtherAmount"))), 2, TriState.True, TriState.False, TriState.False) & AddDelimiter)
 
                         ' This is a side effect on the spreadsheet and not on the output line. A
-                        ' cash challan with a blank cheque/DD number puts "0" into the challan
-                        ' sheet at the ActRowNO row, column 8.
+                        ' cash challan with a blank cheque/DD number puts "0" into its own
+                        ' Cheque/DD cell, column 9 of its row of the challan sheet.
                         If UCase(rowCh("WhetherTdsDepositedbyBookEntry").Trim) = "N" Then
                             If Trim(rowCh("Cheque_DDNo").Trim) = "" Then
-                                sheetChallan.Cells(CInt(ActRowNO), 8).SetValue("0")
+                                sheetChallan.Cells(CInt(ActRowNO), 9).SetValue("0")
                             End If
                         End If
                         ' Cheque/DD field: after AccYear 2012 it is always blank. Before that it
