@@ -90,6 +90,45 @@ Public Class VerifyTests
         Assert.Contains(Errors(main), Function(e) e.Contains("| 4 |") AndAlso e.Contains("Invalid Country"))
     End Sub
 
+    ' A TAN with a letter too many, and a challan amount that is text, are caught.
+    <Fact>
+    Public Sub AnOverlongTanAndATextAmountAreCaught()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheetDeductor.Cells(0, 1).Value = "MUMA12345BX"
+        MdlMain.sheetChallan.Cells(3, 3).Value = "abc"
+        main.VerifyData_Brasatia_ETDS()
+        Assert.Contains(Errors(main), Function(e) e.Contains("| 1 | MUMA12345BX | Invalid TAN"))
+        Assert.Equal(Drawing.Color.Red.ToArgb(), MdlMain.sheetChallan.Cells(3, 3).FillColor.ToArgb())
+    End Sub
+
+    ' A workbook without its year (AccYear as such a workbook gives it) is still checked to the
+    ' deductor sheet's end, where the return's totals are written.
+    <Fact>
+    Public Sub AWorkbookWithoutItsYearIsCheckedToTheEnd()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheetDeductor.Cells(29, 1).Value = ""
+        MdlMain.AccYear = ""
+        Using dialogs As New Dialogs()
+            main.VerifyData_Brasatia_ETDS()
+        End Using
+        Assert.NotEqual("", MdlMain.sheetDeductor.Cells(35, 1).DisplayText)
+    End Sub
+
+    ' A 24Q deductee without a serial, whose place in the list is a serial another row holds, is
+    ' kept beside it.
+    <Fact>
+    Public Sub A24QDeducteeWithoutASerialIsKept()
+        Dim main = MainProgramTests.Open("Regular24Q.xlsm", "24Q")
+        MdlMain.sheet.Cells(2, 0).Value = 2
+        MdlMain.sheet.Cells(3, 0).Value = ""
+        Using dialogs As New Dialogs()
+            main.VerifyData_Brasatia_ETDS()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.Equal(2, MdlMain.DT_DeducteeDetails.Rows.Count)
+        Assert.True(Verified(main))
+    End Sub
+
     ' 194G after 01/10/2024 at the higher rate of 5 (twice 2, at least 5) with reason U is valid.
     <Fact>
     Public Sub AHigherRateOfFiveFor194GIsAccepted()

@@ -220,9 +220,9 @@ Partial Public Class Frm_ExcelUtility
     Private Sub checkChallanDate(ByVal r As Double, ByVal c As Double)
         Try
 
-            ' Or evaluates both sides, so CDate runs even on blank text. Any conversion exception
-            ' goes to the empty Catch, and the cell is left unchanged.
-            If (Trim(sheetChallan.Cells(r, c).DisplayText.ToString) = "" Or CDate(sheetChallan.Cells(r, c).DisplayText.ToString) > DateTime.Today) Then
+            ' OrElse leaves blank text out of CDate. Any other conversion exception goes to the
+            ' empty Catch, and the cell is left unchanged.
+            If (Trim(sheetChallan.Cells(r, c).DisplayText.ToString) = "" OrElse CDate(sheetChallan.Cells(r, c).DisplayText.ToString) > DateTime.Today) Then
                 sheetChallan.Cells(r, c).FillColor = Color.Red
             End If
         Catch ex As Exception

@@ -311,6 +311,11 @@ Partial Public Class Frm_ExcelUtility
                 Else
                     row_dedjstls("SerialNo") = iDeducteeInfo
                 End If
+                ' A serial another row already holds, such as a blank row's count that was also
+                ' entered on an earlier row, gives way to the next free one after the highest.
+                If DT_DeducteeDetails.Rows.Find(row_dedjstls("SerialNo")) IsNot Nothing Then
+                    row_dedjstls("SerialNo") = CInt(DT_DeducteeDetails.Compute("MAX(SerialNo)", "")) + 1
+                End If
 
                 row_dedjstls("section") = getSectionData
                 ' Stored as displayed, without trimming or ReplaceSplChr.
@@ -340,8 +345,6 @@ Partial Public Class Frm_ExcelUtility
                 row_dedjstls("DateofDepositOfTax") = sheet.Cells(index1, 14).DisplayText
                 row_dedjstls("ReasonForNonDeduction") = sheet.Cells(index1, 15).DisplayText
                 row_dedjstls("CertificateNo") = sheet.Cells(index1, 16).DisplayText
-                ' This is where a duplicate SerialNo fails. Rows added before it stay in the
-                ' table, and control jumps to the catch block.
                 DT_DeducteeDetails.Rows.Add(row_dedjstls)
             Next
             ' AcceptChanges moves the added rows from Added to Unchanged, so change tracking after
@@ -352,8 +355,7 @@ Partial Public Class Frm_ExcelUtility
             ' This log entry is written only when the whole fill completes.
             CreateLog("Filling in Deductee26Q_Datatable.. End", "Excel 24Q", "FillDeducteeDetails24Q_DT")
         Catch th As Exception
-            ' Any failure lands here, whether a missing worksheet, a duplicate or null serial, or
-            ' a conversion error. Rows added before the failure remain in DT_DeducteeDetails still
+            ' Any failure lands here, whether a missing worksheet or a conversion error. Rows added before the failure remain in DT_DeducteeDetails still
             ' in the Added state, because AcceptChanges was not reached.
             FinishWaiting()
             ' The exception is logged under this form's name before its message is shown to the

@@ -389,9 +389,8 @@ Partial Public Class Frm_ExcelUtility
         ifValueIsZeroChallan(r, c)
         CurrentVal = UtilityFunction.DBNullToStr(sheetChallan.Cells(CInt(r), CInt(c)).DisplayText)
         If Len(CurrentVal) > 0 Then
-            ' Val reads only the leading number: "-50.00" gives -50, "12abc" gives 12, and
-            ' "1,200.00" gives 1 because Val stops at the comma.
-            CurrentVal = CStr(Val(CurrentVal))
+            ' Text that is not a number, such as "12abc", is painted red, and so is a number below
+            ' zero, such as "-50.00".
             If IsNumeric(CurrentVal) = False Then
                 sheetChallan.Cells(CInt(r), CInt(c)).FillColor = Color.Red
             ElseIf Val(CurrentVal) < 0 Then

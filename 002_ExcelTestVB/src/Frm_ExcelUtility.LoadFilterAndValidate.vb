@@ -448,9 +448,8 @@ Partial Public Class Frm_ExcelUtility
         ' DisplayText is read after the zero-fill, so a cell that was blank now reads "0.00".
         CurrentVal = DBNullToStr(sheetChallan.Cells(r, c).DisplayText)
         If Len(CurrentVal) > 0 Then
-            ' Val turns the text into a number and back into text: "-150.00" becomes "-150", which
-            ' is below zero and is painted red.
-            CurrentVal = Val(CurrentVal)
+            ' Text that is not a number, such as "abc", is painted red, and so is a number below
+            ' zero, such as "-150.00".
             If Not IsNumeric(CurrentVal) Then
 
                 sheetChallan.Cells(r, c).FillColor = Color.Red

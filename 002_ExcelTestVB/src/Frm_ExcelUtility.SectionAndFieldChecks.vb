@@ -187,9 +187,9 @@ Partial Public Class Frm_ExcelUtility
 
 
     Private Function IsValidTAN(TAN As String) As Boolean
-        ' The required shape is four letters, five digits, then one letter. Letters may be
-        ' upper or lower case.
-        If Regex.IsMatch(TAN, "[A-Za-z]{4}[0-9]{5}[A-Za-z]{1}") Then
+        ' The whole text must have the shape four letters, five digits, then one letter. Letters
+        ' may be upper or lower case.
+        If Regex.IsMatch(TAN, "^[A-Za-z]{4}[0-9]{5}[A-Za-z]{1}$") Then
             Return True
         Else
             Return False

@@ -310,7 +310,7 @@ Partial Public Class Frm_ExcelUtility
                         End If
                         ' For accounting years after 2009, at least one contact number is
                         ' needed. This row (26) or the telephone in row 12 must be filled.
-                        If AccYear > 2009 Then
+                        If Val(AccYear) > 2009 Then
                             If Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString()) = "" And Trim(sheetDeductor.Cells.Item(12, columnCount).DisplayText.ToString()) = "" Then
                                 sheetDeductor.Cells.Item(rowCount, columnCount).FillColor = Color.Red
                                 AddErrorInList("Deductor Detail", rowCount + 1, sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString(), "Invalid Telephone No.", sheet.Cells.Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
@@ -332,7 +332,7 @@ Partial Public Class Frm_ExcelUtility
                         If sheetDeductor.Cells.Item(rowCount, columnCount).FillColor.ToKnownColor.ToString().ToUpper = "RED" Then
                             sheetDeductor.Cells.Item(rowCount, columnCount).FillColor = Color.White
                         End If
-                        If AccYear > 2009 Then
+                        If Val(AccYear) > 2009 Then
                             ' For accounting years after 2009, at least one email is needed,
                             ' in this row (27) or in row 13.
                             If Trim(sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString()) = "" And Trim(sheetDeductor.Cells.Item(13, columnCount).DisplayText.ToString()) = "" Then
@@ -538,12 +538,13 @@ Partial Public Class Frm_ExcelUtility
                 End Select
             Next
             ' Reached only when all 51 rows were processed. An exception ends the pass at the
-            ' row that raised it, and the Catch below leaves the remaining rows unchecked and
-            ' unlogged.
+            ' row that raised it, and the Catch below lists it against that row, so the data does
+            ' not pass as verified with the remaining rows unchecked.
             CreateLog("verify_Deductor Checking.. End", "Excel 26Q", "verify_Deductor")
 
         Catch ex As Exception
-
+            CreateLog(ex, Me.Name, "verify_Deductor")
+            AddErrorInList("Deductor Detail", rowCount + 1, sheetDeductor.Cells.Item(rowCount, columnCount).DisplayText.ToString(), ex.Message, sheetDeductor.Cells.Item(rowCount, columnCount).GetReferenceA1.ToString(), "0")
         End Try
     End Sub
 

@@ -296,10 +296,7 @@ Partial Public Class Frm_ExcelUtility
                         ' Row 11 is shaded again here. It turns red only when row 12 has a
                         ' telephone number but row 11 has no STD.
                         sheetDeductor.Cells(11, c).FillColor = Color.White
-                        ' Here AccYear is turned into a number as a whole, not with Val. Text that
-                        ' does not convert, such as "2026-27", throws, and the Catch ends the pass
-                        ' with no further checks.
-                        If AccYear > 2009 Then
+                        If Val(AccYear) > 2009 Then
                             ' At least one of the responsible person's mobile (this row) and the
                             ' collector's telephone (row 12) must be given. A mobile may have at
                             ' most 10 characters.
@@ -326,7 +323,7 @@ Partial Public Class Frm_ExcelUtility
                     Case 27 'EMAIL
                         sheetDeductor.Cells(r, c).FillColor = Color.White
 
-                        If AccYear > 2009 Then
+                        If Val(AccYear) > 2009 Then
                             ' At least one of this row and the collector's email in row 13 must be
                             ' given. Row 13 is always passed to IsValidEmail, and its error is
                             ' listed against sheet row 14.
@@ -479,7 +476,10 @@ Partial Public Class Frm_ExcelUtility
             CreateLog("verify_Deductor Checking.. End", "Excel 26Q", "verify_Deductor")
 
         Catch ex As Exception
-
+            ' An exception ends the pass at the row that raised it. It is listed against that row,
+            ' so the data does not pass as verified with the remaining rows unchecked.
+            CreateLog(ex, Me.Name, "verify_Deductor27EQ")
+            AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, c).DisplayText.ToString(), ex.Message, sheetDeductor.Cells(r, c).GetReferenceA1.ToString(), "0")
         End Try
 
     End Sub
