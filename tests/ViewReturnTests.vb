@@ -43,10 +43,13 @@ Public Class ViewReturnTests
         Next
     End Sub
 
+    ' No deductee gives a reason for non-deduction, so none is kept for the certificate check.
     <Fact>
     Public Sub The26QReportHoldsTheDeductorChallanAndDeductees()
+        MdlMain.CertificateReason = ""
         Dim rtf As String = ViewReturn(MainProgramTests.Open("Regular26Q.xlsm", "26Q"), "Report_26Q_Return.rtf")
         AssertHoldsTheWorkbook(rtf, 2)
+        Assert.Equal("", MdlMain.CertificateReason)
     End Sub
 
     <Fact>

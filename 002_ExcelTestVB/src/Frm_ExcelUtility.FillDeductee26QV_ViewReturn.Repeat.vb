@@ -29,7 +29,6 @@ Partial Public Class Frm_ExcelUtility
         CreateDeducteeDetails_table()
         CreateLog("After Creating Deductee26Q_Datatable.. Start", "Excel 26Q", "CreateDeductee26Q_Data")
         Dim strbFailedChallanNo As New Text.StringBuilder
-        Dim t As Integer = 0
         Dim bUpdating As Boolean = False
         Try
             ' iDeducteeInfo is a form field, so it is reset here. It numbers SerialNo and SrNo
@@ -168,9 +167,9 @@ Partial Public Class Frm_ExcelUtility
                     '28j changes
                     If CertificateReason.Trim = "" Then
                         ' CertificateReason is filled only while it is blank, so the first
-                        ' non-empty cell text found keeps its value for all later rows.
-                        If sheet.Cells.Item(t, 19).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells.Item(t, 19).DisplayText.ToString
+                        ' non-empty reason found keeps its value for all later rows.
+                        If NullCheckString(dRow("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(dRow("ReasonForNonDeduction"))
                         End If
                     End If
 
@@ -182,7 +181,7 @@ Partial Public Class Frm_ExcelUtility
                     dRow26Q("AmountCash_Withdrawal_1Crore") = Val(dRow("AmountCash_Withdrawal_1Crore")) 'added for new excel utility format
                     'Existing Deductee(deduc. NO.) NO challans
                     'Explicit 0 tax deducted Challn: Single Challn: Foremost Row/Deductee  
-                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And sheet.Cells.Item(t, 17).DisplayText <> "" Then
+                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And NullCheckString(dRow("ChallanNoGivenByBank")) <> "" Then
                         ' All three tests are evaluated, since And does not short-circuit. Val
                         ' cuts the bank challan number at its first non-digit and drops leading
                         ' zeros, so "00123" is looked up as 123.
@@ -275,8 +274,8 @@ Partial Public Class Frm_ExcelUtility
                     dRow26Q("NonLowerDeduction") = dRow("NonLowerDeduction")
                     '28j changes
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells.Item(t, 19).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells.Item(t, 19).DisplayText.ToString
+                        If NullCheckString(dRow("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(dRow("ReasonForNonDeduction"))
                         End If
                     End If
 
@@ -289,7 +288,7 @@ Partial Public Class Frm_ExcelUtility
 
                     'Existing Deductee(deduc. NO.) NO challans
                     'Explicit 0 tax deducted Challn: Single Challn: Foremost Row/Deductee  
-                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And sheet.Cells.Item(t, 17).DisplayText <> "" Then
+                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And NullCheckString(dRow("ChallanNoGivenByBank")) <> "" Then
                         dRow26Q("ChallanSerialNo") = GetChallanSrNo(Val(dRow("ChallanNoGivenByBank")))
                     End If
                     DT_DeducteeDetails.Rows.Add(dRow26Q)
@@ -376,8 +375,8 @@ Partial Public Class Frm_ExcelUtility
                     dRow26Q("NonLowerDeduction") = dRow("NonLowerDeduction")
                     '28j changes
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells.Item(t, 19).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells.Item(t, 19).DisplayText.ToString
+                        If NullCheckString(dRow("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(dRow("ReasonForNonDeduction"))
                         End If
                     End If
 
@@ -389,7 +388,7 @@ Partial Public Class Frm_ExcelUtility
                     dRow26Q("AmountCash_Withdrawal_1Crore") = Val(dRow("AmountCash_Withdrawal_1Crore"))
                     'Existing Deductee(deduc. NO.) NO challans
                     'Explicit 0 tax deducted Challn: Single Challn: Foremost Row/Deductee  
-                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And sheet.Cells.Item(t, 17).DisplayText <> "" Then
+                    If Val(dRow26Q("AmountofPaymentCredit")) = 0 And Val(dRow26Q("ChallanSerialNo")) = 0 And NullCheckString(dRow("ChallanNoGivenByBank")) <> "" Then
                         dRow26Q("ChallanSerialNo") = GetChallanSrNo(Val(dRow("ChallanNoGivenByBank")))
                     End If
 

@@ -31,9 +31,6 @@ Partial Public Class Frm_ExcelUtility
         CreateDeducteeDetails_table()
         CreateLog("After Creating Deductee26Q_Datatable.. Start", "Excel 26Q", "CreateDeductee26Q_Data")
         Dim sbDeducteeInfo As New System.Text.StringBuilder
-        ' Never changes in this method, so every sheet.Cells(Rowno, ...) read below looks at row
-        ' index 0.
-        Dim Rowno As Integer = 0
         Dim bInUpdate As Boolean = False
         Try
             ' Shared serial counter; reset here so SerialNo and SrNo start at 1 on each rebuild
@@ -186,12 +183,12 @@ Partial Public Class Frm_ExcelUtility
                     NewRow1("ReasonForNonDeduction") = row("ReasonForNonDeduction")
                     NewRow1("Reason") = row("Reason")
                     NewRow1("NonLowerDeduction") = row("NonLowerDeduction")
-                    ' CertificateReason is filled once. The first time it is blank and the cell is
-                    ' not, the cell text is kept, and later rows never overwrite it. Because Rowno
-                    ' is 0, this is the same cell on every pass.
+                    ' CertificateReason is filled once. The first time it is blank and the
+                    ' deductee's reason is not, that reason is kept, and later rows never
+                    ' overwrite it.
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString
+                        If NullCheckString(row("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(row("ReasonForNonDeduction"))
                         End If
 
                     End If
@@ -206,11 +203,9 @@ Partial Public Class Frm_ExcelUtility
                     End If
                     ' AmountofPaymentCredit equals the amount, and a zero amount always gives Itax
                     ' 0 and therefore a zero challan serial, so this test reduces to a zero-amount
-                    ' row plus a non-empty cell. In that case the serial is looked up by
-                    ' GetChallanSrNo from the bank challan number, where Val gives 0 for
-                    ' non-numeric text. And evaluates all three parts, so the cell is read on
-                    ' every row.
-                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And sheet.Cells(Rowno, 17 + NewSectionColno).DisplayText <> "" Then
+                    ' row plus a bank challan number. In that case the serial is looked up by
+                    ' GetChallanSrNo from that number, where Val gives 0 for non-numeric text.
+                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And NullCheckString(row("ChallanNoGivenByBank")) <> "" Then
                         NewRow1("ChallanSerialNo") = GetChallanSrNo(Val(row("ChallanNoGivenByBank")))
                     End If
 
@@ -300,11 +295,10 @@ Partial Public Class Frm_ExcelUtility
                     NewRow1("ReasonForNonDeduction") = row("ReasonForNonDeduction")
                     NewRow1("Reason") = row("Reason")
                     NewRow1("NonLowerDeduction") = row("NonLowerDeduction")
-                    ' Same first-fill rule for CertificateReason, here reading column 19 of row
-                    ' Rowno with the sheet offset added.
+                    ' Same first-fill rule for CertificateReason.
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString
+                        If NullCheckString(row("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(row("ReasonForNonDeduction"))
                         End If
 
                     End If
@@ -316,9 +310,8 @@ Partial Public Class Frm_ExcelUtility
                         NewRow1("AmountCash_Withdrawal_1Crore") = row("AmountCash_Withdrawal_1Crore")
                     End If
 
-                    ' Same zero-amount challan lookup as above, here testing column 17 of row
-                    ' Rowno with the sheet offset added.
-                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And sheet.Cells(Rowno, 17 + NewSectionColno).DisplayText <> "" Then
+                    ' Same zero-amount challan lookup as above.
+                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And NullCheckString(row("ChallanNoGivenByBank")) <> "" Then
                         NewRow1("ChallanSerialNo") = GetChallanSrNo(Val(row("ChallanNoGivenByBank")))
                     End If
 
@@ -405,8 +398,8 @@ Partial Public Class Frm_ExcelUtility
                     NewRow1("Reason") = row("Reason")
                     NewRow1("NonLowerDeduction") = row("NonLowerDeduction")
                     If CertificateReason.Trim = "" Then
-                        If sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString <> "" Then
-                            CertificateReason = sheet.Cells(Rowno, 19 + NewSectionColno).DisplayText.ToString
+                        If NullCheckString(row("ReasonForNonDeduction")) <> "" Then
+                            CertificateReason = NullCheckString(row("ReasonForNonDeduction"))
                         End If
 
                     End If
@@ -419,7 +412,7 @@ Partial Public Class Frm_ExcelUtility
                         ' 0.
                         NewRow1("AmountCash_Withdrawal_1Crore") = Val(row("AmountCash_Withdrawal_1Crore"))
                     End If
-                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And sheet.Cells(Rowno, 17 + NewSectionColno).DisplayText <> "" Then
+                    If Val(NewRow1("AmountofPaymentCredit")) = 0 And Val(NewRow1("ChallanSerialNo")) = 0 And NullCheckString(row("ChallanNoGivenByBank")) <> "" Then
                         NewRow1("ChallanSerialNo") = GetChallanSrNo(Val(row("ChallanNoGivenByBank")))
                     End If
 
