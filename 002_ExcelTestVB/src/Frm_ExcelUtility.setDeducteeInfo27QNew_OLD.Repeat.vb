@@ -128,7 +128,7 @@ Partial Public Class Frm_ExcelUtility
                         End If
                         aNilChallan(iNilChallan).DD25 = AddDelimiter() & ""
                         ' Column 8 is written with four decimals, so "2" becomes "2.0000".
-                        aNilChallan(iNilChallan).DD26 = FormatNumber(Trim((sheet.Cells(r, 8).DisplayText)), 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                        aNilChallan(iNilChallan).DD26 = FormatNumber(Val(sheet.Cells(r, 8).DisplayText), 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                         aNilChallan(iNilChallan).DD27 = AddDelimiter() & ""
 
 

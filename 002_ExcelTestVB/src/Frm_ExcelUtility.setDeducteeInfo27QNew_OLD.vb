@@ -156,8 +156,9 @@ Partial Public Class Frm_ExcelUtility
                         aNilChallan(iNilChallan).DD24 = AddDelimiter() & ""
                     End If
                     aNilChallan(iNilChallan).DD25 = AddDelimiter() & ""
-                    ' DD26 uses four decimals, e.g. 0 becomes 0.0000.
-                    aNilChallan(iNilChallan).DD26 = FormatNumber(Trim(sheet.Cells(r, 8).DisplayText), 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
+                    ' DD26 uses four decimals, e.g. 0 becomes 0.0000. Val lets a blank column 8,
+                    ' which made the row a nil row, give 0.0000 too.
+                    aNilChallan(iNilChallan).DD26 = FormatNumber(Val(sheet.Cells(r, 8).DisplayText), 4, TriState.True, TriState.False, TriState.False) & AddDelimiter()
                     aNilChallan(iNilChallan).DD27 = AddDelimiter() & ""
                     ' Column 7 is written only for AccYear up to 2012; later years leave DD28
                     ' empty.

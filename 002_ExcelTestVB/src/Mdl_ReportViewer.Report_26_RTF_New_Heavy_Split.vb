@@ -84,7 +84,7 @@ Partial Module Mdl_ReportViewer
 
         'get challan wise deductee 22 jan 2019
         Dim transferchallan As New DataTable
-        ' In multi-user mode each deductee's challan fields become "##"-joined strings: an empty
+        ' In multi-user mode each deductee's challan text fields become "##"-joined strings: an empty
         ' TransferChallanNo plus challan "T1" becomes "##T1". Columns are added only when missing,
         ' so calling this again on the same table adds no duplicates.
         If mdlregistrationcheck.Glb_TDSType = "MULTIUSER" Then
@@ -127,8 +127,10 @@ Partial Module Mdl_ReportViewer
                                                            End Sub)
 
 
+                    ' A "##"-joined text can't go into this Date column: the deductee takes its
+                    ' challan's deposit date.
                     Array.ForEach(Of DataRow)(did.ToArray, Sub(rw)
-                                                               rw("DateoftaxdepositedChallan") = NullCheckString(rw("DateoftaxdepositedChallan")) + "##" + NullCheckString(chrow("DateoftaxdepositedChallan"))
+                                                               rw("DateoftaxdepositedChallan") = chrow("DateoftaxdepositedChallan")
                                                            End Sub)
 
 
