@@ -355,8 +355,9 @@ Partial Public Class Frm_ExcelUtility
             ' This log entry is written only when the whole fill completes.
             CreateLog("Filling in Deductee26Q_Datatable.. End", "Excel 24Q", "FillDeducteeDetails24Q_DT")
         Catch th As Exception
-            ' Any failure lands here, whether a missing worksheet or a conversion error. Rows added before the failure remain in DT_DeducteeDetails still
-            ' in the Added state, because AcceptChanges was not reached.
+            ' Any failure lands here, whether a missing worksheet or a conversion error. Rows added
+            ' before the failure remain in DT_DeducteeDetails still in the Added state, because
+            ' AcceptChanges was not reached.
             FinishWaiting()
             ' The exception is logged under this form's name before its message is shown to the
             ' user.
