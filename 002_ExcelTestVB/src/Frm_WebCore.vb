@@ -21,9 +21,9 @@ Public Class Frm_WebCore
                     ' exists, and decrypt them otherwise, so the lines are written the same way.
                     Dim plainText As Boolean = IO.File.Exists(Application.StartupPath & "\webencrypt.ini")
                     Using sWriter As New IO.StreamWriter(strIniFile, False)
-                        sWriter.WriteLine(If(plainText, Txt_hostname.Text.Trim, EncryptionHelper.Encrypt(Txt_hostname.Text.Trim)))
-                        sWriter.WriteLine(If(plainText, Txt_username.Text.Trim, EncryptionHelper.Encrypt(Txt_username.Text.Trim)))
-                        sWriter.WriteLine(If(plainText, Txt_password.Text.Trim, EncryptionHelper.Encrypt(Txt_password.Text.Trim)))
+                        For Each value As String In {Txt_hostname.Text.Trim, Txt_username.Text.Trim, Txt_password.Text.Trim}
+                            sWriter.WriteLine(If(plainText, value, EncryptionHelper.Encrypt(value)))
+                        Next
                     End Using
                 End If
             End If
