@@ -101,8 +101,24 @@ Public Class VerifyTests
         Assert.Equal(Drawing.Color.Red.ToArgb(), MdlMain.sheetChallan.Cells(3, 3).FillColor.ToArgb())
     End Sub
 
+    ' A PAN must be the whole text, MANIPUR is a state, and a GSTN beside a placeholder PAN is
+    ' listed.
+    <Fact>
+    Public Sub APanStateAndGstnAreCheckedAsTheReturnTakesThem()
+        Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+        MdlMain.sheet.Cells(2, 2).Value = "ABCPS1234KX"
+        MdlMain.sheetDeductor.Cells(9, 1).Value = "MANIPUR"
+        MdlMain.sheetDeductor.Cells(1, 1).Value = "PANNOTAVBL"
+        MdlMain.sheetDeductor.Cells(18, 2).Value = "27AAACS1234F1Z5"
+        main.VerifyData_Brasatia_ETDS()
+        Dim found = Errors(main)
+        Assert.Contains(found, Function(e) e.Contains("| ABCPS1234KX | Invalid PAN |"))
+        Assert.NotEqual(Drawing.Color.Red.ToArgb(), MdlMain.sheetDeductor.Cells(9, 1).FillColor.ToArgb())
+        Assert.Contains(found, Function(e) e.Contains("| 27AAACS1234F1Z5 | Invalid GSTN."))
+    End Sub
+
     ' A workbook without its year (AccYear as such a workbook gives it) is still checked to the
-    ' deductor sheet's end, where the return's totals are written.
+    ' deductor sheet's end, where the return's totals are written, and does not pass as verified.
     <Fact>
     Public Sub AWorkbookWithoutItsYearIsCheckedToTheEnd()
         Dim main = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
@@ -112,6 +128,7 @@ Public Class VerifyTests
             main.VerifyData_Brasatia_ETDS()
         End Using
         Assert.NotEqual("", MdlMain.sheetDeductor.Cells(35, 1).DisplayText)
+        Assert.False(Verified(main))
     End Sub
 
     ' A 24Q deductee without a serial, whose place in the list is a serial another row holds, is

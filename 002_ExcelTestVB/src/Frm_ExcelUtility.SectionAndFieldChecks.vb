@@ -203,7 +203,7 @@ Partial Public Class Frm_ExcelUtility
             Return True
         End If
         ' The required shape is five letters, four digits, then one letter.
-        If Regex.IsMatch(PAN, "[A-Za-z]{5}[0-9]{4}[A-Za-z]{1}") Then
+        If Regex.IsMatch(PAN, "^[A-Za-z]{5}[0-9]{4}[A-Za-z]{1}$") Then
             Return True
         Else
             Return False

@@ -1614,7 +1614,8 @@ Partial Public Class Frm_ExcelUtility
                 Environment.Exit(0)
             End If
             ' Reports the failing position using i and n as they were when the exception was
-            ' raised, both shown one-based.
+            ' raised, both shown one-based, and lists it so the data does not pass as verified.
+            AddErrorInList(strSheetname, i + 1, sheet.Cells(i, n).DisplayText, errObj.Message, sheet.Cells(i, n).GetReferenceA1.ToString, "0")
             MsgBox("Error in Deductee Details - Row No:" & i + 1 & ",Column no : " & (n + 1) & ", Deductee name: " & Trim(sheet.Cells(i, 4 + NewSectionColno).DisplayText) & " , PAN No : " & Trim(sheet.Cells(i, 2 + NewSectionColno).DisplayText) & "  , Error Type : " & errObj.Message)
         Finally
             If IsUpdateBegun Then

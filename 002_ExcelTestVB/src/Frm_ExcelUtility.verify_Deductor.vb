@@ -241,9 +241,11 @@ Partial Public Class Frm_ExcelUtility
                             If Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()) <> "" And TdsDedType = "" Then
                                 ' TDS Deduction Type is empty - mark as error
                                 sheetDeductor.Cells.Item(rowCount, 2).FillColor = Color.Red
+                                AddErrorInList("Deductor Detail", rowCount + 1, sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString(), "Invalid GSTN.", sheetDeductor.Cells.Item(rowCount, 2).GetReferenceA1.ToString(), "0")
                             ElseIf Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()) <> "" And (TdsDedType = "PANNOTREQD" Or TdsDedType = "PANNOTAVBL" Or TdsDedType = "PANINVALID" Or TdsDedType = "PANAPPLIED") Then
                                 ' TDS Deduction Type is one of the PAN-related options - mark as error
                                 sheetDeductor.Cells.Item(rowCount, 2).FillColor = Color.Red
+                                AddErrorInList("Deductor Detail", rowCount + 1, sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString(), "Invalid GSTN.", sheetDeductor.Cells.Item(rowCount, 2).GetReferenceA1.ToString(), "0")
                             ElseIf Trim(sheetDeductor.Cells.Item(rowCount, 2).DisplayText.ToString()) <> "" And TdsDedType <> "" Then
                                 ' TDS Deduction Type is selected and GSTN/PAN is entered - validate as GSTN
                                 Check15DigitGSTN(rowCount, 2)

@@ -237,14 +237,16 @@ Partial Public Class Frm_ExcelUtility
                         ' works while row 1 is handled before row 18.
                         Dim pan As String = Trim(sheetDeductor.Cells(1, 1).DisplayText.ToString)
                         ' Column C of this row is checked only when it has a value. It is shaded
-                        ' red when the collector PAN is blank or is one of the four placeholder
-                        ' values. Otherwise it goes to Check15DigitGSTN. After that it is trimmed,
+                        ' red and listed when the collector PAN is blank or is one of the four
+                        ' placeholder values. Otherwise it goes to Check15DigitGSTN. After that it is trimmed,
                         ' uppercased and written back.
                         If Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString) <> "" Then
                             If Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString) <> "" And pan = "" Then
                                 sheetDeductor.Cells(r, 2).FillColor = Color.Red
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, 2).DisplayText.ToString(), "Invalid GSTN.", sheetDeductor.Cells(r, 2).GetReferenceA1.ToString(), "0")
                             ElseIf Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString) <> "" And (pan = "PANNOTREQD" Or pan = "PANNOTAVBL" Or pan = "PANINVALID" Or pan = "PANAPPLIED") Then
                                 sheetDeductor.Cells(r, 2).FillColor = Color.Red
+                                AddErrorInList("Collector Details", r + 1, sheetDeductor.Cells(r, 2).DisplayText.ToString(), "Invalid GSTN.", sheetDeductor.Cells(r, 2).GetReferenceA1.ToString(), "0")
                             ElseIf Trim(sheetDeductor.Cells(r, 2).DisplayText.ToString) <> "" And pan <> "" Then
                                 Check15DigitGSTN(r, 2)
                             End If

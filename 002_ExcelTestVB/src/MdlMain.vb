@@ -671,7 +671,7 @@ err:
             GetState = "18"
         ElseIf varstate = "MAHARASHTRA" Then
             GetState = "19"
-        ElseIf varstate = "MANPUR" Then
+        ElseIf varstate = "MANIPUR" Then
             GetState = "20"
         ElseIf varstate = "MEGHALAYA" Then
             GetState = "21"
