@@ -46,6 +46,18 @@ Public Class MainFormTests
         Assert.Empty(HiddenRows(MdlMain.sheet))
     End Sub
 
+    ' On the 24Q sheet the name search selects the heading of the name column it filters (E).
+    <Fact>
+    Public Sub SearchingA24QDeducteeSelectsTheNameColumn()
+        Dim main = MainProgramTests.Open("Regular24Q.xlsm", "24Q")
+        Click(main, "cboDeductee_Click")
+        main.rdoNameofParty.Checked = True
+        main.cboDeductee.SelectedItem = "MEERA MEHTA"
+        Click(main, "BtnSearch_Click")
+        Assert.Equal({2}, HiddenRows(MdlMain.sheet))
+        Assert.Equal("E2", main.SpreadsheetControl1.ActiveWorksheet.SelectedCell.GetReferenceA1())
+    End Sub
+
     ' Filter puts a drop-down on each header cell of the deductee filter row; picking a name in
     ' it leaves only that deductee's rows in view, and Clear Filter shows every row again.
     <Fact>

@@ -335,14 +335,18 @@ Partial Public Class Frm_ExcelUtility
                 iRowsInsert = 0
                 ' Val reads only the leading number of the displayed text and gives 0 for blank or
                 ' non-numeric text. A serial of 0 or less therefore falls back to the running row
-                ' count. For example, if the sheet serials are 2 and then blank, both rows get 2
-                ' and the primary key rejects the second.
+                ' count.
                 iRowsInsert = CInt(Val(sheet.Cells(i, 0).DisplayText))
                 ' An explicit serial from column A takes priority over the running count.
                 If iRowsInsert > 0 Then
                     RowItem.Item("SerialNo") = iRowsInsert
                 Else
                     RowItem.Item("SerialNo") = iDeducteeInfo
+                End If
+                ' A serial another row already holds, such as a blank row's count that was also
+                ' entered on an earlier row, gives way to the next free one after the highest.
+                If DT_DeducteeDetails.Rows.Find(RowItem.Item("SerialNo")) IsNot Nothing Then
+                    RowItem.Item("SerialNo") = CInt(DT_DeducteeDetails.Compute("MAX(SerialNo)", "")) + 1
                 End If
 
                 ' Every row gets the same section, chosen once from the deductor type before the

@@ -285,9 +285,10 @@ Partial Public Class Frm_ExcelUtility
                     End If
                     CreateLog("Completed Deductee CSV file", "Excel 26Q", "FillDeductee26Q_Data")
                 Catch ex As Exception
-                    ' An error inside the CSV loop is logged with the row count reached, and the
-                    ' method continues. The table then holds only the batches already merged.
+                    ' An error inside the CSV loop is logged with the row count reached, then
+                    ' passed on to the message below.
                     CreateLog(ex, Name, "FillDeductee26Q_Data - CSV file Error -" & iDeducteeInfo)
+                    Throw
                 End Try
                 ' This selection is used only for the log line. It counts rows with challan serial
                 ' 1. Totrow - 100 turns the padded count back into the sheet's last row index.

@@ -33,7 +33,7 @@ Partial Public Class Frm_ExcelUtility
                 DRrange = sheet.Range("A2:Q2")
                 sheet.AutoFilter.Apply(DRrange)
                 If Columnvalue = "PARTY NAME" Then
-                    sheetname = "D2"
+                    sheetname = "E2"
                     dataColumn = sheet.AutoFilter.Columns(4)
                     ' Surrounding wildcards make this a contains match: "ABC" becomes "*ABC*".
                     ' Challan numbers get no wildcards, so they must match exactly.
@@ -43,7 +43,7 @@ Partial Public Class Frm_ExcelUtility
                     dataColumn.ApplyCustomFilter(CType(searchvalue, FilterValue), FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
 
                 ElseIf Columnvalue = "PAN" Then
-                    sheetname = "C2"
+                    sheetname = "D2"
                     dataColumn = sheet.AutoFilter.Columns(3)
                     searchvalue = "*" + searchvalue + "*"
                     dataColumn.ApplyCustomFilter(CType(searchvalue, FilterValue), FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
@@ -188,8 +188,9 @@ Partial Public Class Frm_ExcelUtility
 
         End With
 
-        ' Sorts the detail sheet ascending by filter column index 18, which is column S.
-        sheet.AutoFilter.SortState.Sort(18, False)
+        ' Sorts the detail sheet ascending by filter column index 18, which is column S. The 24Q
+        ' range A2:Q2 has no such column.
+        If FormName <> "24Q" Then sheet.AutoFilter.SortState.Sort(18, False)
     End Sub
 
     Public Sub ClearDeducteeFilter()

@@ -42,7 +42,7 @@ Partial Public Class Frm_ExcelUtility
             Rng = sheet.Range("A2:Q2")
             sheet.AutoFilter.Apply(Rng)
             If Columnvalue = "PARTY NAME" Then
-                ActiveRange = "D2"
+                ActiveRange = "E2"
 
                 Dim Column As DevExpress.Spreadsheet.AutoFilterColumn = sheet.AutoFilter.Columns(4)
                 ' Wrapping in asterisks turns the search into a contains-match: "RAM" becomes
@@ -55,7 +55,7 @@ Partial Public Class Frm_ExcelUtility
                 Column.ApplyCustomFilter(searchvalue, FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
 
             ElseIf Columnvalue = "PAN" Then
-                ActiveRange = "C2"
+                ActiveRange = "D2"
                 Dim Column As DevExpress.Spreadsheet.AutoFilterColumn = sheet.AutoFilter.Columns(3)
                 searchvalue = "*" & searchvalue & "*"
                 Column.ApplyCustomFilter(searchvalue, FilterComparisonOperator.Equal, FilterValue.FilterByBlank, FilterComparisonOperator.Equal, False)
