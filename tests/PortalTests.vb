@@ -10,6 +10,17 @@ Public Class PortalTests
         Environment.SetEnvironmentVariable("PORTAL_DATA", MainProgramTests.Sample("portal"))
     End Sub
 
+    ' Import Deductor, then Frm_LoginCombo's "Import from IT Dept Portal" with the portal's login.
+    Private Shared Sub ImportDeductor(main As Frm_ExcelUtility, answers As Dialogs)
+        answers.Answer("Frm_LoginCombo", Sub(f) DatabaseTests.Find(Of Button)(f, "BtnImportfromITPortal").PerformClick())
+        answers.Answer("frm_ITLoginDetail", Sub(f)
+                                                DatabaseTests.Find(Of TextBox)(f, "txtUserid").Text = Tan
+                                                DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
+                                                DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
+                                            End Sub)
+        MainFormTests.Click(main, "BtnImportDeductor_Click")
+    End Sub
+
     ' Frm_LoginCombo's "Import from IT Dept Portal": the login the user gives goes to GetUserDetails, and
     ' FillDeductor fills the Deductor sheet of the open workbook and stores the company in mstCompany.
     <Fact>
@@ -17,13 +28,7 @@ Public Class PortalTests
         Using install As New HostInstall()
             Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
             Using answers As New Dialogs()
-                answers.Answer("Frm_LoginCombo", Sub(f) DatabaseTests.Find(Of Button)(f, "BtnImportfromITPortal").PerformClick())
-                answers.Answer("frm_ITLoginDetail", Sub(f)
-                                                        DatabaseTests.Find(Of TextBox)(f, "txtUserid").Text = Tan
-                                                        DatabaseTests.Find(Of TextBox)(f, "txtpass").Text = "Itd@2025"
-                                                        DatabaseTests.Find(Of Button)(f, "btnOK").PerformClick()
-                                                    End Sub)
-                MainFormTests.Click(main, "BtnImportDeductor_Click")
+                ImportDeductor(main, answers)
                 Assert.Equal({"File Imported Successfully."}, answers.Messages)
             End Using
             Assert.Equal({Tan, "SUNRISE TEXTILES PRIVATE LIMITED", "RAVI MEHTA", "ABCPM1234K"},
@@ -33,6 +38,26 @@ Public Class PortalTests
             MdlMain.Obj_Frm_ExcelUtility.Dispose()
             main.Dispose()
         End Using
+    End Sub
+
+    ' A web install whose webapp.ini lacks its lines: the import stops with the message, and the
+    ' workbook FillDeductor held back from drawing draws again.
+    <Fact>
+    Public Sub AShortWebAccountFileStopsTheImportAndTheSheetDrawsAgain()
+        Dim file As String = Path.Combine(Application.StartupPath, "webapp.ini")
+        IO.File.WriteAllLines(file, {"https://webapp.example/"})
+        Try
+            Dim main As Frm_ExcelUtility = MainProgramTests.Open("Regular26Q.xlsm", "26Q")
+            Using answers As New Dialogs()
+                ImportDeductor(main, answers)
+                Assert.Equal("webapp.ini does not have enough values.", answers.Messages.Last())
+            End Using
+            Assert.Equal(0, MdlMain.workbook.GetType().GetField("UpdateLevel", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(MdlMain.workbook))
+            MdlMain.Obj_Frm_ExcelUtility.Dispose()
+            main.Dispose()
+        Finally
+            IO.File.Delete(file)
+        End Try
     End Sub
 
     ' In a single-user install the second and third address lines FillDeductor takes from the

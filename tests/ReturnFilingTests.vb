@@ -69,6 +69,8 @@ Public Class ReturnFilingTests
         Dim options As String = "", ackId As String = ""
         Using dialogs As New Dialogs()
             Dim main = ValidatedReturn("26Q", dialogs)
+            Directory.CreateDirectory(Path.Combine(folder, "temp"))
+            File.WriteAllText(Path.Combine(folder, "temp", "notes.txt"), "mine")
             dialogs.Answer("FrmFVU_Uplaod", Sub(f)
                                                 Dim upload = CType(f, FrmFVU_Uplaod)
                                                 options = upload.cmbForm.Text & " " & upload.cmbQtr.Text & " " & upload.cmbFiling.Text & " " & upload.txtZipFile.Text
@@ -85,7 +87,10 @@ Public Class ReturnFilingTests
         End Using
         Assert.Equal("26Q Q1 Regular " & folder & "\eTDS.zip", options)
         Assert.Equal("ACK260000012345", ackId)
-        Assert.True(File.Exists(Path.Combine(folder, "eTDS.zip")))
+        Using zip = IO.Compression.ZipFile.OpenRead(Path.Combine(folder, "eTDS.zip"))
+            Assert.Equal({"eTDS.fvu"}, zip.Entries.Select(Function(e) e.FullName))
+        End Using
+        Assert.True(File.Exists(Path.Combine(folder, "temp", "notes.txt")))
     End Sub
 
     ' The portal's filing list decides: a return it already holds as accepted for the TAN, form,

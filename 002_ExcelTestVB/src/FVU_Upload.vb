@@ -9,9 +9,11 @@ Module FVU_Upload
         Dim strZipPath As String = ""
         Try
             Dim info As New FileInfo(FVUpath)
+            ' The .fvu is packed from a folder of its own, so a "temp" folder of the user's is left alone.
+            Dim tempDir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
-            If System.IO.Directory.Exists(info.Directory.FullName & "\" & "temp") Then
-                System.IO.Directory.Delete(info.Directory.FullName & "\" & "temp", True)
+            If System.IO.Directory.Exists(tempDir) Then
+                System.IO.Directory.Delete(tempDir, True)
             End If
 
             Dim FileNameWithoutExp As String = Path.GetFileNameWithoutExtension(FVUpath)
@@ -20,12 +22,12 @@ Module FVU_Upload
                 System.IO.File.Delete(info.Directory.FullName & "\" & FileNameWithoutExp & ".zip")
             End If
 
-            My.Computer.FileSystem.CopyFile(FVUpath, info.Directory.FullName & "\" & "temp" & "\" & FileNameWithoutExp & ".fvu")
+            My.Computer.FileSystem.CopyFile(FVUpath, tempDir & "\" & FileNameWithoutExp & ".fvu")
 
-            ZipFile.CreateFromDirectory(info.Directory.FullName & "\" & "temp", info.Directory.FullName & "\" & FileNameWithoutExp & ".zip", CompressionLevel.Fastest, False)
+            ZipFile.CreateFromDirectory(tempDir, info.Directory.FullName & "\" & FileNameWithoutExp & ".zip", CompressionLevel.Fastest, False)
 
-            If System.IO.Directory.Exists(info.Directory.FullName & "\" & "temp") Then
-                System.IO.Directory.Delete(info.Directory.FullName & "\" & "temp", True)
+            If System.IO.Directory.Exists(tempDir) Then
+                System.IO.Directory.Delete(tempDir, True)
             End If
             If System.IO.File.Exists(info.Directory.FullName & "\" & FileNameWithoutExp & ".zip") Then
                 strZipPath = info.Directory.FullName & "\" & FileNameWithoutExp & ".zip"

@@ -233,6 +233,7 @@ Partial Public Class Frm_ExcelUtility
                     End If
                 Else
                     MessageBox.Show("webapp.ini does not have enough values.")
+                    workbook.EndUpdate()
                     Exit Sub
                 End If
 
@@ -245,6 +246,7 @@ Partial Public Class Frm_ExcelUtility
             workbook.EndUpdate()
             MessageBox.Show("File Imported Successfully.", "Web-e-TDS", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
         Catch ex As Exception
+            workbook.EndUpdate()
             CreateLog(ex.Message, Name, "FillDeductor")
         End Try
     End Sub
