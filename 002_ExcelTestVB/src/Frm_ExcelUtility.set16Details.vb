@@ -193,7 +193,7 @@ Partial Public Class Frm_ExcelUtility
             salaryiLineCount = iLineno
             set16Details194P_DT = strtext.ToString
         Catch ex As Exception
-            Exit Function
+            Throw
         End Try
     End Function
 

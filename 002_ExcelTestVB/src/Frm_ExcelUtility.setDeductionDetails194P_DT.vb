@@ -422,9 +422,8 @@ Partial Public Class Frm_ExcelUtility
             ' as is.
             sReturn = sb.ToString()
         Catch ex As Exception
-            ' Any exception skips the assignments above. The function then returns Nothing instead
-            ' of partial lines, and salaryiLineCount keeps whatever value it held before the
-            ' failure.
+            ' Any exception goes to the caller, which reports it and writes none of the section.
+            Throw
         End Try
         Return sReturn
     End Function

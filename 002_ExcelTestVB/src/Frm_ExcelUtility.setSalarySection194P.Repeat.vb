@@ -105,6 +105,7 @@ Partial Public Class Frm_ExcelUtility
             Return sb_swbs.ToString
         Catch ex As Exception
             FinishWaiting()
+            MsgBox("Error in Section 194P Details - Error Type : " & ex.Message)
             CreateLog(ex, Me.Name, "setSalaryDetailNew")
         End Try
 

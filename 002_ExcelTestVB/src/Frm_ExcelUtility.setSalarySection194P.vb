@@ -138,6 +138,7 @@ Partial Public Class Frm_ExcelUtility
             ' Clears the waiting indicator started in the loop before logging under the name
             ' setSalaryDetailNew.
             FinishWaiting()
+            MsgBox("Error in Section 194P Details - Error Type : " & ex.Message)
             CreateLog(ex, Me.Name, "setSalaryDetailNew")
         End Try
     End Function

@@ -430,7 +430,7 @@ Partial Module Mdl_ReportViewer
             strCode = "6CB"
         ElseIf UCase(Trim(srtSectionDesc)) = UCase("Timber obtained under any mode other than forest lease") Then
             strCode = "6CC"
-        ElseIf UCase(Trim(srtSectionDesc)) = UCase("Alcoholic liquor for human consumption") Then
+        ElseIf UCase(Trim(srtSectionDesc)) = UCase("Any other forest produce not being timber or tendu leaves") Then
             strCode = "6CD"
         ElseIf UCase(Trim(srtSectionDesc)) = UCase("Alcoholic liquor for human consumption") Then
             strCode = "6CD"

@@ -545,12 +545,15 @@ Partial Module Mdl_ReportViewer
                         End If
 
 
-                        For i As Integer = 0 To arrayPropFile.Count - 1
-                            ' File.Copy here does not overwrite, so the chosen folder must not
-                            ' already hold files with these names. Otherwise the exception ends
-                            ' the report through the outer handler.
-                            File.Copy(arrayPropFile(i).ToString(), destinationDirectory & "\" & arrayPropFile(i).Split("\")(arrayPropFile(i).Split("\").Count - 1))
-                        Next
+                        ' With the folder dialog cancelled, the split files stay where they were written.
+                        If destinationDirectory.Length > 0 Then
+                            For i As Integer = 0 To arrayPropFile.Count - 1
+                                ' File.Copy here does not overwrite, so the chosen folder must not
+                                ' already hold files with these names. Otherwise the exception ends
+                                ' the report through the outer handler.
+                                File.Copy(arrayPropFile(i).ToString(), destinationDirectory & "\" & arrayPropFile(i).Split("\")(arrayPropFile(i).Split("\").Count - 1))
+                            Next
+                        End If
                         filecount = filecount + 1
                         CreateLog("Save  filecount = " + CStr(filecount), "mdl_ReportViewer", "Report_26_RTF_New_Heavy")
 
@@ -965,6 +968,7 @@ Partial Module Mdl_ReportViewer
                         FinishWaiting()
                         Process.Start(destinationDirectory)
                     Else
+                        FinishWaiting()
                         Process.Start(Application.StartupPath + "\TDS_Report\Report_26Q_Return.rtf")
                     End If
 
@@ -990,6 +994,7 @@ Partial Module Mdl_ReportViewer
                 End Try
             Catch ex As Exception
                 Obj_Frm_ExcelUtility.Label7.Visible = False
+                FinishWaiting()
                 CreateLog(ex, "Mdl_ReportViewer", "Report_26_RTF_New")
             End Try
 
