@@ -12,10 +12,6 @@ Module FVU_Upload
             ' The .fvu is packed from a folder of its own, so a "temp" folder of the user's is left alone.
             Dim tempDir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
-            If System.IO.Directory.Exists(tempDir) Then
-                System.IO.Directory.Delete(tempDir, True)
-            End If
-
             Dim FileNameWithoutExp As String = Path.GetFileNameWithoutExtension(FVUpath)
 
             If System.IO.File.Exists(info.Directory.FullName & "\" & FileNameWithoutExp & ".zip") Then
